@@ -1,0 +1,5 @@
+Imports Microsoft.VisualBasic
+
+Public Class ExportPDFResponse
+
+End Class

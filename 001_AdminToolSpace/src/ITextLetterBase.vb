@@ -1,0 +1,5 @@
+Imports Microsoft.VisualBasic
+
+Public Class ITextLetterBase
+
+End Class
