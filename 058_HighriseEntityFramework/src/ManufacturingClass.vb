@@ -377,3 +377,17 @@ Public Class SearchResult
         End Set
     End Property
 End Class
+''' <summary>
+''' Material id and name pair, the rows of MaterialList.lstmaterial.
+''' </summary>
+Public Class Material
+    Public Property Material_No As Integer
+    Public Property Mat_Name As String
+End Class
+''' <summary>
+''' Material group id and name pair, the rows of SearchResult.lst_Mat_group.
+''' </summary>
+Public Class DDl_MatGroup_Data
+    Public Property MatGroup_No As Integer
+    Public Property MatGroup_Name As String
+End Class

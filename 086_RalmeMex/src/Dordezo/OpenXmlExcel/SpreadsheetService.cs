@@ -858,7 +858,7 @@ namespace Dordezo.OpenXmlExcel
             // change size.
             TwoCellAnchor twoCellAnchor1 = new TwoCellAnchor() { EditAs = DDS.EditAsValues.OneCell };
 
-            FromMarker fromMarker1 = new FromMarker();
+            DDS.FromMarker fromMarker1 = new DDS.FromMarker();
             ColumnId columnId1 = new ColumnId();
             columnId1.Text = startColumnIndex.ToString();
             ColumnOffset columnOffset1 = new ColumnOffset();
@@ -875,7 +875,7 @@ namespace Dordezo.OpenXmlExcel
             fromMarker1.Append(rowId1);
             fromMarker1.Append(rowOffset1);
 
-            ToMarker toMarker1 = new ToMarker();
+            DDS.ToMarker toMarker1 = new DDS.ToMarker();
             ColumnId columnId2 = new ColumnId();
             columnId2.Text = endColumnIndex.ToString();
             ColumnOffset columnOffset2 = new ColumnOffset();
