@@ -1,5 +1,6 @@
 Imports System.Globalization
 
+Namespace Global
 ''' <summary>
 ''' Serializable so calendars can be binary-serialized, such as into session or view state.
 ''' </summary>
@@ -26,3 +27,4 @@ Public Class WorkingTime
     Public Property FromTime As String
     Public Property ToTime As String
 End Class
+End Namespace

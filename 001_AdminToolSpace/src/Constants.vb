@@ -1,6 +1,9 @@
 Imports Microsoft.VisualBasic
 Imports System.Reflection
 Imports System.Web
+Imports Globalization = System.Globalization
+
+Namespace Global
 
 ''' <summary>
 ''' Holds shared constants, message texts, lookup tables and code enumerations. The private
@@ -31,6 +34,7 @@ Public Class Constants
 
     Public Enum DocTypeID
         Equipment = 19
+        Library = 19
         Material = 20
         MSPXML = 21
         Engineering_Task = 23
@@ -300,6 +304,7 @@ Public Class Constants
         Equipment_Library
         WBSTask
         TaskLibrary
+        WBS = WBSTask
     End Enum
 
     Public Enum SearchType
@@ -330,6 +335,9 @@ Public Class Constants
         EquipmentList = 24
         TaskList = 25
         WBSTask = 26
+        MaterialLibrary = MaterialList
+        LabourLibrary = LabourList
+        EquipmentLibrary = EquipmentList
     End Enum
 
     Public Enum enmReEstimateTypes
@@ -414,3 +422,4 @@ Public Module HigriseExtensions
     End Function
 
 End Module
+End Namespace

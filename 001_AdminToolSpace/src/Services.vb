@@ -5,6 +5,7 @@ Imports System.Collections.Generic
 Imports System.Net
 Imports System.Configuration
 
+Namespace Global
 Public Class Services
     Public Shared IsSessionExpire As Boolean
 #Region "Error Handling Service"
@@ -403,3 +404,4 @@ Public Class Services
 #End Region
 
 End Class
+End Namespace

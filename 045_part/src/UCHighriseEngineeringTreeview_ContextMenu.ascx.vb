@@ -37,6 +37,37 @@ Public Class UserControls_UCHighriseEngineeringTreeview_ContextMenu
         TaskLibrary
         ProjectSchedule
         Dependency
+        ProjectTasks = Task
+        PrjTask = Task
+        ProjectTaskTreeView = Task
+        LibraryTree_Project = TaskRequirements
+        MaterialLibrary = Material
+        MaterialLibraryTreeView = Material
+        MaterialOfTask = MaterialRequirements
+        MaterialRequirement = MaterialRequirements
+        LibraryTree_Material = MaterialRequirements
+        LabourTreeView = Labour
+        LabourOfTask = LabourRequirements
+        LabourRequirement = LabourRequirements
+        LibraryTree_Labour = LabourRequirements
+        EquipmentLibrary = Equipment
+        EquipmentLibraryTreeView = Equipment
+        EquipmentOfTask = Equipment
+        EquipmentRequirement = Equipment
+        LibraryTree_Equipment = Equipment
+        QualityCheckTreeView = QualityCheck
+        QualityCheckRequirement = QualityCheck
+        LibraryTree_QualityCheck = QualityCheck
+        WorkOrder = WorkOrders
+        WorkOrderTreeView = WorkOrders
+        LabourWorkOrder = WorkOrders
+        ConstructionWorkOrderForLabour = WorkOrders
+        LibraryTree_WorkOrder = WorkOrders
+        Requisition = Requisitions
+        RequisitionTreeView = Requisitions
+        MaterialRequisition = Requisitions
+        RequisitionForMaterial = Requisitions
+        LibraryTree_Requisition = Requisitions
     End Enum
 
     ''' <summary>

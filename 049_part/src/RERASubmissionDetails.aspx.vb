@@ -189,13 +189,13 @@ Partial Class Transactions_RERASubmissionDetails
 
     Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
         Get
-            Return Page.Context.Profile
+            Return Context.Profile
         End Get
     End Property
 
     Protected ReadOnly Property ApplicationInstance() As ASP.global_asax
         Get
-            Return Page.Context.ApplicationInstance
+            Return Context.ApplicationInstance
         End Get
     End Property
 

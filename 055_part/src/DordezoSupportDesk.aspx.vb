@@ -73,7 +73,7 @@ Partial Public Class DordezoSupportDesk
         End If
 
 
-        If CType(Configuration.ConfigurationManager.AppSettings("ErrorLogInfo").ToString(), Boolean) Then
+        If CType(System.Configuration.ConfigurationManager.AppSettings("ErrorLogInfo").ToString(), Boolean) Then
             If System.Web.HttpContext.Current.Session("ErrorMessage") IsNot Nothing Then
 
             End If

@@ -3,7 +3,6 @@ Imports System.Web.UI.WebControls
 Imports System.Security.Permissions
 Imports BusinessLogicLayer
 Imports System.Web.UI.HtmlControls
-Imports System.Web.UI.WebControls.WebControl
 Imports System.Text
 
 Partial Class UserControls_SearchPopup

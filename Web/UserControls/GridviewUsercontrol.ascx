@@ -1,0 +1,2 @@
+<%@ Control Language="VB" Inherits="GridviewUsercontrol" %>
+<asp:Table ID="tblGrid" runat="server" />

@@ -1,0 +1,1 @@
+<%@ Control Language="VB" Inherits="UserControls_Notify" %>

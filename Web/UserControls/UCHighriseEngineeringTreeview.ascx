@@ -1,0 +1,4 @@
+<%@ Control Language="VB" Inherits="UCHighriseEngineeringTreeview" %>
+<%@ Register Assembly="HighriseTreeView" Namespace="HighriseTreeView" TagPrefix="hr" %>
+<hr:HighriseTreeview ID="tvHighriseEngineering" runat="server" PathSeparator="/" />
+<asp:Label ID="lblTVMessage" runat="server" />
