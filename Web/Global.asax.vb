@@ -1,3 +1,6 @@
+Imports System.Reflection
+Imports System.Web.UI
+
 ''' <summary>
 ''' The application class under the name the pages' Profile/ApplicationInstance properties use.
 ''' Global.asax gives the class the runtime builds from it its own name (ClassName), since that
@@ -6,5 +9,17 @@
 Namespace ASP
     Public Class global_asax
         Inherits System.Web.HttpApplication
+
+        ''' <summary>
+        ''' Mono 6.8 ends a page's Response.End/Redirect with a thread abort that it does not reliably raise
+        ''' again past the pages' Catch blocks (the abort is lost, or hits a later request). Pages run as Mono
+        ''' runs code outside a handler, where Response.End completes the request without the abort.
+        ''' </summary>
+        Private Sub Application_PreRequestHandlerExecute(ByVal sender As Object, ByVal e As EventArgs) Handles Me.PreRequestHandlerExecute
+            Dim objPage As Page = TryCast(Context.Handler, Page)
+            If objPage Is Nothing Then Exit Sub
+            Dim objContext As HttpContext = Context
+            AddHandler objPage.PreInit, Sub() GetType(HttpContext).GetMethod("EndTimeoutPossible", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(objContext, Nothing)
+        End Sub
     End Class
 End Namespace

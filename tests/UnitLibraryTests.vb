@@ -9,10 +9,8 @@ Imports Xunit
 ''' </summary>
 Public Class UnitLibraryTests
 
-    Public Const ConnectionString As String = "Data Source=127.0.0.1,1433;Initial Catalog=Highrise;User ID=sa;Password=highrise"
-
     Public Sub New()
-        DBConnectionBL.SetConnectionString = ConnectionString
+        DBConnectionBL.SetConnectionString = Entry.ConnectionString
     End Sub
 
     ''' <summary>An organisation of its own per test run, so the counts are the test's alone.</summary>

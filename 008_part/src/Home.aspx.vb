@@ -54,8 +54,6 @@ Partial Class Master_Library_Home
                 Session("CompName") = CompName
                 BusinessLogicLayer.DBConnectionBL.SetConnectionString = System.Configuration.ConfigurationManager.ConnectionStrings("HighriseEnggWebConnectionString").ToString()
                 Session("mnuName") = "Project"
-                FormsAuthentication.SetAuthCookie(Session("RoleId"), True)
-                FormsAuthentication.SetAuthCookie(Session("username"), True)
                 Response.Redirect("~/Master Library/Home.aspx", False)
                 UpdateUserInfo(True)
             End If

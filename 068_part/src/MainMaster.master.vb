@@ -129,7 +129,6 @@ Public Class MainMaster
             MembershipUser.LastActivityDate = DateTime.Now.AddMinutes(-Membership.UserIsOnlineTimeWindow)
             Membership.UpdateUser(MembershipUser)
             FormsAuthentication.SignOut()
-            Me.Response.Cookies.Remove(FormsAuthentication.FormsCookieName)
             Services.IsSessionExpire = False
             Services.Logout()
         Catch exp As Exception

@@ -1,6 +1,8 @@
 ' Stands in for Microsoft SQL Server: listens on 127.0.0.1 (port from the command line, 1433 by default) and
 ' serves each TDS connection on its own thread, handing every request on to MariaDB (MARIADB_HOST, MARIADB_PORT,
 ' MARIADB_USER, MARIADB_PASSWORD; defaults root on 127.0.0.1:3306 without password).
+' A procedure's OUT parameter p_ReturnValue is sent as its return status (RETURNSTATUS); a BINARY(16) column as uniqueidentifier.
+' sp_executesql (a text command with parameters) runs its statement as it is.
 Imports System.Globalization
 Imports System.Net
 Imports System.Net.Sockets

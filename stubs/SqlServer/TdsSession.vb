@@ -282,13 +282,15 @@ Public Class TdsSession
     Private Sub Rpc(ByVal m As Byte())
         Dim r As BinaryReader = RequestReader(m)
         Dim intNameLength As Integer = r.ReadUInt16()
-        If intNameLength = &HFFFF Then
-            ErrorToken(2812, "Only named stored procedures are handled (procedure id " & r.ReadUInt16() & ")", "")
+        Dim strProcedure As String = "sp_executesql"
+        If intNameLength <> &HFFFF Then
+            strProcedure = Encoding.Unicode.GetString(r.ReadBytes(intNameLength * 2))
+            strProcedure = strProcedure.Substring(strProcedure.LastIndexOf("."c) + 1).Trim("["c, "]"c)
+        ElseIf r.ReadUInt16() <> 10 Then
+            ErrorToken(2812, "Only named stored procedures and sp_executesql are handled", "")
             Done(&HFE, DoneError, 0, 0)
             Return
         End If
-        Dim strProcedure As String = Encoding.Unicode.GetString(r.ReadBytes(intNameLength * 2))
-        strProcedure = strProcedure.Substring(strProcedure.LastIndexOf("."c) + 1).Trim("["c, "]"c)
         r.ReadUInt16() ' option flags
         Dim lstParameters As New List(Of RpcParameter)
         Try
@@ -301,11 +303,32 @@ Public Class TdsSession
                 objParameter.Value = objParameter.Type.ReadValue(r)
                 lstParameters.Add(objParameter)
             End While
-            CallProcedure(strProcedure, lstParameters)
+            If intNameLength = &HFFFF Then
+                ExecuteSql(lstParameters)
+            Else
+                CallProcedure(strProcedure, lstParameters)
+            End If
         Catch ex As Exception
             MariaDbError(ex, strProcedure)
             Done(&HFE, DoneError, 0, 0)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' sp_executesql (a text command with parameters): the statement runs as it is, each @Name bound by name.
+    ''' </summary>
+    Private Sub ExecuteSql(ByVal lstParameters As List(Of RpcParameter))
+        Using objCommand As New MySqlCommand(CStr(lstParameters(0).Value), objDb)
+            For i As Integer = 2 To lstParameters.Count - 1
+                objCommand.Parameters.AddWithValue(lstParameters(i).Name, lstParameters(i).Value)
+            Next
+            Using objReader As MySqlDataReader = objCommand.ExecuteReader()
+                ResultSets(objReader, &HFF)
+            End Using
+        End Using
+        w.Write(CByte(&H79))
+        w.Write(0)
+        Done(&HFE, 0, 0, 0)
     End Sub
 
     ''' <summary>
@@ -373,8 +396,9 @@ Public Class TdsSession
             End Using
         End If
 
+        Dim intReturn As Integer = lstNames.FindIndex(Function(s) String.Equals(s, "p_ReturnValue", StringComparison.OrdinalIgnoreCase))
         w.Write(CByte(&H79))
-        w.Write(0)
+        w.Write(If(dicOutputs.ContainsKey(intReturn) AndAlso dicOutputs(intReturn) IsNot DBNull.Value, Convert.ToInt32(dicOutputs(intReturn)), 0))
         For intOrdinal As Integer = 0 To lstParameters.Count - 1
             Dim objParameter As RpcParameter = lstParameters(intOrdinal)
             If Not objParameter.IsOutput Then Continue For

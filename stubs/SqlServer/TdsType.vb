@@ -4,6 +4,7 @@ Imports System.Data.Common
 Imports System.Data.SqlTypes
 Imports System.IO
 Imports System.Text
+Imports MySqlConnector
 
 Public Class TdsType
     Public Const PlpSize As Integer = &HFFFF
@@ -84,6 +85,9 @@ Public Class TdsType
                 If String.Equals(objColumn.DataTypeName, "DATE", StringComparison.OrdinalIgnoreCase) Then Return New TdsType With {.TypeId = &H28}
                 Return New TdsType With {.TypeId = &H6F, .Size = 8}
         End Select
+        If objColumn.DataType Is GetType(Byte()) AndAlso intSize = 16 AndAlso CType(objColumn, MySqlDbColumn).ProviderType = MySqlDbType.Binary Then
+            Return New TdsType With {.TypeId = &H24, .Size = 16}
+        End If
         If objColumn.DataType Is GetType(Byte()) Then
             Return New TdsType With {.TypeId = &HA5, .Size = If(intSize > 0 AndAlso intSize <= 8000, 8000, PlpSize)}
         End If
@@ -193,7 +197,7 @@ Public Class TdsType
                 w.Write(CByte((intDays >> 16) And &HFF))
             Case &H24
                 w.Write(CByte(16))
-                w.Write(If(TypeOf objValue Is Guid, CType(objValue, Guid), Guid.Parse(Convert.ToString(objValue))).ToByteArray())
+                w.Write(If(TypeOf objValue Is Byte(), DirectCast(objValue, Byte()), If(TypeOf objValue Is Guid, CType(objValue, Guid), Guid.Parse(Convert.ToString(objValue))).ToByteArray()))
             Case Else
                 Dim objDecimal As SqlDecimal = SqlDecimal.ConvertToPrecScale(New SqlDecimal(Convert.ToDecimal(objValue)), Precision, Scale)
                 w.Write(CByte(Size))

@@ -1,0 +1,109 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Web
+
+''' <summary>
+''' Drives the running site (scripts/start) the way a browser does: cookies, redirects followed one by one, and
+''' form posts that send back the page's hidden fields (__VIEWSTATE, __EVENTVALIDATION), inputs and selects.
+''' </summary>
+Public Class Browser
+    Public Const Site As String = "http://127.0.0.1:8080/highrise/"
+
+    Public ReadOnly Cookies As New CookieContainer()
+    Public ReadOnly Redirects As New List(Of String)
+    Public Property Url As String
+    Public Property Body As String
+    Public Property Status As Integer
+
+    Public Function Open(ByVal strUrl As String) As String
+        Return Send("GET", New Uri(New Uri(Site), strUrl).ToString(), Nothing)
+    End Function
+
+    ''' <summary>Posts the current page's form with its fields, the given ones set or added ("name", "value", ...).</summary>
+    Public Function Post(ByVal ParamArray arrFields() As String) As String
+        Dim dicFields As Dictionary(Of String, String) = FormFields()
+        For i As Integer = 0 To arrFields.Length - 1 Step 2
+            dicFields(arrFields(i)) = arrFields(i + 1)
+        Next
+        Dim strAction As String = HttpUtility.HtmlDecode(Regex.Match(Body, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
+        Dim sbData As New StringBuilder()
+        For Each objField As KeyValuePair(Of String, String) In dicFields
+            If sbData.Length > 0 Then sbData.Append("&")
+            sbData.Append(HttpUtility.UrlEncode(objField.Key)).Append("=").Append(HttpUtility.UrlEncode(objField.Value))
+        Next
+        Return Send("POST", New Uri(New Uri(Url), strAction).ToString(), sbData.ToString())
+    End Function
+
+    ''' <summary>Posts back as a link button or other control does through __doPostBack.</summary>
+    Public Function PostBack(ByVal strTarget As String, ByVal strArgument As String, ByVal ParamArray arrFields() As String) As String
+        Dim lstFields As New List(Of String)(arrFields)
+        lstFields.AddRange({"__EVENTTARGET", strTarget, "__EVENTARGUMENT", strArgument})
+        Return Post(lstFields.ToArray())
+    End Function
+
+    Private Function FormFields() As Dictionary(Of String, String)
+        Dim dicFields As New Dictionary(Of String, String)
+        For Each objInput As Match In Regex.Matches(Body, "<input[^>]*>")
+            Dim strType As String = Attribute(objInput.Value, "type").ToLower()
+            Dim strName As String = Attribute(objInput.Value, "name")
+            If strName = "" OrElse strType = "submit" OrElse strType = "image" OrElse strType = "button" Then Continue For
+            If (strType = "checkbox" OrElse strType = "radio") AndAlso Not objInput.Value.Contains("checked") Then Continue For
+            dicFields(strName) = If(strType = "checkbox" AndAlso Attribute(objInput.Value, "value") = "", "on", Attribute(objInput.Value, "value"))
+        Next
+        For Each objSelect As Match In Regex.Matches(Body, "<select[^>]*name=""([^""]*)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
+            Dim objOption As Match = Regex.Match(objSelect.Groups(2).Value, "<option[^>]*selected[^>]*value=""([^""]*)""")
+            If Not objOption.Success Then objOption = Regex.Match(objSelect.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If objOption.Success Then dicFields(HttpUtility.HtmlDecode(objSelect.Groups(1).Value)) = HttpUtility.HtmlDecode(objOption.Groups(1).Value)
+        Next
+        For Each objArea As Match In Regex.Matches(Body, "<textarea[^>]*name=""([^""]*)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
+            dicFields(HttpUtility.HtmlDecode(objArea.Groups(1).Value)) = HttpUtility.HtmlDecode(objArea.Groups(2).Value)
+        Next
+        Return dicFields
+    End Function
+
+    Private Shared Function Attribute(ByVal strTag As String, ByVal strName As String) As String
+        Return HttpUtility.HtmlDecode(Regex.Match(strTag, "\s" & strName & "=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    Private Function Send(ByVal strMethod As String, ByVal strUrl As String, ByVal strData As String) As String
+        Redirects.Clear()
+        For intHop As Integer = 0 To 10
+            Dim objRequest As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
+            objRequest.Method = strMethod
+            objRequest.CookieContainer = Cookies
+            objRequest.AllowAutoRedirect = False
+            objRequest.Timeout = 300000
+            objRequest.UserAgent = "Mozilla/5.0 (X11; Linux x86_64) Tests"
+            If strData IsNot Nothing Then
+                Dim arrBytes As Byte() = Encoding.UTF8.GetBytes(strData)
+                objRequest.ContentType = "application/x-www-form-urlencoded"
+                objRequest.ContentLength = arrBytes.Length
+                Using objStream As Stream = objRequest.GetRequestStream()
+                    objStream.Write(arrBytes, 0, arrBytes.Length)
+                End Using
+            End If
+            Dim objResponse As HttpWebResponse
+            Try
+                objResponse = CType(objRequest.GetResponse(), HttpWebResponse)
+            Catch ex As WebException When ex.Response IsNot Nothing
+                objResponse = CType(ex.Response, HttpWebResponse)
+            End Try
+            Using objResponse
+                Status = CInt(objResponse.StatusCode)
+                Url = strUrl
+                Using objReader As New StreamReader(objResponse.GetResponseStream())
+                    Body = objReader.ReadToEnd()
+                End Using
+                If Status < 300 OrElse Status >= 400 Then Return Body
+                strUrl = New Uri(New Uri(strUrl), objResponse.Headers("Location")).ToString()
+                Redirects.Add(strUrl)
+                strMethod = "GET"
+                strData = Nothing
+            End Using
+        Next
+        Return Body
+    End Function
+End Class
