@@ -36,8 +36,8 @@ Partial Public Class Transactions_Password
             End If
 
             'get the user's password from DB
-            If Not Session("LoginID") Is Nothing Then
-                loDataset = objLoginBL.GetUserPassword(CInt(Session("LoginID")))
+            If Not Session("LogID") Is Nothing Then
+                loDataset = objLoginBL.GetUserPassword(CInt(Session("LogID")))
             End If
             If Not loDataset Is Nothing Then
                 loDataTable = loDataset.Tables(0)
@@ -49,7 +49,7 @@ Partial Public Class Transactions_Password
                 lblSuccessMessage.Text = ""
                 If txtOldPassword.Text.Trim.ToUpper = strDBPassword.Trim.ToUpper Then
                     If txtNewPassword.Text.Trim.ToUpper = txtConfirmNewPassword.Text.Trim.ToUpper Then
-                        objLoginBL.UserPasswordUpdate(txtNewPassword.Text.Trim, CInt(Session("LoginID")))
+                        objLoginBL.UserPasswordUpdate(txtNewPassword.Text.Trim, CInt(Session("LogID")))
                         lblSuccessMessage.Text = "Password changed successfully!"
                         lblErrorMessage.Text = ""
                     Else
