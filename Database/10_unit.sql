@@ -20,8 +20,9 @@ CREATE TABLE IF NOT EXISTS Unit_Lib (
   Created_On DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP
 );
 
-INSERT INTO Unit_Master (Unit_Name, GUID, Created_By) VALUES
-  ('Nos', 1, 'admin'), ('Kg', 1, 'admin'), ('Cum', 1, 'admin'), ('Sqm', 1, 'admin'), ('Rmt', 1, 'admin');
+INSERT INTO Unit_Master (Unit_Name, GUID, Created_By)
+  SELECT u.Unit_Name, 1, 'admin' FROM (SELECT 'Nos' AS Unit_Name UNION ALL SELECT 'Kg' UNION ALL SELECT 'Cum' UNION ALL SELECT 'Sqm' UNION ALL SELECT 'Rmt') u
+  WHERE NOT EXISTS (SELECT 1 FROM Unit_Master m WHERE m.GUID = 1 AND m.Unit_Name = u.Unit_Name);
 
 DELIMITER //
 

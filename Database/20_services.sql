@@ -388,7 +388,7 @@ INSERT IGNORE INTO Menu_Master (Menu_Id, Module_Id, Menu_Type, Menu_Caption, Nav
 (136, 103, 7, 'QCTriggerBrowse', '~/QC/QCTriggerBrowse.aspx', 'QCTriggerBrowse.aspx'),
 (137, 103, 3, 'DordezoSupportDesk', '~/DordezoSupportDesk.aspx', 'DordezoSupportDesk.aspx'),
 (138, 103, 4, 'UnitLibrary', '~/Master Library/UnitLibrary.aspx', 'UnitLibrary.aspx'),
-(139, 103, 4, 'LabourLibrary', '~/LabourLibrary.aspx', 'LabourLibrary.aspx'),
+(139, 103, 4, 'LabourLibrary', '~/Master Library/LabourLibrary.aspx', 'LabourLibrary.aspx'),
 (140, 103, 1, 'BudgetEntry', '~/Transactions/budgetentry.aspx', 'budgetentry.aspx'),
 (141, 103, 4, 'Search', '~/Master Library/search.aspx', 'search.aspx'),
 (142, 103, 6, 'BalanceCostReport', '~/ReportPages/BalanceCostReport.aspx', 'BalanceCostReport.aspx'),

@@ -19,22 +19,36 @@ Public Class Browser
     Public Property Status As Integer
 
     Public Function Open(ByVal strUrl As String) As String
-        Return Send("GET", New Uri(New Uri(Site), strUrl).ToString(), Nothing)
+        Return Send("GET", New Uri(New Uri(Site), strUrl).ToString(), Nothing, Nothing)
     End Function
 
     ''' <summary>Posts the current page's form with its fields, the given ones set or added ("name", "value", ...).</summary>
     Public Function Post(ByVal ParamArray arrFields() As String) As String
-        Dim dicFields As Dictionary(Of String, String) = FormFields()
-        For i As Integer = 0 To arrFields.Length - 1 Step 2
-            dicFields(arrFields(i)) = arrFields(i + 1)
-        Next
-        Dim strAction As String = HttpUtility.HtmlDecode(Regex.Match(Body, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
         Dim sbData As New StringBuilder()
-        For Each objField As KeyValuePair(Of String, String) In dicFields
+        For Each objField As KeyValuePair(Of String, String) In FormFields(arrFields)
             If sbData.Length > 0 Then sbData.Append("&")
             sbData.Append(HttpUtility.UrlEncode(objField.Key)).Append("=").Append(HttpUtility.UrlEncode(objField.Value))
         Next
-        Return Send("POST", New Uri(New Uri(Url), strAction).ToString(), sbData.ToString())
+        Return Send("POST", FormAction(), Encoding.UTF8.GetBytes(sbData.ToString()), "application/x-www-form-urlencoded")
+    End Function
+
+    ''' <summary>Posts the current page's form as multipart/form-data with one file in the given file input.</summary>
+    Public Function PostFile(ByVal strFileField As String, ByVal strFileName As String, ByVal arrContent As Byte(), ByVal ParamArray arrFields() As String) As String
+        Dim strBoundary As String = "----TestsBoundary" & DateTime.Now.Ticks
+        Using objStream As New MemoryStream()
+            Dim objWrite As Action(Of String) = Sub(strText)
+                                                    Dim arrText As Byte() = Encoding.UTF8.GetBytes(strText)
+                                                    objStream.Write(arrText, 0, arrText.Length)
+                                                End Sub
+            For Each objField As KeyValuePair(Of String, String) In FormFields(arrFields)
+                objWrite("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & objField.Key & """" & vbCrLf & vbCrLf & objField.Value & vbCrLf)
+            Next
+            objWrite("--" & strBoundary & vbCrLf & "Content-Disposition: form-data; name=""" & strFileField & """; filename=""" & strFileName & """" & vbCrLf &
+                     "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+            objStream.Write(arrContent, 0, arrContent.Length)
+            objWrite(vbCrLf & "--" & strBoundary & "--" & vbCrLf)
+            Return Send("POST", FormAction(), objStream.ToArray(), "multipart/form-data; boundary=" & strBoundary)
+        End Using
     End Function
 
     ''' <summary>Posts back as a link button or other control does through __doPostBack.</summary>
@@ -44,12 +58,17 @@ Public Class Browser
         Return Post(lstFields.ToArray())
     End Function
 
-    Private Function FormFields() As Dictionary(Of String, String)
+    Private Function FormAction() As String
+        Dim strAction As String = HttpUtility.HtmlDecode(Regex.Match(Body, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
+        Return New Uri(New Uri(Url), strAction).ToString()
+    End Function
+
+    Private Function FormFields(ByVal arrFields() As String) As Dictionary(Of String, String)
         Dim dicFields As New Dictionary(Of String, String)
         For Each objInput As Match In Regex.Matches(Body, "<input[^>]*>")
             Dim strType As String = Attribute(objInput.Value, "type").ToLower()
             Dim strName As String = Attribute(objInput.Value, "name")
-            If strName = "" OrElse strType = "submit" OrElse strType = "image" OrElse strType = "button" Then Continue For
+            If strName = "" OrElse strType = "submit" OrElse strType = "image" OrElse strType = "button" OrElse strType = "file" Then Continue For
             If (strType = "checkbox" OrElse strType = "radio") AndAlso Not objInput.Value.Contains("checked") Then Continue For
             dicFields(strName) = If(strType = "checkbox" AndAlso Attribute(objInput.Value, "value") = "", "on", Attribute(objInput.Value, "value"))
         Next
@@ -61,6 +80,9 @@ Public Class Browser
         For Each objArea As Match In Regex.Matches(Body, "<textarea[^>]*name=""([^""]*)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
             dicFields(HttpUtility.HtmlDecode(objArea.Groups(1).Value)) = HttpUtility.HtmlDecode(objArea.Groups(2).Value)
         Next
+        For i As Integer = 0 To arrFields.Length - 1 Step 2
+            dicFields(arrFields(i)) = arrFields(i + 1)
+        Next
         Return dicFields
     End Function
 
@@ -68,7 +90,7 @@ Public Class Browser
         Return HttpUtility.HtmlDecode(Regex.Match(strTag, "\s" & strName & "=""([^""]*)""").Groups(1).Value)
     End Function
 
-    Private Function Send(ByVal strMethod As String, ByVal strUrl As String, ByVal strData As String) As String
+    Private Function Send(ByVal strMethod As String, ByVal strUrl As String, ByVal arrData As Byte(), ByVal strContentType As String) As String
         Redirects.Clear()
         For intHop As Integer = 0 To 10
             Dim objRequest As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
@@ -77,12 +99,11 @@ Public Class Browser
             objRequest.AllowAutoRedirect = False
             objRequest.Timeout = 300000
             objRequest.UserAgent = "Mozilla/5.0 (X11; Linux x86_64) Tests"
-            If strData IsNot Nothing Then
-                Dim arrBytes As Byte() = Encoding.UTF8.GetBytes(strData)
-                objRequest.ContentType = "application/x-www-form-urlencoded"
-                objRequest.ContentLength = arrBytes.Length
+            If arrData IsNot Nothing Then
+                objRequest.ContentType = strContentType
+                objRequest.ContentLength = arrData.Length
                 Using objStream As Stream = objRequest.GetRequestStream()
-                    objStream.Write(arrBytes, 0, arrBytes.Length)
+                    objStream.Write(arrData, 0, arrData.Length)
                 End Using
             End If
             Dim objResponse As HttpWebResponse
@@ -101,7 +122,7 @@ Public Class Browser
                 strUrl = New Uri(New Uri(strUrl), objResponse.Headers("Location")).ToString()
                 Redirects.Add(strUrl)
                 strMethod = "GET"
-                strData = Nothing
+                arrData = Nothing
             End Using
         Next
         Return Body

@@ -119,7 +119,7 @@ Public Class CommonService
         Return SelectYN = Cs.StatusColor.ToString
     End Function
 
-    <WebMethod()> _
+    <WebMethod(EnableSession:=True)> _
     Public Function BindDatatoDropdown() As String
 
         Dim _objProBL As New ProjectBL

@@ -1,13 +1,13 @@
 ''' <summary>
 ''' Modes and ids the library pages pass: RecordState and CommonFunctions.LibraryMode are
-''' SetLibraryMode modes (0 add under a group, 1 edit an item, 2 add at the root, 3 new item, 4 root).
+''' SetLibraryMode modes (0 a group or the root chosen, 1 an item chosen, 2 add at the root, 3 a new item).
 ''' </summary>
 Namespace Global
 Partial Public Class Constants
     Public Enum RecordState
-        AddNew = 0
-        Edit = 1
-        Disable = 4
+        AddNew = 2
+        Edit = 3
+        Disable = 0
     End Enum
 
     Public Enum PageTypeEnum

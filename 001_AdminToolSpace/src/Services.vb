@@ -63,7 +63,7 @@ Public Class Services
                 If (sqlEx IsNot Nothing) Then
                     If (sqlEx.Number >= 50000) Then
 
-                        Return sqlEx.Message.ToString()
+                        Return sqlEx.Errors(0).Message ' Mono's SqlClient repeats the message in sqlEx.Message
                     End If
                 End If
             End If
@@ -138,7 +138,7 @@ Public Class Services
                         End If
 
 
-                        Return sqlEx.Message.ToString()
+                        Return sqlEx.Errors(0).Message ' Mono's SqlClient repeats the message in sqlEx.Message
                     End If
                 End If
             End If

@@ -110,7 +110,7 @@ Partial Class Transactions_EditEstimate
             If objParentNode Is Nothing Then
                 Dim lstProjectTask As List(Of ProjectTask) = Nothing
                 lstProjectTask = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo)
-                tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.Task, lstProjectTask, "~\Images\Task-group.png", "~\Images\Task-Tentative.png", objParentNode, CStr(strSearchNodeTreeID).ToString.Trim())
+                tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.TaskRequirements, lstProjectTask, "~\Images\Task-group.png", "~\Images\Task-Tentative.png", objParentNode, CStr(strSearchNodeTreeID).ToString.Trim())
             Else
                 Dim arrParentNodeValue() As String
                 Dim intParentObjectNo As Integer
@@ -124,10 +124,10 @@ Partial Class Transactions_EditEstimate
                 strTreeId = arrParentNodeValue(2).ToString.Trim
 
                 Select Case (enmParentNodeType)
-                    Case enumNodeTypes.Task, enumNodeTypes.ConstructionWorkOrder
+                    Case enumNodeTypes.Task, enumNodeTypes.ConstructionWorkOrder, enumNodeTypes.TaskGroup
                         Dim lstProjectTask As List(Of ProjectTask) = Nothing
                         lstProjectTask = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo)
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.Task, lstProjectTask, "~\Images\Task-group.png", "~\Images\Task-Tentative.png", objParentNode, CStr(strSearchNodeTreeID).ToString.Trim())
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.TaskRequirements, lstProjectTask, "~\Images\Task-group.png", "~\Images\Task-Tentative.png", objParentNode, CStr(strSearchNodeTreeID).ToString.Trim())
 
                     Case enumNodeTypes.MaterialLibrary
                         Dim lstMaterialRequirement As List(Of MaterialLibrary) = Nothing
@@ -584,7 +584,7 @@ Partial Class Transactions_EditEstimate
                                 lblErrMessage.InnerText = "Please Select Labour !!"
                                 Exit Sub
                             Else
-                                objEditBL.LabourInsert(hdnSelectedNodeNo.Value, hdTaskId.Value, amount, ddlProject.SelectedValue, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                                objEditBL.LabourInsert(hdnSelectedNodeNo.Value, hdTaskId.Value, amount, ddlProject.SelectedValue, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                             End If
                         End If
                     End If
@@ -604,7 +604,7 @@ Partial Class Transactions_EditEstimate
                                 lblErrMessage.InnerText = "Please Select Equipment !!"
                                 Exit Sub
                             Else
-                                objEditBL.EquipmentInsert(hdnSelectedNodeNo.Value, hdTaskId.Value, amount, ddlProject.SelectedValue, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                                objEditBL.EquipmentInsert(hdnSelectedNodeNo.Value, hdTaskId.Value, amount, ddlProject.SelectedValue, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                             End If
 
                         End If
@@ -672,9 +672,9 @@ Partial Class Transactions_EditEstimate
                     Case enumNodeTypes.MaterialRequirement
                         objEditBL.MaterialUpdate(hdSelectedDummyNo.Value, hdTaskNo.Value, amount, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                     Case enumNodeTypes.LabourRequirement
-                        objEditBL.LabourUpdate(hdSelectedDummyNo.Value, hdTaskNo.Value, amount, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                        objEditBL.LabourUpdate(hdSelectedDummyNo.Value, hdTaskNo.Value, amount, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                     Case enumNodeTypes.EquipmentRequirement
-                        objEditBL.EquipmentUpdate(hdSelectedDummyNo.Value, hdTaskNo.Value, amount, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                        objEditBL.EquipmentUpdate(hdSelectedDummyNo.Value, hdTaskNo.Value, amount, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
 
                 End Select
             End If
@@ -717,9 +717,9 @@ Partial Class Transactions_EditEstimate
                 Case enumNodeTypes.MaterialRequirement
                     objEditBL.MaterialDelete(hdSelectedDummyNo.Value, hdTaskNo.Value, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                 Case enumNodeTypes.LabourRequirement
-                    objEditBL.LabourDelete(hdSelectedDummyNo.Value, hdTaskNo.Value, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                    objEditBL.LabourDelete(hdSelectedDummyNo.Value, hdTaskNo.Value, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
                 Case enumNodeTypes.EquipmentRequirement
-                    objEditBL.EquipmentDelete(hdSelectedDummyNo.Value, hdTaskNo.Value, ddlReason.SelectedValue, txtEstimateqty.Text, Session("username"), "")
+                    objEditBL.EquipmentDelete(hdSelectedDummyNo.Value, hdTaskNo.Value, ddlReason.SelectedValue, txtRemark.Text, Session("username"), "")
             End Select
 
             CommonFunctions.ClearControl(Me.Page.Controls)

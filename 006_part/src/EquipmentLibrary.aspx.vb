@@ -1018,7 +1018,7 @@ Partial Class Master_Library_EquipmentLibrary
             End If
 
             If hdnSelectedNodeType.Value.ToString().Trim() <> "" Then
-                If (41 <> Convert.ToInt32(hdnSelectedNodeType.Value)) And (999 <> Convert.ToInt32(hdnSelectedNodeType.Value)) Then
+                If (61 <> Convert.ToInt32(hdnSelectedNodeType.Value)) And (999 <> Convert.ToInt32(hdnSelectedNodeType.Value)) Then
                     lblErrorMessage.Visible = True
                     lblErrorMessage.InnerText = "Please select a equipment group to 'paste' into."
 

@@ -160,7 +160,7 @@ Partial Class Transactions_EstimateChangeBrowse
 
             strTreeID = strTreeText(2).ToString.Trim()
             Select Case enumNodeType
-                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.WBSElement
+                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.WBSElement, HighriseTreeView.enumNodeTypes.TaskGroup
                     Dim objTaskList As List(Of ProjectTask) = Nothing
                     objTaskList = objTask.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo)
                     tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.LibraryTree_Project, _

@@ -951,7 +951,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                     intLibraryNo = CType(ddlLibrary.SelectedValue, Integer)
                 End If
                 PopulateTreeview_LibraryWise(intLibraryNo, Nothing, 0, "-1")
-                ShowMessage("Record deleted successfully!", "error")
+                ShowMessage("Record deleted successfully!", "success")
                 txtGroupName.Text = ""
                 'To expand tree when record is deleted
                 Dim strNodeToExpandPath As String = ""
@@ -1182,7 +1182,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                 Me.Page.MaintainScrollPositionOnPostBack = True
                 tvw.ExpandTreeviewUptoValuePath(strNodeToExpandPath)
             End If
-            ShowMessage("Record deleted successfully!", "error")
+            ShowMessage("Record deleted successfully!", "success")
             txtGroupName.Text = ""
         Catch ex As Exception
             Dim strAdditionalInfo As New System.Text.StringBuilder()
@@ -1334,7 +1334,6 @@ Partial Class Master_Library_MaterialLibraryCopy
     End Sub
     Protected Sub btn_upload_Click(sender As Object, e As EventArgs) Handles btn_upload.Click
 
-        CommonFunctions.RemoveImage(hDDocType.Value.ToString.Trim, hdMaterialNo.Value, hdDocTypeID.Value, imgbtnImageUpload)
         Dim objdt As DataSet
         Dim objservice As New DocumentManagementService.DocumentManagementService
         objdt = objservice.GetDocumentPath(20, SessionManager.GUID)
@@ -1376,7 +1375,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             Dim filePath As String
 
-
+            CommonFunctions.RemoveImage(hDDocType.Value.ToString.Trim, hdMaterialNo.Value, hdDocTypeID.Value, imgbtnImageUpload)
             If FileUpload1.HasFile Then
 
                 If Not IsImageFileName(FileUpload1.FileName) Then
@@ -1601,7 +1600,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                 Exit Sub
             End If
             If Not hdnSelectedNodeType.Value.ToString().Trim() = "" Then
-                If Not 41 = Convert.ToInt32(hdnSelectedNodeType.Value) And Not 999 = Convert.ToInt32(hdnSelectedNodeType.Value) Then
+                If Not 51 = Convert.ToInt32(hdnSelectedNodeType.Value) And Not 999 = Convert.ToInt32(hdnSelectedNodeType.Value) Then
                     lblErrMessage.Visible = True
                     lblErrMessage.InnerText = "Please select a Material group to 'paste' into."
                     Exit Sub

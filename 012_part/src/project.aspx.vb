@@ -357,9 +357,9 @@ Partial Class Master_Library_Project
             End If
 
 
-            ' An empty hidden project number means a new record. The duplicate-name check runs
-            ' only on this branch, so edits are not re-checked.
-            If hdProjectNo.Value = "" Then
+            ' An empty (or, after New/Reset, "0") hidden project number means a new record. The
+            ' duplicate-name check runs only on this branch, so edits are not re-checked.
+            If hdProjectNo.Value = "" OrElse hdProjectNo.Value = "0" Then
                 objProject.ProjectNo = 0
                 Dim isNameExists As Boolean = objBLProject.CheckProjectNameAvailable(Me.txtName.Text.Trim, SessionManager.GUID)
                 If isNameExists Then

@@ -77,7 +77,7 @@ Partial Public Class Transactions_TaskEstimateApproval
 
             objLineEntity.TaskNos = AllTaskno
             objLineEntity.ProjNo = Projno
-            objLineEntity.UserId = CInt(HttpContext.Current.Session("UserId"))
+            objLineEntity.UserId = UserId
             objLineEntity.FileName = FileName
             objLineEntity.Tokenid = CInt(Tokenid)
             objLineEntity.TransactionId = TransactionId

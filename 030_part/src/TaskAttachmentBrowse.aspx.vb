@@ -467,6 +467,7 @@ Public Class Transactions_TaskAttachmentBrowse
                 lblMessage.Visible = False
                 lblMessage.InnerText = ("")
                 hdfFileexist.Value = 0
+                My.Computer.FileSystem.RenameFile(hdFilePaths.Value.Trim() & strFileName.Trim(), strDocRefID)
             End If
             'Check file Exist in treeview already------------------------End
             lstString.Add(0)

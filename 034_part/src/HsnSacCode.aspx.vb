@@ -99,6 +99,7 @@ Public Class Transactions_HsnSacCode
         ' GetXml returns only the data, without the schema.
         Return ObjDs.GetXml()
     End Function
+    <WebMethod()>
     Public Shared Function InsertUpdateHsnSacCode(ByVal HSNSACCode As String, ByVal Description As String, ByVal HSNSACType As Integer, ByVal Mode As Integer, ByVal PreHSNSACCode As Integer) As String
         Dim objDesc As HSNSACCode = New HSNSACCode()
         Dim code_bl As HsnSacCodeBL = New HsnSacCodeBL()

@@ -33,6 +33,12 @@ Public Class Node
 
 #Region "Constructors"
 
+    ''' <summary>
+    ''' Used when the tree rebuilds its saved nodes on a postback.
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByVal strText As String, ByVal strValue As String, ByVal intNodeType As enumNodeTypes)
         ' The NodeName assignment below replaces the text set here, so Text ends up encoded once,
         ' not twice.

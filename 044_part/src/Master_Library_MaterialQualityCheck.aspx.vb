@@ -60,7 +60,7 @@ Partial Class Master_Library_MaterialQualityCheck
             If hdnSearchNodeTreeID.Value <> "-1" Then
 
                 If ddlLibrary.SelectedItem IsNot Nothing Then
-                    If ddlLibrary.SelectedItem.Value <> ddlLibrary.SelectedItem.Value Then
+                    If ddlLibrary.SelectedItem.Value <> intlibno Then
                         intlibno = Convert.ToInt32(ddlLibrary.SelectedItem.Value)
                     End If
                 End If

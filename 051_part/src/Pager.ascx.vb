@@ -13,7 +13,7 @@ Partial Class Pager
     Dim intNextPage As Integer
     Dim intPagercount As Integer
     Dim intPagerMaxPageIndex As Integer
-    Dim intPagerViewRange As Integer
+    Dim intPagerViewRange As Integer = 3
     Dim str As String
     Dim TableDimension As String
     Dim ControlNm As String
@@ -140,7 +140,6 @@ Partial Class Pager
             ' The drop-down must contain an item with value "40", or setting SelectedValue fails.
             ddlPagerGridSize.SelectedValue = CStr(PagerDataContainerSize)
         End If
-        txtPageNumber.Text = CStr(PagerCurrentPage)
 
 
     End Sub

@@ -22,7 +22,7 @@ Partial Class UserControls_MeasurementBook
 #Region "Customer Methods"
 
     Private Sub BindGrid()
-        Dim rowNumber, rowBreadth, rowDepth, rowLength, SumQty, SumEmptyRowQty, qtyEmpty, qtyTotal, SumQtyinMT, SteelWt, SumSteelWt, qtyinKg As Integer
+        Dim rowNumber, rowBreadth, rowDepth, rowLength, SumQty, SumEmptyRowQty, qtyEmpty, qtyTotal, SumQtyinMT, SteelWt, SumSteelWt, qtyinKg As Decimal
         Dim DrDefault, DrDefaultTaskMB As DataRow
         rowNumber = 0
         rowBreadth = 0

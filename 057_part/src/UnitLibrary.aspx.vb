@@ -151,7 +151,7 @@ Partial Public Class Master_Library_UnitLibrary
         Dim StartRowIndex As Integer = intPageNo - 1
         Dim intRecordCount As Integer
 
-        objds = New DataSet
+        objds = objUnitLibraryBL.GetUnitMaster("", StartRowIndex, 10, SessionManager.GUID)
         intRecordCount = 0
         If objds.Tables(1) IsNot Nothing Then
             If objds.Tables(1).Rows.Count > 0 Then

@@ -57,7 +57,7 @@ Public Class UploadDoc
             Try
                 If PostedImage.ContentLength > 0 Then
                     'check file exist
-                    If CheckFileExist(Path.GetFileName(PostedImage.FileName)) Then
+                    If CheckFileExist(HdDocReferenceID.Value & "_" & HdDocType.Value.Trim & "_" & Path.GetFileName(PostedImage.FileName)) Then
                         lblErrorMessage.Visible = True
                         lblErrorMessage.InnerText = "File Already Exist"
                         Exit Sub

@@ -7,7 +7,8 @@ Imports BusinessLogicLayer
 ''' The plain library/project tree. Each row of lstNodes becomes a Node whose type comes from the
 ''' row itself: a group (with children, loaded on demand) or a leaf of its kind (task 31/4,
 ''' labour 41/40, material 51/50, equipment 61/60, quality check 71/70, requisition 80,
-''' work order 90). Same events and search-reopen rules as the context-menu tree.
+''' work order 90). Same events and search-reopen rules as the context-menu tree. Hierarchy_Check_Treeview
+''' gives every node a check box; ProjectTaskList lets a task open (on demand) into its dependencies.
 ''' </summary>
 Public Class UCHighriseEngineeringTreeview
     Inherits System.Web.UI.UserControl
@@ -91,6 +92,8 @@ Public Class UCHighriseEngineeringTreeview
         If lstNodes IsNot Nothing Then
             For Each objRow As Object In CType(lstNodes, IEnumerable)
                 Dim objNode As Node = CreateNode(objRow, strParentNodeImageURL, strLeafNodeImageURL)
+                If tvType = TreeviewType.Hierarchy_Check_Treeview Then objNode.ShowCheckBox = True
+                If tvType = TreeviewType.ProjectTaskList AndAlso objNode.Value.StartsWith(CInt(enumNodeTypes.Task) & ";") Then objNode.PopulateOnDemand = True
                 objParent.ChildNodes.Add(objNode)
                 ExpandAndPopulateCurrentNodeIfRequired(objNode, strSearchNodeTreeID)
             Next
@@ -180,6 +183,8 @@ Public Class UCHighriseEngineeringTreeview
     End Sub
 
     Protected Sub tvHighriseEngineering_SelectedNodeChanged(sender As Object, e As System.EventArgs) Handles tvHighriseEngineering.SelectedNodeChanged
+        ' Mono's TreeView also raises this when code selects a node; the event is for a user's pick only.
+        If Request.Form("__EVENTTARGET") <> tvHighriseEngineering.UniqueID Then Exit Sub
         Try
             RaiseEvent UCHighriseEngineeringTreeview_TreeNode_NodeSelected(tvHighriseEngineering.SelectedNode)
         Catch ex As Exception

@@ -1,0 +1,54 @@
+<%@ Control Language="VB" AutoEventWireup="false" Inherits="UserControls_MeasurementBook" %>
+<span id="lblSuccessMessage" runat="server"></span>
+<span id="lblErrorMessage" runat="server"></span>
+<asp:Label ID="lblTaskName" runat="server" />
+<asp:TextBox ID="textTotalQty" runat="server" />
+<asp:Label ID="lblTempTotal" runat="server" />
+<asp:GridView ID="gvDocument" runat="server" AutoGenerateColumns="false">
+  <Columns>
+    <asp:BoundField DataField="TaskMB_Id" />
+    <asp:TemplateField HeaderText="Description"><ItemTemplate><asp:TextBox ID="textDescription" runat="server" Text='<%# Eval("Description") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="No."><ItemTemplate><asp:TextBox ID="textNumber" runat="server" Text='<%# Eval("Number") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Length"><ItemTemplate><asp:TextBox ID="textLength" runat="server" Text='<%# Eval("Length") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Breadth"><ItemTemplate><asp:TextBox ID="textBreadth" runat="server" Text='<%# Eval("Breadth") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Depth"><ItemTemplate><asp:TextBox ID="textDepth" runat="server" Text='<%# Eval("Depth") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Qty"><ItemTemplate><asp:TextBox ID="textQty" runat="server" Text='<%# Eval("Qty") %>' /><asp:HiddenField ID="hdQty" runat="server" Value='<%# Eval("Qty") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Remark"><ItemTemplate><asp:TextBox ID="textRemark" runat="server" Text='<%# Eval("Remark") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Chainage from"><ItemTemplate><asp:TextBox ID="txtChainageFrom" runat="server" Text='<%# Eval("Chainage_From") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Chainage to"><ItemTemplate><asp:TextBox ID="txtChainageTo" runat="server" Text='<%# Eval("Chainage_To") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Side"><ItemTemplate><asp:DropDownList ID="ddlSide" runat="server" /><asp:HiddenField ID="hdSide" runat="server" Value='<%# Eval("Road_Side") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField><ItemTemplate><asp:CheckBox ID="cbSelect" runat="server" /></ItemTemplate></asp:TemplateField>
+  </Columns>
+</asp:GridView>
+<asp:Button ID="imgbtnSave" runat="server" Text="Save" />
+<asp:Button ID="imgbtnRemove" runat="server" Text="Remove" />
+<asp:Button ID="imgbtnclose" runat="server" Text="Close" />
+<asp:GridView ID="gvMBSteel" runat="server" AutoGenerateColumns="false">
+  <Columns>
+    <asp:BoundField DataField="TaskMB_Id" />
+    <asp:TemplateField HeaderText="Description"><ItemTemplate><asp:TextBox ID="textDescription" runat="server" Text='<%# Eval("Description") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Material"><ItemTemplate><asp:DropDownList ID="ddlMaterial" runat="server" /><asp:HiddenField ID="hdMaterialId" runat="server" Value='<%# Eval("Material_Id") %>' /><asp:HiddenField ID="hdDiaofrod" runat="server" Value='<%# Eval("Number") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Dia"><ItemTemplate><asp:TextBox ID="textNumber" runat="server" Text='<%# Eval("Number") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Length"><ItemTemplate><asp:TextBox ID="textLength" runat="server" Text='<%# Eval("Length") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Breadth"><ItemTemplate><asp:TextBox ID="textBreadth" runat="server" Text='<%# Eval("Breadth") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Depth"><ItemTemplate><asp:TextBox ID="textDepth" runat="server" Text='<%# Eval("Depth") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Qty"><ItemTemplate><asp:TextBox ID="textQty" runat="server" Text='<%# Eval("Qty") %>' /><asp:HiddenField ID="hdQty" runat="server" Value='<%# Eval("Qty") %>' /></ItemTemplate></asp:TemplateField>
+  </Columns>
+</asp:GridView>
+<asp:Label ID="lbltotalwtinMT" runat="server" />
+<asp:Button ID="btnSave_MBSteel" runat="server" Text="Save" />
+<asp:Button ID="btnReomve_MBSteel" runat="server" Text="Remove" />
+<asp:Button ID="btnClose_MBSteel" runat="server" Text="Close" />
+<asp:Button ID="btnPrint_MBSteel" runat="server" Text="Print" />
+<span id="btnPrintMbClick" runat="server"></span>
+<asp:HiddenField ID="hdTotalQty" runat="server" />
+<asp:HiddenField ID="hdMode" runat="server" />
+<asp:HiddenField ID="HdDocType" runat="server" />
+<asp:HiddenField ID="HdDocReferenceID" runat="server" />
+<asp:HiddenField ID="hdDocTypeID" runat="server" />
+<asp:HiddenField ID="hdIsFirstRecord" runat="server" />
+<asp:HiddenField ID="hdGridRowCount" runat="server" />
+<asp:HiddenField ID="hdMBType" runat="server" />
+<asp:HiddenField ID="hdAllTaskMB_Id" runat="server" />
+<asp:HiddenField ID="ismbsuccess" runat="server" />
+<asp:HiddenField ID="ismbsteelsuccess" runat="server" />

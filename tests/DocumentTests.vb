@@ -1,0 +1,251 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Web
+Imports Xunit
+
+''' <summary>
+''' Issue 17 through the running site: 071 UploadDoc, 030 TaskAttachmentBrowse, the controls 041 DocumentUpload,
+''' 064 FileAttachment and 054 MeasurementBook (which have no host page in the program: each test writes a plain
+''' host page under Web/Temp for the run) and MeasurementBook.asmx. Files land in the document folders of 20_services.sql.
+''' </summary>
+Public Class DocumentTests
+    Private Const F As String = "ctl00$contentMain$"
+
+    Private Shared Function UniqueNo() As Integer
+        Return 100000 + CInt(DateTime.Now.Ticks \ 10000 Mod 800000000)
+    End Function
+
+    Private Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(DocumentTests).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
+
+    Private Shared Sub PostFile(ByVal objBrowser As Browser, ByVal strFileField As String, ByVal strFileName As String, ByVal strContent As String, ByVal ParamArray arrFields() As String)
+        objBrowser.PostFile(strFileField, strFileName, Encoding.UTF8.GetBytes(strContent), arrFields)
+    End Sub
+
+    ''' <summary>Writes a plain host page for a control that no program page hosts; returns its URL under the site.</summary>
+    Private Shared Function WriteHost(ByVal strSrc As String, ByVal strTag As String, ByVal strFirstLoad As String) As String
+        Dim strName As String = "h17_" & Guid.NewGuid().ToString("N") & ".aspx"
+        File.WriteAllText(Path.Combine(SiteRoot, "Temp", strName),
+            "<%@ Page Language=""VB"" AutoEventWireup=""false"" %>" & vbLf &
+            "<%@ Register Src=""~/UserControls/" & strSrc & """ TagPrefix=""uc"" TagName=""" & strTag & """ %>" & vbLf &
+            "<script runat=""server"">" & vbLf & "Sub Host_LoadComplete(sender As Object, e As EventArgs) Handles Me.LoadComplete" & vbLf &
+            "If Not IsPostBack Then" & vbLf & strFirstLoad & vbLf & "End If" & vbLf & "End Sub" & vbLf & "</script>" & vbLf &
+            "<html><body><form id=""form1"" runat=""server""><asp:ScriptManager ID=""ScriptManager1"" runat=""server"" />" &
+            "<uc:" & strTag & " ID=""" & strTag & "1"" runat=""server"" /></form></body></html>")
+        Return "Temp/" & strName
+    End Function
+
+    Private Shared Sub RemoveHost(ByVal strUrl As String)
+        File.Delete(Path.Combine(SiteRoot, strUrl))
+    End Sub
+
+    Private Shared Function Text(ByVal objBrowser As Browser, ByVal strId As String) As String
+        Return HttpUtility.HtmlDecode(Regex.Match(objBrowser.Body, "id=""" & strId & """[^>]*>([^<]*)<").Groups(1).Value)
+    End Function
+
+    Private Shared Function DocumentFile(ByVal strFolder As String, ByVal strName As String) As String
+        Return Path.Combine(SiteRoot, "Documents", strFolder, strName)
+    End Function
+
+    Private Shared Sub RemoveDocuments(ByVal intRef As Integer, ByVal strFolder As String)
+        For Each drDoc As DataRow In Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef).Rows
+            File.Delete(DocumentFile(strFolder, drDoc("Location").ToString()))
+        Next
+        Query("DELETE FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef)
+    End Sub
+
+    ' ------------------------------------------------------------------ 071 UploadDoc
+
+    <Fact>
+    Public Sub UploadDocUploadsListsPicksAndDeletesDocuments()
+        Dim intRef As Integer = UniqueNo()
+        Dim objBrowser As Browser = EnterModule()
+        Try
+            objBrowser.Open("uploaddoc.aspx?DocRefID=" & intRef & "&DocType=Material&DocTypeId=20")
+            PostFile(objBrowser, "FileUpload1", "site-plan.txt", "plan", "btn_upload", "Upload", "txtRemark", "plan")
+            PostFile(objBrowser, "FileUpload1", "bill.txt", "bill", "btn_upload", "Upload", "txtRemark", "bill")
+            Dim strPlan As String = intRef & "_Material_site-plan.txt"
+            Assert.Equal(2, Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @r AND Doc_Type_Id = 20", "@r", intRef).Rows(0)(0))
+            Assert.Equal("plan", File.ReadAllText(DocumentFile("Material", strPlan)))
+            Assert.Equal(strPlan, Text(objBrowser, "gvDocument_ctl02_lblFileName_0"))
+
+            objBrowser.PostBack("gvDocument", "Select$0")
+            Assert.Contains("window.returnValue='1:" & strPlan & "'", objBrowser.Body)
+
+            objBrowser.Open("uploaddoc.aspx?DocRefID=" & intRef & "&DocType=Material&DocTypeId=20")
+            objBrowser.PostBack("gvDocument", "Delete$0")
+            Assert.Equal(intRef & "_Material_bill.txt", Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef).Rows(0)(0))
+            Assert.False(File.Exists(DocumentFile("Material", strPlan)))
+            Assert.DoesNotContain(strPlan, objBrowser.Body)
+        Finally
+            RemoveDocuments(intRef, "Material")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UploadDocRefusesAFileNameTheReferenceAlreadyHas()
+        Dim intRef As Integer = UniqueNo()
+        Dim objBrowser As Browser = EnterModule()
+        Try
+            objBrowser.Open("uploaddoc.aspx?DocRefID=" & intRef & "&DocType=Material&DocTypeId=20")
+            PostFile(objBrowser, "FileUpload1", "grid.txt", "first", "btn_upload", "Upload")
+            PostFile(objBrowser, "FileUpload1", "grid.txt", "second", "btn_upload", "Upload")
+            Assert.Equal("File Already Exist", Text(objBrowser, "lblErrorMessage"))
+            Assert.Equal(1, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef).Rows(0)(0)))
+            Assert.Equal("first", File.ReadAllText(DocumentFile("Material", intRef & "_Material_grid.txt")))
+        Finally
+            RemoveDocuments(intRef, "Material")
+        End Try
+    End Sub
+
+    ' ------------------------------------------------------------------ 041 DocumentUpload, 064 FileAttachment
+
+    <Fact>
+    Public Sub DocumentUploadAttachesListsDownloadsAndRemovesDocuments()
+        Dim intRef As Integer = UniqueNo()
+        Dim strHost As String = WriteHost("DocumentUpload.ascx", "DocumentUpload", "DocumentUpload1.DocTypeID = 20 : DocumentUpload1.DocType = ""Material"" : DocumentUpload1.DocRefID = " & intRef & " : DocumentUpload1.FillGrid()")
+        Dim C As String = "DocumentUpload1$"
+        Try
+            Dim objBrowser As Browser = EnterModule()
+            objBrowser.Open(strHost)
+            objBrowser.Post(C & "btnAttachDoc", "Attach document")
+            PostFile(objBrowser, C & "FileUpload1", "", "", C & "btn_upload", "Upload")
+            Assert.Equal("Browse File To Upload", Text(objBrowser, "DocumentUpload1_lblErrorMessage"))
+            PostFile(objBrowser, C & "FileUpload1", "layout.txt", "layout", C & "btn_upload", "Upload", C & "txtRemark", "layout")
+            PostFile(objBrowser, C & "FileUpload1", "levels.txt", "levels", C & "btn_upload", "Upload", C & "txtRemark", "levels")
+            Assert.Equal(2, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @r AND Remark IN ('layout', 'levels')", "@r", intRef).Rows(0)(0)))
+            Assert.Equal(intRef & "_Material_layout.txt", Text(objBrowser, "DocumentUpload1_gvDocument_ctl02_lblLocation_0"))
+
+            objBrowser.PostBack(C & "gvDocument$ctl02$imgbtnDownload", "")
+            Assert.Equal("layout", objBrowser.Body)
+
+            objBrowser.Open(strHost)
+            objBrowser.PostBack(C & "gvDocument$ctl02$lnkDelete", "")
+            Assert.Equal(intRef & "_Material_levels.txt", Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef).Rows(0)(0))
+            Assert.False(File.Exists(DocumentFile("Material", intRef & "_Material_layout.txt")))
+        Finally
+            RemoveHost(strHost)
+            RemoveDocuments(intRef, "Material")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FileAttachmentCarriesTheDevSettingToItsScript()
+        Dim strHost As String = WriteHost("FileAttachment.ascx", "FileAttachment", "")
+        Try
+            Dim objBrowser As Browser = EnterModule()
+            objBrowser.Open(strHost)
+            Assert.Equal(200, objBrowser.Status)
+            Assert.Matches("name=""FileAttachment1\$hdDev"" value=""False""", objBrowser.Body)
+            Assert.Contains("FileAttachment1$txtDocRemark", objBrowser.Body)
+        Finally
+            RemoveHost(strHost)
+        End Try
+    End Sub
+
+    ' ------------------------------------------------------------------ 054 MeasurementBook, MeasurementBook.asmx
+
+    <Fact>
+    Public Sub MeasurementBookRecordsMeasurementsAndSteelAndPrintsTheSteel()
+        Dim intTask As Integer = UniqueNo()
+        Dim strSteel As String = "TMT bar 12 mm " & intTask
+        Query("INSERT INTO Material_Library (Lib_No, Material_Name) VALUES (1, @n)", "@n", strSteel)
+        Dim intMaterial As Integer = CInt(Query("SELECT Material_No FROM Material_Library WHERE Material_Name = @n", "@n", strSteel).Rows(0)(0))
+        Query("INSERT INTO MB_Steel_Data (Material_No, Dia_Of_Rod, Unit_Weight) VALUES (@m, 12, 0.888)", "@m", intMaterial)
+        Dim strHost As String = WriteHost("MeasurementBook.ascx", "MeasurementBook", "MeasurementBook1.TaskID = " & intTask & " : MeasurementBook1.TaskName = ""Footing"" : MeasurementBook1.InitialiseControl()")
+        Dim M As String = "MeasurementBook1$gvDocument$ctl02$"
+        Dim S As String = "MeasurementBook1$gvMBSteel$ctl02$"
+        Try
+            Dim objBrowser As Browser = EnterModule()
+            objBrowser.Open(strHost)
+            Assert.Equal("Footing", Text(objBrowser, "MeasurementBook1_lblTaskName"))
+            objBrowser.Post("MeasurementBook1$imgbtnSave", "Save", M & "textDescription", "Footing F1", M & "textNumber", "2", M & "textLength", "3.5",
+                            M & "textBreadth", "1.2", M & "textDepth", "0.3", M & "hdQty", "2.52", M & "textRemark", "grid A",
+                            M & "txtChainageFrom", "0+100", M & "txtChainageTo", "0+120", M & "ddlSide", "LHS")
+            Dim drRow As DataRow = Query("SELECT Description, Number, Length, Qty, Road_Side, Chainage_From, Material_Id FROM TaskMB WHERE Task_No = @t", "@t", intTask).Rows(0)
+            Assert.Equal("Footing F1", drRow("Description"))
+            Assert.Equal(3.5D, CDec(drRow("Length")))
+            Assert.Equal("LHS", drRow("Road_Side"))
+            Assert.Equal(0, CInt(drRow("Material_Id")))
+            Assert.Equal(2.52D, CDec(Regex.Match(objBrowser.Body, "value=""([^""]*)"" name=""MeasurementBook1\$textTotalQty""").Groups(1).Value))
+            Assert.Matches("selected=""selected"" value=""LHS""", objBrowser.Body)
+
+            objBrowser.Post("MeasurementBook1$btnSave_MBSteel", "Save", S & "textDescription", "F1 bars", S & "ddlMaterial", intMaterial.ToString(),
+                            S & "hdDiaofrod", "12", S & "textLength", "6", S & "textBreadth", "10", S & "textDepth", "1", S & "hdQty", "53.28")
+            Dim drSteel As DataRow = Query("SELECT TaskMB_Id, Number, Qty FROM TaskMB WHERE Task_No = @t AND Material_Id = @m", "@t", intTask, "@m", intMaterial).Rows(0)
+            Assert.Equal(12D, CDec(drSteel("Number")))
+            Assert.Equal(53.28D, CDec(drSteel("Qty")))
+            Assert.Equal(2, CInt(Query("SELECT COUNT(*) FROM TaskMB WHERE Task_No = @t", "@t", intTask).Rows(0)(0)))
+
+            objBrowser.Post("MeasurementBook1$btnPrint_MBSteel", "Print", "MeasurementBook1$hdAllTaskMB_Id", drSteel("TaskMB_Id").ToString() & ",")
+            Assert.Contains("ReportPages/ViewReport.aspx?FileName=MB_Steel&MbId=" & drSteel("TaskMB_Id").ToString() & "&Mode=1", objBrowser.Body)
+        Finally
+            RemoveHost(strHost)
+            Query("DELETE FROM TaskMB WHERE Task_No = @t", "@t", intTask)
+            Query("DELETE FROM MB_Steel_Data WHERE Material_No = @m", "@m", intMaterial)
+            Query("DELETE FROM Material_Library WHERE Material_No = @m", "@m", intMaterial)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MeasurementBookServiceGivesRoadSidesAndSteelDataAsJson()
+        Dim objBrowser As Browser = EnterModule()
+        Dim objClient As New WebClient()
+        objClient.Headers(HttpRequestHeader.ContentType) = "application/json"
+        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
+        Dim strSides As String = objClient.UploadString(Browser.Site & "MeasurementBook.asmx/GetSideName", "{}")
+        Assert.Contains("{\""road_side\"":\""LHS\""},{\""road_side\"":\""RHS\""}", strSides)
+        objClient.Headers(HttpRequestHeader.ContentType) = "application/json"
+        Assert.Equal("{""d"":""{\""SteelData\"":[]}""}", objClient.UploadString(Browser.Site & "MeasurementBook.asmx/GetMBSteelData", "{""MaterialId"":-1}"))
+    End Sub
+
+    ' ------------------------------------------------------------------ 030 TaskAttachmentBrowse
+
+    <Fact>
+    Public Sub TaskAttachmentsAreUploadedListedDownloadedAndRemoved()
+        Dim strProject As String = "Attachment tower " & UniqueNo()
+        Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strProject)
+        Dim intProject As Integer = CInt(Query("SELECT Projno FROM Project_Master WHERE Projnm = @n", "@n", strProject).Rows(0)(0))
+        Query("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, 0, CONCAT(@p, '.1.'), 'Excavation', 4)", "@p", intProject)
+        Dim intTask As Integer = CInt(Query("SELECT Task_No FROM Project_Task WHERE Projno = @p", "@p", intProject).Rows(0)(0))
+        Dim strFile As String = "0_" & intTask & "_soil-report.txt"
+        Try
+            Dim objBrowser As Browser = EnterModule()
+            objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
+            objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())
+            Dim objNode As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(sel[^&]*)&#39;\)""[^>]*>Excavation - [^<]*</a>")
+            Assert.True(objNode.Success, "no task node")
+            objBrowser.PostBack(objNode.Groups(1).Value, objNode.Groups(2).Value)
+            objBrowser.Post(F & "imgbtnAdd", "Add attachment")
+            PostFile(objBrowser, F & "FileUpload1", "soil-report.txt", "soil", F & "btn_upload", "Upload", F & "txtRemark", "soil")
+            Assert.Equal("Document Uploaded Successfully", Text(objBrowser, "ctl00_contentMain_lblMessage"))
+            Assert.Equal(strFile, Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @t AND Doc_Type_Id = 8", "@t", intTask).Rows(0)(0))
+            Assert.Equal("soil", File.ReadAllText(DocumentFile("InstrumentBook", strFile)))
+
+            objBrowser.Post(F & "imgbtnAdd", "Add attachment")
+            PostFile(objBrowser, F & "FileUpload1", "soil-report.txt", "again", F & "btn_upload", "Upload")
+            Assert.Equal("File Already Exist", Text(objBrowser, "ctl00_contentMain_lblMessage"))
+            Assert.Equal(1, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @t", "@t", intTask).Rows(0)(0)))
+
+            objBrowser.Post(F & "imgbtnRefresh", "Show attachments")
+            Assert.Equal(strFile, Text(objBrowser, "ctl00_contentMain_gvAllTask_ctl02_lblFileName_0"))
+            objBrowser.PostBack(F & "gvAllTask$ctl02$imgbtnDownload", "")
+            Assert.Equal("soil", objBrowser.Body.TrimEnd(ChrW(0)))
+
+            objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
+            objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())
+            objBrowser.Post(F & "imgbtnRefresh", "Show attachments")
+            objBrowser.PostBack(F & "gvAllTask$ctl02$lnkRemove", "")
+            Assert.Equal("Attachment Deleted Successfully", Text(objBrowser, "ctl00_contentMain_lblMessage"))
+            Assert.Equal(0, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @t", "@t", intTask).Rows(0)(0)))
+            Assert.False(File.Exists(DocumentFile("InstrumentBook", strFile)))
+        Finally
+            RemoveDocuments(intTask, "InstrumentBook")
+            File.Delete(DocumentFile("InstrumentBook", "soil-report.txt"))
+            Query("DELETE FROM Project_Task WHERE Projno = @p", "@p", intProject)
+            Query("DELETE FROM Project_Master WHERE Projno = @p", "@p", intProject)
+        End Try
+    End Sub
+
+End Class
