@@ -95,8 +95,13 @@ Public Class MSPDL
         Return objSQLHelper.ExecuteDataTable("SP_Web_MSP_GetProjectStartAndFinishDate", SQLHelper.Param("@ProjNo", projno))
     End Function
 
+    ' Default_Location is a folder under the site (as the DocumentManagementService stand-in reads it); the page appends file names to it.
     Public Function GetDocumentType(ByVal doctypeId As Integer) As DataTable
-        Return objSQLHelper.ExecuteDataTable("SP_Web_MSP_GetDocumentType", SQLHelper.Param("@DocTypeId", doctypeId))
+        Dim dt As DataTable = objSQLHelper.ExecuteDataTable("SP_Web_MSP_GetDocumentType", SQLHelper.Param("@DocTypeId", doctypeId))
+        For Each dr As DataRow In dt.Rows
+            dr("Default_Location") = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, dr("Default_Location").ToString().Trim()) & IO.Path.DirectorySeparatorChar
+        Next
+        Return dt
     End Function
 
     Public Function TaskEstDate_Update(ByVal Project_Id As Integer, ByVal UserName As String, ByVal HostName As String, ByVal GUID As Integer) As Integer

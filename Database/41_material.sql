@@ -368,4 +368,40 @@ BEGIN
   WHERE Lib_No = p_LibNo AND Lib_childpresent = 0 AND Material_Name LIKE CONCAT('%', IFNULL(p_Name, ''), '%');
 END //
 
+-- LibraryManager's copy (40_library.sql): the groups and materials of library p_FromLibNo, with their brand links, as
+-- new nodes of library p_ToLibNo, parents before children.
+DROP PROCEDURE IF EXISTS SP_Web_LibraryManager_CopyLibrary_Material //
+CREATE PROCEDURE SP_Web_LibraryManager_CopyLibrary_Material(IN p_FromLibNo INT, IN p_ToLibNo INT)
+BEGIN
+  DECLARE v_Done INT DEFAULT 0;
+  DECLARE v_OldNo, v_ParentNo, v_NewParent, v_NewNo INT;
+  DECLARE v_OldTree, v_NewTree VARCHAR(500);
+  DECLARE curItems CURSOR FOR SELECT Material_No, Parent_No, Tree_Id FROM Material_Library WHERE Lib_No = p_FromLibNo
+    ORDER BY CHAR_LENGTH(Tree_Id) - CHAR_LENGTH(REPLACE(Tree_Id, '.', '')), Material_No;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_Done = 1;
+  DROP TEMPORARY TABLE IF EXISTS tmp_MaterialCopy;
+  CREATE TEMPORARY TABLE tmp_MaterialCopy (Old_No INT PRIMARY KEY, New_No INT, Old_Tree VARCHAR(500), New_Tree VARCHAR(500));
+  OPEN curItems;
+  copy_items: LOOP
+    FETCH curItems INTO v_OldNo, v_ParentNo, v_OldTree;
+    IF v_Done = 1 THEN LEAVE copy_items; END IF;
+    SET v_NewParent = (SELECT New_No FROM tmp_MaterialCopy WHERE Old_No = v_ParentNo);
+    INSERT INTO Material_Library (Lib_No, Material_Name, Parent_No, Lib_childpresent, Unit_Technical, Price_Basic, Tax_Scheme_Id, Tax_Amt,
+      Price, Transport_Charges, Small_Ord_Qty, Pay_Period, MCat1_Id, MCat2_Id, MCat3_Id, MCat4_Id, MCat5_Id, Master_No, Material_Life,
+      Lot_Control, Competitive_Bids, Reconciliation_Freq, QA_Cert_Required, Inspection_Required, QA_Procedures, Is_Hazardous, Created_By)
+    SELECT p_ToLibNo, Material_Name, IFNULL(v_NewParent, 0), Lib_childpresent, Unit_Technical, Price_Basic, Tax_Scheme_Id, Tax_Amt,
+      Price, Transport_Charges, Small_Ord_Qty, Pay_Period, MCat1_Id, MCat2_Id, MCat3_Id, MCat4_Id, MCat5_Id, Master_No, Material_Life,
+      Lot_Control, Competitive_Bids, Reconciliation_Freq, QA_Cert_Required, Inspection_Required, QA_Procedures, Is_Hazardous, Created_By
+    FROM Material_Library WHERE Material_No = v_OldNo;
+    SET v_NewNo = LAST_INSERT_ID();
+    SET v_NewTree = CONCAT(IFNULL((SELECT New_Tree FROM tmp_MaterialCopy WHERE Old_No = v_ParentNo), CONCAT(p_ToLibNo, '.')), v_NewNo, '.');
+    UPDATE Material_Library SET Tree_Id = v_NewTree WHERE Material_No = v_NewNo;
+    INSERT INTO tmp_MaterialCopy (Old_No, New_No, Old_Tree, New_Tree) VALUES (v_OldNo, v_NewNo, v_OldTree, v_NewTree);
+  END LOOP;
+  CLOSE curItems;
+  INSERT IGNORE INTO Material_Brand (Mat_Tree_Id, Brand_Id)
+    SELECT t.New_Tree, b.Brand_Id FROM Material_Brand b JOIN tmp_MaterialCopy t ON t.Old_Tree = b.Mat_Tree_Id;
+  DROP TEMPORARY TABLE tmp_MaterialCopy;
+END //
+
 DELIMITER ;

@@ -659,6 +659,14 @@ BEGIN
   CALL SP_Web_EstimateChangeBrowse_GetEstVersionBrowseDetails(p_ProjNo, '', p_TaskNo);
 END //
 
+-- 037 asks for the project's MS Project file path on project change (value unused); MS Project data is issue 15's
+-- (62_rera_msp.sql, loaded later, redefines this): no path here.
+DROP PROCEDURE IF EXISTS SP_Web_MSP_GetMPDPath //
+CREATE PROCEDURE SP_Web_MSP_GetMPDPath(IN p_ProjNo INT)
+BEGIN
+  SELECT '' AS MPD_Path;
+END //
+
 DROP PROCEDURE IF EXISTS SP_Web_Project_GetProjectWBS //
 CREATE PROCEDURE SP_Web_Project_GetProjectWBS(IN p_ProjNo INT, IN p_Parent INT)
 BEGIN

@@ -20,6 +20,17 @@ Namespace ASP
             If objPage Is Nothing Then Exit Sub
             Dim objContext As HttpContext = Context
             AddHandler objPage.PreInit, Sub() GetType(HttpContext).GetMethod("EndTimeoutPossible", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(objContext, Nothing)
+            AddHandler objPage.PreRenderComplete, Sub() EndedPageRendersNothing(objContext)
+        End Sub
+
+        ''' <summary>
+        ''' A page whose request was ended (Response.End, Redirect) sends what it has written so far and not its markup,
+        ''' as when the abort stops it.
+        ''' </summary>
+        Private Shared Sub EndedPageRendersNothing(ByVal objContext As HttpContext)
+            If Not CBool(GetType(HttpApplication).GetField("stop_processing", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objContext.ApplicationInstance)) Then Exit Sub
+            objContext.Response.Flush()
+            objContext.Response.SuppressContent = True
         End Sub
     End Class
 End Namespace

@@ -22,6 +22,8 @@ Public Class LabourEquipmentTests
     End Function
 
     Private Shared Sub SelectNode(ByVal objBrowser As Browser, ByVal strText As String, ByVal ParamArray arrFields() As String)
+        ' The tree shows its selected node as plain text (SelectAction None): that node is already picked.
+        If objBrowser.Body.Contains(">" & HttpUtility.HtmlEncode(strText) & "</span>") Then Return
         Dim arrLink As String() = NodeLink(objBrowser, strText)
         objBrowser.PostBack(arrLink(0), arrLink(1), arrFields)
     End Sub

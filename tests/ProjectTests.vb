@@ -7,15 +7,33 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 12: the project master (012), the project search pop-up (046), the pager (051), CommonService (001) and
-''' the task tree pop-up (085), driven through the running site as a browser does.
+''' the task tree pop-up (085), and the data pager (056) on the unit library, driven through the running site as a browser does.
+''' Each test's names are unique and removed after it.
 ''' </summary>
 Public Class ProjectTests
+    Implements IDisposable
     Private Const Page As String = "Master%20Library/project.aspx"
     Private Const P As String = "ctl00$contentMain$"
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & DateTime.Now.Ticks.ToString()
+    Private ReadOnly lstNames As New List(Of String)
+
+    Private Function Unique(ByVal strName As String) As String
+        lstNames.Add(strName & " " & DateTime.Now.Ticks.ToString())
+        Return lstNames.Last()
     End Function
+
+    ''' <summary>Removes the projects (with their tasks, rights and stores), libraries and units the test named.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each strName As String In lstNames
+            Query("DELETE m FROM Project_Task_Material m JOIN Project_Task t ON t.Task_No = m.Task_No JOIN Project_Master p ON p.Projno = t.Projno WHERE p.Projnm LIKE @n; " &
+                  "DELETE t FROM Project_Task t JOIN Project_Master p ON p.Projno = t.Projno WHERE p.Projnm LIKE @n; " &
+                  "DELETE r FROM Project_Right r JOIN Project_Master p ON p.Projno = r.Projno WHERE p.Projnm LIKE @n; " &
+                  "DELETE s FROM Store_Master s JOIN Project_Master p ON p.Projno = s.Projno WHERE p.Projnm LIKE @n; " &
+                  "DELETE FROM Project_Master WHERE Projnm LIKE @n; " &
+                  "DELETE t FROM Task_Lib t JOIN Library_Master l ON l.Lib_No = t.Lib_No WHERE l.Lib_Name LIKE @n; " &
+                  "DELETE FROM Library_Master WHERE Lib_Name LIKE @n; DELETE FROM Unit_Master WHERE Unit_Name LIKE @n", "@n", strName & "%")
+        Next
+    End Sub
 
     ''' <summary>The postback target of the first grid link with that command text.</summary>
     Private Shared Function LinkTarget(ByVal objBrowser As Browser, ByVal strId As String) As String
@@ -88,11 +106,10 @@ Public Class ProjectTests
         Assert.Equal(1, Projects(strName).Rows.Count)
 
         Query("DELETE FROM Project_Task WHERE Projno = @p", "@p", intProjNo)
-        ' A second row stays listed: Mono's GridView reads the deleted row again after the handler rebinds the grid.
-        Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strName & " B")
         objBrowser.PostBack(P & "txtSearchName", "", P & "txtSearchName", strName)
         objBrowser.PostBack(LinkTarget(objBrowser, "lnkDelete"), "")
         Assert.Contains("Project Deleted Successfully!", objBrowser.Body)
+        Assert.DoesNotContain(">" & strName & "<", objBrowser.Body)
         Assert.Equal(0, Projects(strName).Rows.Count)
     End Sub
 
@@ -145,7 +162,34 @@ Public Class ProjectTests
         objBrowser.Post(P & "GridViewPager1$txtPageNumber", "1", P & "GridViewPager1$BtnSerchPage", "Go")
         Assert.Contains(strPrefix & " 01<", objBrowser.Body)
         Assert.DoesNotContain(strPrefix & " 41<", objBrowser.Body)
-        Query("DELETE FROM Project_Master WHERE Projnm LIKE CONCAT(@n, '%')", "@n", strPrefix)
+    End Sub
+
+    <Fact>
+    Public Sub DataPagerMovesTheUnitListByBlocksOfTenPages()
+        ' 110 units sorting first fill pages 1 to 11; the seed units follow them.
+        Dim strPrefix As String = Unique("000dp")
+        Query("INSERT INTO Unit_Master (Unit_Name, GUID, Created_By) SELECT CONCAT(@n, '-', LPAD(seq, 3, '0')), 1, 'tester' FROM seq_1_to_110", "@n", strPrefix)
+        Dim objBrowser As Browser = EnterModule()
+        objBrowser.Open("Master%20Library/UnitLibrary.aspx")
+        Assert.Contains(">" & strPrefix & "-001<", objBrowser.Body)
+
+        objBrowser.PostBack(P & "GridViewPager$btnNext", "")
+        Assert.Contains(">" & strPrefix & "-101<", objBrowser.Body)
+        Assert.Contains(">" & strPrefix & "-110<", objBrowser.Body)
+        Assert.DoesNotContain(">" & strPrefix & "-100<", objBrowser.Body)
+
+        objBrowser.PostBack(P & "GridViewPager$btnPrev", "")
+        Assert.Contains(">" & strPrefix & "-010<", objBrowser.Body)
+        Assert.DoesNotContain(">" & strPrefix & "-101<", objBrowser.Body)
+
+        objBrowser.PostBack(P & "GridViewPager$btnLast", "")
+        Dim strLast As String = Query("SELECT Unit_Name FROM Unit_Master WHERE GUID = 1 ORDER BY Unit_Name DESC LIMIT 1").Rows(0)(0).ToString()
+        Assert.Contains(">" & strLast & "<", objBrowser.Body)
+        Assert.DoesNotContain(">" & strPrefix & "-110<", objBrowser.Body)
+
+        objBrowser.PostBack(P & "GridViewPager$btnFirst", "")
+        Assert.Contains(">" & strPrefix & "-001<", objBrowser.Body)
+        Assert.DoesNotContain(">" & strLast & "<", objBrowser.Body)
     End Sub
 
     <Fact>
@@ -158,6 +202,10 @@ Public Class ProjectTests
         Dim strFile As String = Regex.Match(objBrowser.Body, """FileNmae"":""Temp/([^""]+)""").Groups(1).Value
         Assert.Contains("""IsSuccess"":true", objBrowser.Body)
         Assert.NotEqual("", strFile)
+        objBrowser.Open("Temp/" & strFile)
+        Assert.Equal(200, objBrowser.Status)
+        Assert.StartsWith("PK", objBrowser.Body)
+        objBrowser.Open(Page)
         objBrowser.PostBack(P & "btnexcel", "", P & "txtSearchName", "no such project " & strName)
         Assert.Contains("""ClientMessage"":""No Record""", objBrowser.Body)
     End Sub
@@ -235,7 +283,7 @@ Public Class ProjectTests
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("search1.aspx?LibNo=" & intLib & "&NodeType=4")
         Assert.Contains(strName, objBrowser.Body)
-        Dim objPick As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(sel\|[0-9_]+)&#39;\)")
+        Dim objPick As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(sel\|[0-9_]+)&#39;\)"">" & strName & "<")
         objBrowser.PostBack(objPick.Groups(1).Value, objPick.Groups(2).Value)
         Assert.Contains("window.returnValue='4|" & intTask & "|1.|", objBrowser.Body)
     End Sub

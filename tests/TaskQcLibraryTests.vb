@@ -223,13 +223,15 @@ Public Class TaskQcLibraryTests
     End Sub
 
     <Fact>
-    Public Sub CutCopyAndPasteMoveAndCopyTasksWithTheirRequirements()
-        Dim strFrom As String = "From " & strTag, strTo As String = "To " & strTag, strTask As String = "Lintel " & strTag
+    Public Sub CutCopyAndPasteMoveAndCopyGroupsWithTheirTasks()
+        Dim strFrom As String = "From " & strTag, strTo As String = "To " & strTag, strInto As String = "Into " & strTag, strTask As String = "Lintel " & strTag
         Dim objBrowser As Browser = TaskLibraryWithGroup(strFrom)
-        objBrowser.Post(P & "imgbtnAddNewGroup", "New Group")
-        objBrowser.Post(P & "txtGroupName", strTo, P & "imgbtnAddGroup", "Save")
+        For Each strGroup As String In {strTo, strInto}
+            objBrowser.Post(P & "imgbtnAddNewGroup", "New Group")
+            objBrowser.Post(P & "txtGroupName", strGroup, P & "imgbtnAddGroup", "Save")
+        Next
         AddTask(objBrowser, strFrom, strTask)
-        Dim objTask As DataRow = TaskRow(strTask), objTo As DataRow = TaskRow(strTo)
+        Dim objFrom As DataRow = TaskRow(strFrom), objTo As DataRow = TaskRow(strTo), objTask As DataRow = TaskRow(strTask)
         Query("INSERT INTO Task_Lib_QC (Lib_Task_No, QC_Lib_Id, Lib_No) VALUES (@t, 1, 1)", "@t", objTask("Lib_Task_No"))
 
         ' A group cut and pasted onto itself is refused.
@@ -238,29 +240,30 @@ Public Class TaskQcLibraryTests
         objBrowser.Post(P & "imgbtnPasteTreeNode.x", "1", P & "imgbtnPasteTreeNode.y", "1")
         Assert.Contains("Please select a different node to 'paste' into.", System.Web.HttpUtility.HtmlDecode(Message(objBrowser, "lblErrorMessage")))
 
-        ' The task cut (a task offers no paste) and pasted into the other group: moved with a new tree id.
-        ExpandNode(objBrowser, Tvw, strFrom)
-        SelectNode(objBrowser, Tvw, strTask)
+        ' The group holding the task cut and pasted into the other group: moved, tree ids rewritten below it.
+        SelectNode(objBrowser, Tvw, strFrom)
         objBrowser.Post(P & "imgbtnCutTreeNode.x", "1", P & "imgbtnCutTreeNode.y", "1")
-        Assert.DoesNotContain("imgbtnPasteTreeNode", objBrowser.Body)
         SelectNode(objBrowser, Tvw, strTo)
         objBrowser.Post(P & "imgbtnPasteTreeNode.x", "1", P & "imgbtnPasteTreeNode.y", "1")
         Assert.Equal("Selected Node Moved Successfully", Message(objBrowser, "lblSuccessMessage"))
-        Dim objMoved As DataRow = TaskRow(strTask)
-        Assert.Equal(objTo("Lib_Task_No"), objMoved("Lib_Parent_No"))
-        Assert.Equal(objTo("Tree_Id").ToString() & objTask("Lib_Task_No").ToString() & ".", objMoved("Tree_Id"))
+        Assert.Equal(objTo("Lib_Task_No"), TaskRow(strFrom)("Lib_Parent_No"))
+        Dim strMoved As String = objTo("Tree_Id").ToString() & objFrom("Lib_Task_No").ToString() & "."
+        Assert.Equal(strMoved, TaskRow(strFrom)("Tree_Id"))
+        Assert.Equal(strMoved & objTask("Lib_Task_No").ToString() & ".", TaskRow(strTask)("Tree_Id"))
 
-        ' Copy the group that now holds the task into the first group: a new group, task and QC link.
+        ' The group holding them copied into the third group: new groups, task and QC link.
         SelectNode(objBrowser, Tvw, strTo)
         objBrowser.Post(P & "imgbtnCopyTreeNode.x", "1", P & "imgbtnCopyTreeNode.y", "1")
-        SelectNode(objBrowser, Tvw, strFrom)
+        SelectNode(objBrowser, Tvw, strInto)
         objBrowser.Post(P & "imgbtnPasteTreeNode.x", "1", P & "imgbtnPasteTreeNode.y", "1")
         Assert.Equal("Selected Node Copied Successfully", Message(objBrowser, "lblSuccessMessage"))
-        Dim dtCopies As DataTable = Query("SELECT t.Lib_Task_No, t.Tree_Id, (SELECT COUNT(*) FROM Task_Lib_QC q WHERE q.Lib_Task_No = t.Lib_Task_No) AS QCs " &
-                                          "FROM Task_Lib t WHERE t.Task_Name = @n ORDER BY t.Lib_Task_No", "@n", strTask)
-        Assert.Equal(2, dtCopies.Rows.Count)
-        Assert.StartsWith(TaskRow(strFrom)("Tree_Id").ToString(), dtCopies.Rows(1)("Tree_Id").ToString())
-        Assert.Equal(1, CInt(dtCopies.Rows(1)("QCs")))
+        Dim dtCopies As DataTable = Query("SELECT t.Lib_Task_No, t.Tree_Id, t.Lib_Parent_No, (SELECT COUNT(*) FROM Task_Lib_QC q WHERE q.Lib_Task_No = t.Lib_Task_No) AS QCs " &
+                                          "FROM Task_Lib t WHERE t.Task_Name IN (@g, @t) ORDER BY t.Lib_Task_No", "@g", strTo, "@t", strTask)
+        Assert.Equal(4, dtCopies.Rows.Count)
+        Dim objInto As DataRow = TaskRow(strInto)
+        Assert.Equal(objInto("Lib_Task_No"), dtCopies.Rows(2)("Lib_Parent_No"))
+        Assert.Equal(objInto("Tree_Id").ToString() & dtCopies.Rows(2)("Lib_Task_No").ToString() & ".", dtCopies.Rows(2)("Tree_Id"))
+        Assert.Equal(1, CInt(dtCopies.Rows(3)("QCs")))
     End Sub
 
     <Fact>

@@ -366,8 +366,8 @@ Public Class CustomSpreadsheetService
         Try
             ' The tick count keeps file names from repeating between calls. The Temp folder under
             ' the application root must already exist for Save to succeed.
-            ExcelFileName = HostingEnvironment.ApplicationPhysicalPath & "Temp\" & FileName & DateTime.Now.Ticks.ToString & ".xlsx"
             FileName = FileName & DateTime.Now.Ticks.ToString & ".xlsx"
+            ExcelFileName = HostingEnvironment.ApplicationPhysicalPath & "Temp\" & FileName
 
             Dim fileGridInfo As New FileInfo(ExcelFileName)
             Dim pck As New ExcelPackage(fileGridInfo)
@@ -375,10 +375,10 @@ Public Class CustomSpreadsheetService
             ' A blank or missing image path falls back to the default logo, so Image.FromFile is
             ' never handed a path that fails File.Exists.
             If ImageFile = "" Then
-                ImageFile = HostingEnvironment.ApplicationPhysicalPath & "Images\GetImageHandler.png"
+                ImageFile = HostingEnvironment.ApplicationPhysicalPath & "Images/GetImageHandler.png"
             Else
                 If File.Exists(ImageFile) = False Then
-                    ImageFile = HostingEnvironment.ApplicationPhysicalPath & "Images\GetImageHandler.png"
+                    ImageFile = HostingEnvironment.ApplicationPhysicalPath & "Images/GetImageHandler.png"
                 End If
             End If
             Call AddImage(worksheet, ImageFile, 5, 0, 0, 0, 0, 0, 100)

@@ -153,6 +153,7 @@ Partial Class Master_Library_EquipmentLibrary
             Else
                 If objSelectedNode IsNot Nothing Then
                     ValueText = objSelectedNode.Value.Split(";")
+                    If ValueText(2).ToString().Trim() = hdnSearchNodeTreeID.Value.ToString().Trim() Then
                     HdEquipmentID.Value = Convert.ToInt32(ValueText(1))
                     hdSelectedNode.Value = Convert.ToInt32(ValueText(1))
                     intNodeValue = Convert.ToInt32(ValueText(1))
@@ -161,7 +162,6 @@ Partial Class Master_Library_EquipmentLibrary
                     hdNodePath.Value = objSelectedNode.ValuePath
                     strSearchNodeTreeID = ValueText(2).ToString().Trim()
                     hdnSelectedNodeTreeID.Value = strSearchNodeTreeID
-                    If ValueText(2).ToString().Trim() = hdnSearchNodeTreeID.Value.ToString().Trim() Then
 
                         DisplayData()
                         lblGroupHead.Text = "Edit Group"

@@ -1420,7 +1420,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
                 Dim intAttchNo As Integer
                 Try
-                    intAttchNo = objservice.SavePurchaseDocumentInsertUpdate(objRec_Docs.ToArray(), SessionManager.GUID)
+                    ' Recorded once, under its renamed file, by SaveImage in the save below.
 
                 Catch ex As Exception
 

@@ -1619,7 +1619,7 @@ Public Partial Class Master_Library_TaskLibrary
                 lblErrorMessage.InnerText = "Please select a node to 'Cut'."
                 Return
             Else
-                hdnCutNodeTreeID.Value = hdnSelectedNodeTreeID.Value
+                hdnCutNodeTreeID.Value = hdTreeId.Value
                 ' Stored so that paste can refuse a different library.
                 hdnLibraryNoForCutNode.Value = ddlLibrary.SelectedValue
             End If
@@ -1648,7 +1648,7 @@ Public Partial Class Master_Library_TaskLibrary
                 lblErrorMessage.InnerText = "Please select a node to 'Copy'."
                 Return
             Else
-                hdnCopyNodeTreeID.Value = hdnSelectedNodeTreeID.Value
+                hdnCopyNodeTreeID.Value = hdTreeId.Value
                 hdnLibraryNoForCopyNode.Value = ddlLibrary.SelectedValue
             End If
             ScriptManager.RegisterStartupScript(Page, Page.GetType, "pageLoad", "pageLoadSearch();", True)

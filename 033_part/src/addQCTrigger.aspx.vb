@@ -271,8 +271,6 @@ Public Class QC_addQCTrigger
             Dim ctxQcTrigger As New QcTriggerBL
             Dim itotalRecords As Integer = 0
             Dim dtQcTaskData As New DataTable
-            ' Cleared before the queries below, which receive this text as the tree argument.
-            txttreeid.Text = ""
             If hdQcType.Value = "Task" Then
                 dsQcTaskData = ctxQcTrigger.GetTaskForQCTrigger(hdProjectId.Value, hdTaCategory.Value, hdTask.Value, txttreeid.Text, PageIndex, GridViewPager.PagerDataContainerSize)
             ElseIf hdQcType.Value = "Labour" Then

@@ -46,12 +46,13 @@ Public Enum enumNodeTypes
     Account = 602
     enmAll = 999
     RootNode = 999
+    TaskLibrary = 999
     enmParent = 31
     ProjectGroup = 31
     ProjectFolder = 31
     ProjectTaskGroup = 31
     ProjectTaskList = 31
-    TaskNodeForTaskLibrary = 31
+    TaskForTaskLibrary = 31
     ProjectProjectTasks = 31
     enmTask = 4
     enmNode = 95
@@ -62,8 +63,7 @@ Public Enum enumNodeTypes
     Child_Task = 4
     CommonTask = 4
     TentativeProjectTask = 4
-    TaskForTaskLibrary = 4
-    TaskLibrary = 4
+    TaskNodeForTaskLibrary = 4
     TaskType = 4
     WBSElement = 4
     enmParentLabour = 41

@@ -375,8 +375,8 @@ outer:
 
 
         Next
-        ' After this, BrandDt and gvSelectedBrand hold the unticked brands instead of the ticked
-        ' ones. For example, a page showing A ticked, B unticked and C ticked inserts A and C
+        ' Until the loop below ends, BrandDt and gvSelectedBrand hold the unticked brands instead of the ticked
+        ' ones (the ticked ones are shown again after it). For example, a page showing A ticked, B unticked and C ticked inserts A and C
         ' above, then deletes B below.
         GetBrand1()
         gvSelectedBrand.DataSource = Cache("BrandDt")
@@ -389,6 +389,9 @@ outer:
 
 
         Next
+        Cache("BrandDt") = dt
+        gvSelectedBrand.DataSource = dt
+        gvSelectedBrand.DataBind()
 
 
         ' The tree is rebuilt from the root with "-1" as the search node. The expand below reopens

@@ -1,4 +1,4 @@
-Partial Class Transactions_MSPInterface
+Partial Public Class Transactions_MSPInterface
 
     '''<summary>
     '''lblMessage control.

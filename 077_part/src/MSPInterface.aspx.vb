@@ -25,7 +25,6 @@ Partial Class Transactions_MSPInterface
 
     Protected Overrides Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         MyBase.Page_Load(sender, e)
-        imageUpdateHighrise.Visible = False
 
         If hdnSearchNodeTreeID.Value <> "-1" Then
             Dim count As Integer = 0
@@ -262,6 +261,7 @@ Partial Class Transactions_MSPInterface
             Dim dtResult As DataTable
 
             If xn.Name = "Task" Then
+                intTaskid = 0
                 For Each xn1 As XmlNode In xn.ChildNodes
                     If xn1.Name = "Start" Then
                         startDate = Mid(xn1.InnerText, 1, 10)
@@ -1262,7 +1262,7 @@ Partial Class Transactions_MSPInterface
                                     Schedule_Date = Convert.ToDateTime(NewAddPred("actualstart_date"))
                                     ScheduleDate = (Schedule_Date).ToString("dd/MM/yyyy")
 
-                                    If ((Not (IsDBNull(NewAddPred("Completion_date"))) And (NewAddPred("Completion_date") <> " "))) Then
+                                    If ((Not (IsDBNull(NewAddPred("Completion_date"))) And (NewAddPred("Completion_date").ToString() <> " "))) Then
                                         Dim kkVarIndex As Integer
                                         For kkVarIndex = 0 To CInt(DateDiff("d", NewAddPred("actualstart_date"), NewAddPred("Completion_date")))
                                             For tmpCount = 0 To UBound(tmpDaysPresent)

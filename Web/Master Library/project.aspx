@@ -127,4 +127,12 @@
     </ContentTemplate>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProject" runat="server" AssociatedUpdatePanelID="upproj"><ProgressTemplate>Please wait...</ProgressTemplate></asp:UpdateProgress>
+  <script type="text/javascript">
+    function swal(o) { alert(o.text); }
+    function updateTbl() { }
+    function ExportExcel(r) {
+      if (r.IsSuccess) { for (var i = 0; i < r.ExportExcelFileList.length; i++) window.open('../' + r.ExportExcelFileList[i].FileNmae); }
+      else alert(r.ClientMessage || 'Export failed');
+    }
+  </script>
 </asp:Content>

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" MasterPageFile="~/MainMaster.master" Inherits="Transactions_EstimateChangeBrowse" Culture="en-GB" UICulture="en-GB" %>
+<%@ Page Language="VB" AutoEventWireup="false" MasterPageFile="~/MainMaster.master" Inherits="Transactions_EstimateChangeBrowse" %>
 <%@ Register Src="~/UserControls/UCHighriseEngineeringTreeview_ContextMenu.ascx" TagPrefix="uc" TagName="TaskTree" %>
 <%@ Register Src="~/UserControls/Pager.ascx" TagPrefix="uc" TagName="Pager" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">

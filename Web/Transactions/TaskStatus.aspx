@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" MasterPageFile="~/MainMaster.master" Inherits="Transactions_TaskStatus" Culture="en-GB" UICulture="en-GB" %>
+<%@ Page Language="VB" AutoEventWireup="false" MasterPageFile="~/MainMaster.master" Inherits="Transactions_TaskStatus" %>
 <%@ Register Src="~/UserControls/UCHighriseEngineeringTreeview.ascx" TagPrefix="uc" TagName="Tree" %>
 <%@ Register Src="~/UserControls/Pager.ascx" TagPrefix="uc" TagName="Pager" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">

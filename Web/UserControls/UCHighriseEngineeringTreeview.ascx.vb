@@ -95,6 +95,7 @@ Public Class UCHighriseEngineeringTreeview
                 If tvType = TreeviewType.Hierarchy_Check_Treeview Then objNode.ShowCheckBox = True
                 If tvType = TreeviewType.ProjectTaskList AndAlso objNode.Value.StartsWith(CInt(enumNodeTypes.Task) & ";") Then objNode.PopulateOnDemand = True
                 objParent.ChildNodes.Add(objNode)
+                AddTaskLibraryChildren(tvType, objRow, objNode)
                 ExpandAndPopulateCurrentNodeIfRequired(objNode, strSearchNodeTreeID)
             Next
         End If
@@ -153,6 +154,32 @@ Public Class UCHighriseEngineeringTreeview
         objNode.ToolTip = Convert.ToString(strName).Trim()
         Return objNode
     End Function
+
+    ''' <summary>
+    ''' Task library trees (017): a task holds its Materials, Labours, Equipments and Quality Checks nodes (numbered
+    ''' by the task, loaded on demand); there a task's material holds its Requisitions node and its labour its Work
+    ''' Orders node (tree ids "task_M_material_REQ_", "task_L_labour_WO_").
+    ''' </summary>
+    Private Sub AddTaskLibraryChildren(ByVal tvType As TreeviewType, ByVal objRow As Object, ByVal objNode As Node)
+        Dim arrValue As String() = objNode.Value.Split(";")
+        If tvType = TreeviewType.TaskLibrary AndAlso Not objNode.PopulateOnDemand Then
+            AddOnDemandChild(objNode, "Materials", arrValue(1), enumNodeTypes.MaterialForTaskLibrary, arrValue(2) & "_M_")
+            AddOnDemandChild(objNode, "Labours", arrValue(1), enumNodeTypes.LabourForTaskLibrary, arrValue(2) & "_L_")
+            AddOnDemandChild(objNode, "Equipments", arrValue(1), enumNodeTypes.EquipmentForTaskLibrary, arrValue(2) & "_E_")
+            AddOnDemandChild(objNode, "Quality Checks", arrValue(1), enumNodeTypes.QualityCheckForTaskLibrary, arrValue(2) & "_QC_")
+        ElseIf tvType = TreeviewType.TaskLibraryMaterial AndAlso TypeOf objRow Is MaterialLibrary AndAlso CType(objRow, MaterialLibrary).TaskNo > 0 Then
+            AddOnDemandChild(objNode, "Requisitions", "0", enumNodeTypes.RequisitionForOrderRec, arrValue(2) & "_REQ_")
+        ElseIf tvType = TreeviewType.TaskLibraryLabour AndAlso TypeOf objRow Is Labour AndAlso CType(objRow, Labour).TaskNo > 0 Then
+            AddOnDemandChild(objNode, "Work Orders", "0", enumNodeTypes.WorkOrderForOrderRec, arrValue(2) & "_WO_")
+        End If
+    End Sub
+
+    Private Shared Sub AddOnDemandChild(ByVal objNode As Node, ByVal strText As String, ByVal strNo As String, ByVal enmType As enumNodeTypes, ByVal strTreeID As String)
+        Dim objChild As New Node(strText, strNo, enmType, "", strTreeID)
+        objChild.SelectAction = TreeNodeSelectAction.Select
+        objChild.PopulateOnDemand = True
+        objNode.ChildNodes.Add(objChild)
+    End Sub
 
     Public Sub ExpandTreeviewUptoValuePath(ByVal strSelectedNodeValuePath As String)
         If strSelectedNodeValuePath.Trim().Equals(String.Empty) = False AndAlso strSelectedNodeValuePath.IndexOf("/") > 0 Then

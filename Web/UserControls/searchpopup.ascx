@@ -19,7 +19,7 @@
   </div>
 </asp:Panel>
 <asp:HiddenField ID="hdSelectedText" runat="server" />
-<asp:HiddenField ID="hdSelectedValue" runat="server" />
+<asp:HiddenField ID="hdSelectedValue" runat="server" Value="0" />
 <asp:HiddenField ID="hdSelectedItemValue1" runat="server" />
 <asp:HiddenField ID="hdSelectedItemValue2" runat="server" />
 <asp:HiddenField ID="hdProjNo" runat="server" />
