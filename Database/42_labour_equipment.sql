@@ -556,4 +556,121 @@ BEGIN
   SELECT ROW_COUNT() AS Rows_Deleted;
 END //
 
+-- ---------------------------------------------------------------- tree search pop-ups (081: labour type 17, equipment 24)
+
+-- Labour / equipment of the library whose name holds the text (Id, Name), and an item's tree id.
+DROP PROCEDURE IF EXISTS SP_Web_Search_GetLabourListUC //
+CREATE PROCEDURE SP_Web_Search_GetLabourListUC(IN p_LibNo INT, IN p_LabourName VARCHAR(200))
+BEGIN
+  SELECT Labour_No AS Id, Labour_Name AS Name FROM Labour_Lib
+  WHERE Lib_No = p_LibNo AND Lib_Child_No = 0 AND Labour_Name LIKE CONCAT('%', IFNULL(p_LabourName, ''), '%')
+  ORDER BY Labour_Name;
+END //
+
+DROP PROCEDURE IF EXISTS SP_Web_Search_GetEquipmentLibraryUC //
+CREATE PROCEDURE SP_Web_Search_GetEquipmentLibraryUC(IN p_Name VARCHAR(200), IN p_LibNo INT)
+BEGIN
+  SELECT Equip_No AS Id, Equip_Name AS Name FROM Equipment_Lib
+  WHERE Lib_No = p_LibNo AND Lib_Child_No = 0 AND Equip_Name LIKE CONCAT('%', IFNULL(p_Name, ''), '%')
+  ORDER BY Equip_Name;
+END //
+
+DROP PROCEDURE IF EXISTS SP_Web_Search_GetLabourTreeIDUC //
+CREATE PROCEDURE SP_Web_Search_GetLabourTreeIDUC(IN p_LabourNo INT)
+BEGIN
+  SELECT Tree_Id FROM Labour_Lib WHERE Labour_No = p_LabourNo;
+END //
+
+DROP PROCEDURE IF EXISTS SP_Web_Search_GetEquipTreeIDUC //
+CREATE PROCEDURE SP_Web_Search_GetEquipTreeIDUC(IN p_EquipNo INT)
+BEGIN
+  SELECT Tree_Id FROM Equipment_Lib WHERE Equip_No = p_EquipNo;
+END //
+
+-- The auto-complete of the same pop-ups (DataService stand-in); replace 20_services.sql's versions, which named
+-- Labour_Library and Equipment_Library tables.
+DROP PROCEDURE IF EXISTS SP_Web_DataService_GetLabourList //
+CREATE PROCEDURE SP_Web_DataService_GetLabourList(IN p_PrefixText VARCHAR(200), IN p_LibNo INT)
+BEGIN
+  SELECT Labour_No, Labour_Name FROM Labour_Lib
+  WHERE Lib_No = p_LibNo AND Lib_Child_No = 0 AND Labour_Name LIKE CONCAT(p_PrefixText, '%') ORDER BY Labour_Name;
+END //
+
+DROP PROCEDURE IF EXISTS SP_Web_DataService_GetEquipmentList //
+CREATE PROCEDURE SP_Web_DataService_GetEquipmentList(IN p_PrefixText VARCHAR(200), IN p_LibNo INT)
+BEGIN
+  SELECT Equip_No, Equip_Name FROM Equipment_Lib
+  WHERE Lib_No = p_LibNo AND Lib_Child_No = 0 AND Equip_Name LIKE CONCAT(p_PrefixText, '%') ORDER BY Equip_Name;
+END //
+
+-- ---------------------------------------------------------------- LibraryManager's copy (40_library.sql)
+
+-- The labour groups and labour of library p_FromLibNo (and its labour categories) as new nodes of library p_ToLibNo,
+-- parents before children; units and categories go to the new library's ones of the same name.
+DROP PROCEDURE IF EXISTS SP_Web_LibraryManager_CopyLibrary_Labour //
+CREATE PROCEDURE SP_Web_LibraryManager_CopyLibrary_Labour(IN p_FromLibNo INT, IN p_ToLibNo INT)
+BEGIN
+  DECLARE v_Done INT DEFAULT 0;
+  DECLARE v_OldNo, v_ParentNo, v_NewNo INT;
+  DECLARE v_NewTree VARCHAR(500);
+  DECLARE curItems CURSOR FOR SELECT Labour_No, Parent FROM Labour_Lib WHERE Lib_No = p_FromLibNo
+    ORDER BY CHAR_LENGTH(Tree_Id) - CHAR_LENGTH(REPLACE(Tree_Id, '.', '')), Labour_No;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_Done = 1;
+  INSERT INTO Labour_Category (Lib_No, Cat_Level, Cat_Name)
+    SELECT p_ToLibNo, Cat_Level, Cat_Name FROM Labour_Category WHERE Lib_No = p_FromLibNo ORDER BY Cat_Id;
+  DROP TEMPORARY TABLE IF EXISTS tmp_LabourCopy;
+  CREATE TEMPORARY TABLE tmp_LabourCopy (Old_No INT PRIMARY KEY, New_No INT, New_Tree VARCHAR(500));
+  OPEN curItems;
+  copy_items: LOOP
+    FETCH curItems INTO v_OldNo, v_ParentNo;
+    IF v_Done = 1 THEN LEAVE copy_items; END IF;
+    INSERT INTO Labour_Lib (Lib_No, Labour_Name, Parent, Lib_Child_No, Unit_No, Type_of_Emp, Minimum_Work_Qty, LabourRate_Basic, Tax_Scheme_Id,
+      Tax_Amt, Labour_Rate, LCat1, LCat2, LCat3, Master_No, Created_By)
+    SELECT p_ToLibNo, l.Labour_Name, IFNULL((SELECT New_No FROM tmp_LabourCopy WHERE Old_No = v_ParentNo), 0), l.Lib_Child_No,
+      IFNULL((SELECT n.Unit_No FROM Unit_Lib o JOIN Unit_Lib n ON n.Lib_No = p_ToLibNo AND n.Unit_Name = o.Unit_Name WHERE o.Unit_No = l.Unit_No LIMIT 1), 0),
+      l.Type_of_Emp, l.Minimum_Work_Qty, l.LabourRate_Basic, l.Tax_Scheme_Id, l.Tax_Amt, l.Labour_Rate,
+      IFNULL((SELECT n.Cat_Id FROM Labour_Category o JOIN Labour_Category n ON n.Lib_No = p_ToLibNo AND n.Cat_Level = o.Cat_Level AND n.Cat_Name = o.Cat_Name WHERE o.Cat_Id = l.LCat1 LIMIT 1), 0),
+      IFNULL((SELECT n.Cat_Id FROM Labour_Category o JOIN Labour_Category n ON n.Lib_No = p_ToLibNo AND n.Cat_Level = o.Cat_Level AND n.Cat_Name = o.Cat_Name WHERE o.Cat_Id = l.LCat2 LIMIT 1), 0),
+      IFNULL((SELECT n.Cat_Id FROM Labour_Category o JOIN Labour_Category n ON n.Lib_No = p_ToLibNo AND n.Cat_Level = o.Cat_Level AND n.Cat_Name = o.Cat_Name WHERE o.Cat_Id = l.LCat3 LIMIT 1), 0),
+      l.Master_No, l.Created_By
+    FROM Labour_Lib l WHERE l.Labour_No = v_OldNo;
+    SET v_NewNo = LAST_INSERT_ID();
+    SET v_NewTree = CONCAT(IFNULL((SELECT New_Tree FROM tmp_LabourCopy WHERE Old_No = v_ParentNo), CONCAT(p_ToLibNo, '.')), v_NewNo, '.');
+    INSERT INTO tmp_LabourCopy (Old_No, New_No, New_Tree) VALUES (v_OldNo, v_NewNo, v_NewTree);
+    UPDATE Labour_Lib SET Tree_Id = v_NewTree WHERE Labour_No = v_NewNo;
+  END LOOP;
+  CLOSE curItems;
+  DROP TEMPORARY TABLE tmp_LabourCopy;
+END //
+
+DROP PROCEDURE IF EXISTS SP_Web_LibraryManager_CopyLibrary_Equipment //
+CREATE PROCEDURE SP_Web_LibraryManager_CopyLibrary_Equipment(IN p_FromLibNo INT, IN p_ToLibNo INT)
+BEGIN
+  DECLARE v_Done INT DEFAULT 0;
+  DECLARE v_OldNo, v_ParentNo, v_NewNo INT;
+  DECLARE v_NewTree VARCHAR(500);
+  DECLARE curItems CURSOR FOR SELECT Equip_No, Parent FROM Equipment_Lib WHERE Lib_No = p_FromLibNo
+    ORDER BY CHAR_LENGTH(Tree_Id) - CHAR_LENGTH(REPLACE(Tree_Id, '.', '')), Equip_No;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_Done = 1;
+  DROP TEMPORARY TABLE IF EXISTS tmp_EquipmentCopy;
+  CREATE TEMPORARY TABLE tmp_EquipmentCopy (Old_No INT PRIMARY KEY, New_No INT, New_Tree VARCHAR(500));
+  OPEN curItems;
+  copy_items: LOOP
+    FETCH curItems INTO v_OldNo, v_ParentNo;
+    IF v_Done = 1 THEN LEAVE copy_items; END IF;
+    INSERT INTO Equipment_Lib (Lib_No, Equip_Name, Parent, Lib_Child_No, Unit_No, Minimum_Qty, Equip_Cost, Run_Cost, HiredCost_Basic, Hired_Cost,
+      Tax_Scheme_Id, Tax_Amt, Created_By)
+    SELECT p_ToLibNo, e.Equip_Name, IFNULL((SELECT New_No FROM tmp_EquipmentCopy WHERE Old_No = v_ParentNo), 0), e.Lib_Child_No,
+      IFNULL((SELECT n.Unit_No FROM Unit_Lib o JOIN Unit_Lib n ON n.Lib_No = p_ToLibNo AND n.Unit_Name = o.Unit_Name WHERE o.Unit_No = e.Unit_No LIMIT 1), 0),
+      e.Minimum_Qty, e.Equip_Cost, e.Run_Cost, e.HiredCost_Basic, e.Hired_Cost, e.Tax_Scheme_Id, e.Tax_Amt, e.Created_By
+    FROM Equipment_Lib e WHERE e.Equip_No = v_OldNo;
+    SET v_NewNo = LAST_INSERT_ID();
+    SET v_NewTree = CONCAT(IFNULL((SELECT New_Tree FROM tmp_EquipmentCopy WHERE Old_No = v_ParentNo), CONCAT(p_ToLibNo, '.')), v_NewNo, '.');
+    INSERT INTO tmp_EquipmentCopy (Old_No, New_No, New_Tree) VALUES (v_OldNo, v_NewNo, v_NewTree);
+    UPDATE Equipment_Lib SET Tree_Id = v_NewTree WHERE Equip_No = v_NewNo;
+  END LOOP;
+  CLOSE curItems;
+  DROP TEMPORARY TABLE tmp_EquipmentCopy;
+END //
+
 DELIMITER ;

@@ -338,11 +338,11 @@ Public Class Services
 
     Public Shared Function ReportCall(ByVal strReportName As String) As String
         Dim GUID As Integer = SessionManager.GUID
-        Dim strPathDireactory As String = HttpContext.Current.Server.MapPath("~\Reports\" & GUID & "\" & strReportName)
+        Dim strPathDireactory As String = HttpContext.Current.Server.MapPath("~/Reports/" & GUID & "/" & strReportName)
         If (File.Exists(strPathDireactory)) Then
-            Return HttpContext.Current.Server.MapPath("~\Reports\" & GUID & "\" & strReportName)
+            Return HttpContext.Current.Server.MapPath("~/Reports/" & GUID & "/" & strReportName)
         Else
-            Return HttpContext.Current.Server.MapPath("~\Reports\" & strReportName)
+            Return HttpContext.Current.Server.MapPath("~/Reports/" & strReportName)
         End If
 
     End Function

@@ -1378,7 +1378,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 nodes[0] = nodes[0].Replace("<span class='con' style='color:#2006C9!important' >", "");
                 nodes[0] = nodes[0].Replace("<span class='sel' style='color:#0099FF!important' >", "");
                 nodes[0] = nodes[0].Replace("</span>", "");
-                hdTaskName.Value = nodes[0];
+                hdTaskName.Value = objSelectedNode.ToolTip;
                 string strNodeText2;
                 string strTypeText;
                 strNodeText2 = objSelectedNode.Text;

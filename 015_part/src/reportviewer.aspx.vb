@@ -282,14 +282,14 @@ Partial Class ReportViewer
                     Project_Name = Request.QueryString("ProjectName")
                     CatCode = Request.QueryString("SelectedCategory")
                     strSelectitem = Request.QueryString("strSelectedItem")
-                    Strsql_Tasknm = Request.QueryString("strTaskName").ToString().Trim
+                    Strsql_Tasknm = Trim(Request.QueryString("strTaskName"))
                     ReportName = ""
                     Select Case Selected_ReportId
-                        Case 13
+                        Case 1, 13
                             ReportName = "Rpt_taskvariance.rpt"
-                        Case 14
+                        Case 2, 14
                             ReportName = "Rpt_taskvariance.rpt"
-                        Case 15
+                        Case 3, 15
                             ReportName = "Rpt_taskvariance_Mat.rpt"
                         Case 16
                             ReportName = "Rpt_taskvariance_Mat_det.rpt"
@@ -309,9 +309,9 @@ Partial Class ReportViewer
                         rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Strsql_Tasknm & " - " & Project_Name & "'"
                     End If
 
-                    If Selected_ReportId = 1 Then
+                    If Selected_ReportId = 1 Or Selected_ReportId = 13 Then
                         rptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'0'"
-                    ElseIf Selected_ReportId = 2 Then
+                    ElseIf Selected_ReportId = 2 Or Selected_ReportId = 14 Then
                         rptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'1'"
                     End If
                     rptDoc.RecordSelectionFormula = builder.ToString()

@@ -86,31 +86,31 @@ Public Class ViewReport
                     intProjectID = Convert.ToInt32(dictData.Item("Report_ProjectID"))
                     intTaskno = Convert.ToInt32(dictData.Item("Report_Taskno"))
                     hlinkBack.NavigateUrl = "~/Transactions/CategoryBudget.aspx?tab=0"
-                    strReportPath = Server.MapPath("~\Reports\CatBudget.rpt")
+                    strReportPath = Server.MapPath("~/Reports/CatBudget.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{Project.Projno}=" & intProjectID & " and {CatBudget.Proj_no}=" & intProjectID & " and {CatBudget.TaskNo}=" & intTaskno & "")
 
                 Case "MaterialLibrary"
                     intLib_No = Convert.ToInt32(Request.QueryString("Lib_No"))
-                    strReportPath = Server.MapPath("~\Reports\material.rpt")
+                    strReportPath = Server.MapPath("~/Reports/material.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{material_lib1.Lib_No}= " & intLib_No & " and {material_lib1.Tree_Id} like '" & Replace(Request.QueryString("Tree_Id"), "'", "''") & "'+'*'")
 
                 Case "LabourLibrary"
                     intLib_No = Convert.ToInt32(Request.QueryString("Lib_No"))
-                    strReportPath = Server.MapPath("~\Reports\Labour.rpt")
+                    strReportPath = Server.MapPath("~/Reports/Labour.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{labour_lib.Lib_child_no}=0 and {labour_lib.Lib_No} = " & intLib_No & " and {labour_lib.Tree_Id} like '" & Replace(Request.QueryString("Tree_Id"), "'", "''") & "'+'*'")
 
                 Case "EquipmentLibrary"
                     intLib_No = Convert.ToInt32(Request.QueryString("Lib_No"))
-                    strReportPath = Server.MapPath("~\Reports\equipment.rpt")
+                    strReportPath = Server.MapPath("~/Reports/equipment.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{Equip_lib1.Lib_No} = " & intLib_No & " and {Equip_lib1.Tree_Id} like '" & Replace(Request.QueryString("Tree_Id").ToString.Trim, "'", "''") & "'+'*'")
 
                 Case "TaskLibrary"
                     intLib_No = Convert.ToInt32(Request.QueryString("Lib_No"))
-                    strReportPath = Server.MapPath("~\Reports\Task_Lib.rpt")
+                    strReportPath = Server.MapPath("~/Reports/Task_Lib.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{Task_Lib.Lib_No} = " & intLib_No & " and {Task_Lib.Tree_Id} like '" & Replace(Request.QueryString("Tree_Id").ToString.Trim, "'", "''") & "'+'*'")
 
@@ -138,7 +138,7 @@ Public Class ViewReport
                             strReportName = "task_depp.rpt"
                     End Select
 
-                    strReportPath = Server.MapPath("~\Reports\" & strReportName)
+                    strReportPath = Server.MapPath("~/Reports/" & strReportName)
                     rptDoc.Load(strReportPath)
 
                     strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & dictData.Item("Pattern") & "*" & qo & "")
@@ -158,7 +158,7 @@ Public Class ViewReport
                             strReportName = "LabAmtReqProjectwise.rpt"
                             strSelectionFormula.Append("{TASK.Finish_Date} >= date(" & dtReportFromDate.Year & "," & dtReportFromDate.Month & " ," & dtReportFromDate.Day & ") and  {TASK.Finish_Date}<= date(" & dtReportToDate.Year & "," & dtReportToDate.Month & " ," & dtReportToDate.Day & ") and {TASK.PROJNO}=" & intProjectID & "")
                     End Select
-                    strReportPath = Server.MapPath("~\Reports\" & strReportName)
+                    strReportPath = Server.MapPath("~/Reports/" & strReportName)
                     rptDoc.Load(strReportPath)
 
                     rptDoc.DataDefinition.FormulaFields("Fromdate").Text = "'" & Format(dtReportFromDate, "dd/MM/yyyy") & "'"
@@ -173,28 +173,28 @@ Public Class ViewReport
                     hlinkBack.NavigateUrl = "~/ReportPages/BuiltUpReports.aspx?tab=1&SelectedReport=" & intId & "&Projectno=" & intProjectID & ""
                     Select Case intId
                         Case 1
-                            strReportPath = Server.MapPath("~\Reports\MatConsumptionBuiltUpAreawise.rpt")
+                            strReportPath = Server.MapPath("~/Reports/MatConsumptionBuiltUpAreawise.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
                             strSelectionFormula.Append("{V_MatReqCategoryWise.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 2
-                            strReportPath = Server.MapPath("~\Reports\MatCostBreakUp1.rpt")
+                            strReportPath = Server.MapPath("~/Reports/MatCostBreakUp1.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
                             strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 3
-                            strReportPath = Server.MapPath("~\Reports\TaskCostBreakUp.rpt")
+                            strReportPath = Server.MapPath("~/Reports/TaskCostBreakUp.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
                             strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 4
-                            strReportPath = Server.MapPath("~\Reports\LabCostBreakUp.rpt")
+                            strReportPath = Server.MapPath("~/Reports/LabCostBreakUp.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
                             rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & strTaskname.ToString.Trim & "'"
@@ -230,7 +230,7 @@ Public Class ViewReport
                     If strSelectedCategory <> 0 Then
                         strSelectionFormula.Append(" and {Rpt_taskvariance.Taskno} = " & strSelectedCategory & " ")
                     End If
-                    strReportPath = Server.MapPath("~\Reports\" & strReportName)
+                    strReportPath = Server.MapPath("~/Reports/" & strReportName)
 
                     rptDoc.Load(strReportPath)
                     rptDoc.DataDefinition.FormulaFields("Heading").Text = "'" & intTaskno & "'"
@@ -248,13 +248,13 @@ Public Class ViewReport
 
                 Case "RERAForm1"
                     intSubmissionID = Convert.ToInt32(Request.QueryString("Submission_Id"))
-                    strReportPath = Server.MapPath("~\Reports\Rera_Form1.rpt")
+                    strReportPath = Server.MapPath("~/Reports/Rera_Form1.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{RERA_Submission.Submission_Id} = " & intSubmissionID & "")
 
                 Case "RERAForm2"
                     intSubmissionNo = Convert.ToInt32(Request.QueryString("SubmissionId"))
-                    strReportPath = Server.MapPath("~\Reports\Rera_Form2.rpt")
+                    strReportPath = Server.MapPath("~/Reports/Rera_Form2.rpt")
                     rptDoc.Load(strReportPath)
                     strSelectionFormula.Append("{RERA_Submission.Submission_Id} = " & intSubmissionNo & "")
 
@@ -263,6 +263,7 @@ Public Class ViewReport
                         Iduser = Request.QueryString("MbId")
                     End If
                     strReportName = "TaskMB.Rpt"
+                    strSelectionFormula.Append("{TaskMB.TaskMB_Id} = " & Val(Iduser))
                     strReportPath = Services.ReportCall(strReportName)
                     rptDoc.Load(strReportPath)
 

@@ -296,12 +296,14 @@ Public Class EngineeringReportViewer
                     strReportName = ""
                     Select Case ReportId
 
-                        Case 1
+                        Case 1, 13
                             strReportName = "Rpt_taskvariance.rpt"
-                        Case 2
+                        Case 2, 14
                             strReportName = "Rpt_taskvariance.rpt"
-                        Case 3
+                        Case 3, 15
                             strReportName = "Rpt_taskvariance_Mat.rpt"
+                        Case 16
+                            strReportName = "Rpt_taskvariance_Mat_det.rpt"
                     End Select
 
                     sb_query.Append(" {Rpt_taskvariance.hostname} = '" & FormulaEscape(Session("CompName").ToString.Trim, "'") & "' And {Rpt_taskvariance.login_name} = '" & FormulaEscape(login_name, "'") & "'")
@@ -313,9 +315,9 @@ Public Class EngineeringReportViewer
                     dsngRptDoc.DataDefinition.FormulaFields("Heading").Text = "'" & Taskno & "'"
                     If Taskno = 0 Then dsngRptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - ALL TASK'" Else dsngRptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - " & FormulaEscape(Projectname, "'") & "'"
 
-                    If ReportId = 1 Then
+                    If ReportId = 1 Or ReportId = 13 Then
                         dsngRptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'0'"
-                    ElseIf ReportId = 2 Then
+                    ElseIf ReportId = 2 Or ReportId = 14 Then
                         dsngRptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'1'"
                     End If
 

@@ -73,4 +73,8 @@
   <asp:HiddenField ID="hdSearchPageType" runat="server" />
   <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
   <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearchLibraryTree() { }
+    function MaintainScrollPosition() { }
+  </script>
 </asp:Content>

@@ -34,7 +34,7 @@
           </asp:TemplateField>
         </Columns>
       </asp:GridView>
-      <asp:Button ID="Button1" runat="server" Text="Save brand" />
+      <asp:Button ID="Button1" runat="server" Text="Save brand" OnClientClick="return SaveBrand();" />
       <asp:TextBox ID="TextBox1" runat="server" />
       <asp:CheckBox ID="chkSelectAll" runat="server" />
       <asp:CheckBoxList ID="chkSelectedBrand" runat="server" />
@@ -57,4 +57,18 @@
   <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
   <asp:HiddenField ID="hdnNodeValuePath" runat="server" />
   <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function swal(o) { alert(o.text); }
+    function Selectchildcheckboxes(headerId) { }
+    function SaveBrand() {
+      var x = new XMLHttpRequest();
+      x.open('POST', 'MaterialBrands.aspx/SaveBrand', false);
+      x.setRequestHeader('Content-Type', 'application/json; charset=utf-8');
+      x.send(JSON.stringify({ Id: 0, Brand: document.getElementById('ctl00_contentMain_TextBox1').value }));
+      alert(JSON.parse(x.responseText).d);
+      return false;
+    }
+  </script>
 </asp:Content>

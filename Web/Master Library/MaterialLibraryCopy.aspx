@@ -85,4 +85,13 @@
   <asp:HiddenField ID="hdnLibraryNoForCutNode" runat="server" />
   <asp:HiddenField ID="hdnSelectedNodeType" runat="server" />
   <asp:HiddenField ID="hdnSelectedNodeNo" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function swal(o) { alert(o.text); }
+    function ExportExcel(r) {
+      if (r.IsSuccess) { for (var i = 0; i < r.ExportExcelFileList.length; i++) window.open('../' + r.ExportExcelFileList[i].FileNmae); }
+      else alert(r.ClientMessage || 'Export failed');
+    }
+  </script>
 </asp:Content>

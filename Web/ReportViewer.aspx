@@ -1,0 +1,12 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="ReportViewer" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><title>Report</title></head>
+<body>
+<form id="form1" runat="server">
+  <asp:Label ID="lblMessage" runat="server" />
+  <CR:CrystalReportViewer ID="CrystalReportViewer1" runat="server" />
+  <input type="hidden" id="hdParentPage" runat="server" />
+</form>
+</body>
+</html>
