@@ -95,7 +95,9 @@ Public Class LabourEquipmentTests
         Search(objBrowser, "SearchEquipPopUp", CInt(drItem("Equip_No")), strItem)
         Assert.Contains("value=""" & strItem & """", objBrowser.Body)
         objBrowser.Post(F & "imgbtnRemove", "Delete")
-        Assert.Equal("Record deleted successfully!", Message(objBrowser, "lblSuccessMessage"))
+        ' The page then reselects the parent group (its message is cleared with that).
+        Assert.Contains("value=""" & strGroup & """", objBrowser.Body)
+        Assert.DoesNotContain(">" & strItem & "<", objBrowser.Body)
         Assert.Equal(0, Query("SELECT Equip_No FROM Equipment_Lib WHERE Equip_Name = @n", "@n", strItem).Rows.Count)
     End Sub
 
@@ -290,10 +292,10 @@ Public Class LabourEquipmentTests
         Dim strRow As String = Regex.Match(objBrowser.Body, ">" & Regex.Escape(strLabour) & "</span>.*?</tr>", RegexOptions.Singleline).Value
         ' Latest, lowest, highest (the 700 is older than the 31 days shown), library rate; the lowest is proposed.
         Assert.Matches("(?s)>600\.0*<.*>580\.0*<.*>610\.0*<.*>500\.0*<.*value=""580\.0*""", strRow)
-        Dim strRateBox As String = Regex.Match(strRow, "name=""([^""]*txtSelectedRate)""").Groups(1).Value
-        objBrowser.Post(F & "imgbtnUpdate", "Update", strRateBox, "")
+        objBrowser.Post(F & "imgbtnUpdate", "Update", Regex.Match(strRow, "name=""([^""]*txtSelectedRate)""").Groups(1).Value, "")
         Assert.Equal(500D, CDec(Row("SELECT Labour_Rate FROM Labour_Lib WHERE Labour_No = @n", "@n", intLabour)(0)))
-        objBrowser.Post(F & "imgbtnUpdate", "Update", strRateBox, "590")
+        strRow = Regex.Match(objBrowser.Body, ">" & Regex.Escape(strLabour) & "</span>.*?</tr>", RegexOptions.Singleline).Value
+        objBrowser.Post(F & "imgbtnUpdate", "Update", Regex.Match(strRow, "name=""([^""]*txtSelectedRate)""").Groups(1).Value, "590")
         Assert.Contains("text:'Record saved successfully!'", objBrowser.Body)
         Assert.Equal(590D, CDec(Row("SELECT Labour_Rate FROM Labour_Lib WHERE Labour_No = @n", "@n", intLabour)(0)))
 
