@@ -15,6 +15,20 @@ Namespace ASP
         ''' again past the pages' Catch blocks (the abort is lost, or hits a later request). Pages run as Mono
         ''' runs code outside a handler, where Response.End completes the request without the abort.
         ''' </summary>
+        ''' <summary>
+        ''' Mono writes a page's __PREVIOUSPAGE field URL-encoded (Master%20Library) and compares it with the decoded
+        ''' path, so a postback to a page under a folder with a space would count as a cross-page post (IsPostBack
+        ''' False). The posted value is decoded before the page reads it.
+        ''' </summary>
+        Private Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs) Handles Me.BeginRequest
+            Dim strPrevious As String = Request.Form("__PREVIOUSPAGE")
+            If strPrevious Is Nothing OrElse Not strPrevious.Contains("%") Then Exit Sub
+            Dim objForm As Specialized.NameValueCollection = Request.Form
+            objForm.GetType().GetMethod("Unprotect", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(objForm, Nothing)
+            objForm("__PREVIOUSPAGE") = Uri.UnescapeDataString(strPrevious)
+            objForm.GetType().GetMethod("Protect", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(objForm, Nothing)
+        End Sub
+
         Private Sub Application_PreRequestHandlerExecute(ByVal sender As Object, ByVal e As EventArgs) Handles Me.PreRequestHandlerExecute
             Dim objPage As Page = TryCast(Context.Handler, Page)
             If objPage Is Nothing Then Exit Sub

@@ -156,6 +156,8 @@ Public Class LabourEquipmentTests
         Assert.Equal(strFile, Row("SELECT Location FROM Document WHERE Doc_Type_Id = 19 AND Doc_Ref_Id = @n", "@n", intItem)(0))
         Assert.True(IO.File.Exists("/work/main/Web/Documents/Equipment/" & strFile))
         Assert.Contains("src=""../Temp/" & strFile & """", objBrowser.Body)
+        SelectNode(objBrowser, "All")
+        SelectNode(objBrowser, strItem)
         objBrowser.Post(F & "imgBtnRemoveImage", "Remove image")
         Assert.Equal(0, Query("SELECT Location FROM Document WHERE Doc_Type_Id = 19 AND Doc_Ref_Id = @n", "@n", intItem).Rows.Count)
         Assert.False(IO.File.Exists("/work/main/Web/Documents/Equipment/" & strFile))
@@ -301,7 +303,8 @@ Public Class LabourEquipmentTests
 
         objBrowser.Post(F & "imgbtnPrint", "Print")
         Assert.Contains("window.open('../ReportViewer.aspx?FileName=Labour_Rate&", objBrowser.Body)
-        Assert.Equal(590D, CDec(Row("SELECT Selected_Rate FROM MatLab_Lib_Rate WHERE Item_No = @n AND User_Name = 'engineer'", "@n", intLabour)(0)))
+        Dim drPrinted As DataRow = Row("SELECT Library_Rate, Selected_Rate FROM MatLab_Lib_Rate WHERE Item_No = @n AND User_Name = 'engineer'", "@n", intLabour)
+        Assert.Equal({590D, 580D}, {CDec(drPrinted(0)), CDec(drPrinted(1))})
         objBrowser.Post(F & "imgbtnReset", "Reset")
         Assert.Contains(">All</span>", objBrowser.Body)
         Assert.DoesNotContain("txtSelectedRate", objBrowser.Body)
