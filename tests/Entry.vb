@@ -9,6 +9,8 @@ Public Module Entry
     Public Const ConnectionString As String = "Data Source=127.0.0.1,1433;Initial Catalog=Highrise;User ID=sa;Password=highrise"
     Public Const UserId As String = "2b8d4f60-7c1e-4a93-b5d2-9e3f0a6c4b17"
     Public Const RoleId As String = "6f0e1c9a-3b7d-4e52-9a41-0c2d5e8f1a03"
+    ''' <summary>The site's folder (Web/ of this checkout), where uploads and exports land.</summary>
+    Public ReadOnly WebFolder As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Browser).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
 
     Public Function ModuleQuery(Optional ByVal strUserName As String = "engineer", Optional ByVal strUserId As String = UserId,
                                 Optional ByVal strRoleId As String = RoleId, Optional ByVal strLogId As String = "1") As String

@@ -49,7 +49,7 @@ Public Class LabourEquipmentTests
     Private Shared Function ExcelFile(ByVal objBrowser As Browser) As String
         Dim strFile As String = Regex.Match(objBrowser.Body, "ExportExcel\(\{[^)]*""FileNmae"":""Temp/([^""]+)""").Groups(1).Value
         Assert.NotEqual("", strFile)
-        Return IO.Path.Combine("/work/main/Web/Temp", strFile)
+        Return IO.Path.Combine(WebFolder, "Temp", strFile)
     End Function
 
     Private Shared Function Row(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As DataRow
@@ -154,13 +154,13 @@ Public Class LabourEquipmentTests
         Assert.Equal("Record modified successfully!", Message(objBrowser, "lblSuccessMessage"))
         Dim strFile As String = intItem & "_Equipment_dumper.png"
         Assert.Equal(strFile, Row("SELECT Location FROM Document WHERE Doc_Type_Id = 19 AND Doc_Ref_Id = @n", "@n", intItem)(0))
-        Assert.True(IO.File.Exists("/work/main/Web/Documents/Equipment/" & strFile))
+        Assert.True(IO.File.Exists(IO.Path.Combine(WebFolder, "Documents", "Equipment", strFile)))
         Assert.Contains("src=""../Temp/" & strFile & """", objBrowser.Body)
         SelectNode(objBrowser, "All")
         SelectNode(objBrowser, strItem)
         objBrowser.Post(F & "imgBtnRemoveImage", "Remove image")
         Assert.Equal(0, Query("SELECT Location FROM Document WHERE Doc_Type_Id = 19 AND Doc_Ref_Id = @n", "@n", intItem).Rows.Count)
-        Assert.False(IO.File.Exists("/work/main/Web/Documents/Equipment/" & strFile))
+        Assert.False(IO.File.Exists(IO.Path.Combine(WebFolder, "Documents", "Equipment", strFile)))
     End Sub
 
     ' ------------------------------------------------------------------ labour library (059)
