@@ -17,7 +17,7 @@ Public Class DocumentTests
         Return 100000 + CInt(DateTime.Now.Ticks \ 10000 Mod 800000000)
     End Function
 
-    Private Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(DocumentTests).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
+    Private Shared ReadOnly SiteRoot As String = WebFolder
 
     Private Shared Sub PostFile(ByVal objBrowser As Browser, ByVal strFileField As String, ByVal strFileName As String, ByVal strContent As String, ByVal ParamArray arrFields() As String)
         objBrowser.PostFile(strFileField, strFileName, Encoding.UTF8.GetBytes(strContent), arrFields)

@@ -9,7 +9,7 @@ Imports Xunit
 ''' </summary>
 Public Class ImageUploadTests
     Private Const C As String = "ImageUpload1$"
-    Private Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ImageUploadTests).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
+    Private Shared ReadOnly SiteRoot As String = WebFolder
     Private Shared ReadOnly Png As Byte() = {137, 80, 78, 71, 13, 10, 26, 10}
 
     Private Shared Function UniqueNo() As Integer

@@ -19,7 +19,7 @@ Public Class MaterialLibraryTests
     End Sub
 
     Private Const F As String = "ctl00$contentMain$"
-    Private Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(MaterialLibraryTests).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
+    Private Shared ReadOnly SiteRoot As String = WebFolder
 
     Private Shared Function OpenLibrary(ByVal strPage As String) As Browser
         Dim objBrowser As Browser = EnterModule()

@@ -13,7 +13,7 @@ Imports Xunit
 ''' </summary>
 Public Class ReraMspTests
     Private Const F As String = "ctl00$contentMain$"
-    Private Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ReraMspTests).Assembly.CodeBase).LocalPath), "..", "..", "Web"))
+    Private Shared ReadOnly SiteRoot As String = WebFolder
 
     Private Shared Function Unique(ByVal strName As String) As String
         Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
