@@ -21,7 +21,7 @@ Public Class MaterialQualityCheckDL
     ''' The caller's keys are the parameter names (@Test_Id ... @Comp_Name).
     ''' </summary>
     Public Function MaterialLibChkDelete(ByVal param As Dictionary(Of String, Object)) As Integer
-        Return objSQLHelper.ExecuteInteger("SP_Web_MaterialQualityCheck_MaterialLibChkDelete", param.Select(Function(p) SQLHelper.Param(p.Key, p.Value)).ToArray())
+        Return objSQLHelper.ExecuteInteger("SP_Web_MaterialQualityCheck_MaterialLibChkDelete", param.Select(Function(objPair) SQLHelper.Param(objPair.Key, objPair.Value)).ToArray())
     End Function
 
     Public Function CheckMaterialTestNameAvailable(ByVal TestName As String, ByVal TestId As Integer, ByVal GUID As Integer) As DataTable

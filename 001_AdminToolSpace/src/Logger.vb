@@ -56,18 +56,17 @@ Public Class Logger
         ' Log to be written to file.
         logText = String.Format("{0:yyyy-MM-dd hh:mm:ss} __ {1}", System.DateTime.Now, strContent)
 
-        ' One writer at a time: requests running together share the day's file.
         SyncLock padlock
-        If Not File.Exists(filePath) Then
-            ' Create a file to write to.
-            Using sw As StreamWriter = File.CreateText(filePath)
-                sw.WriteLine(logText)
-            End Using
-        Else
-            Using sr As StreamWriter = File.AppendText(filePath)
-                sr.WriteLine(logText)
-            End Using
-        End If
+            If Not File.Exists(filePath) Then
+                ' Create a file to write to.
+                Using sw As StreamWriter = File.CreateText(filePath)
+                    sw.WriteLine(logText)
+                End Using
+            Else
+                Using sr As StreamWriter = File.AppendText(filePath)
+                    sr.WriteLine(logText)
+                End Using
+            End If
         End SyncLock
 
     End Sub

@@ -63,7 +63,7 @@ Public Class Services
                 If (sqlEx IsNot Nothing) Then
                     If (sqlEx.Number >= 50000) Then
 
-                        Return sqlEx.Errors(0).Message ' Mono's SqlClient repeats the message in sqlEx.Message
+                        Return sqlEx.Errors(0).Message
                     End If
                 End If
             End If
@@ -138,7 +138,7 @@ Public Class Services
                         End If
 
 
-                        Return sqlEx.Errors(0).Message ' Mono's SqlClient repeats the message in sqlEx.Message
+                        Return sqlEx.Errors(0).Message
                     End If
                 End If
             End If

@@ -154,14 +154,14 @@ Partial Class Master_Library_EquipmentLibrary
                 If objSelectedNode IsNot Nothing Then
                     ValueText = objSelectedNode.Value.Split(";")
                     If ValueText(2).ToString().Trim() = hdnSearchNodeTreeID.Value.ToString().Trim() Then
-                    HdEquipmentID.Value = Convert.ToInt32(ValueText(1))
-                    hdSelectedNode.Value = Convert.ToInt32(ValueText(1))
-                    intNodeValue = Convert.ToInt32(ValueText(1))
-                    hdChildCount.Value = objSelectedNode.ChildNodes.Count
-                    hdNodeType.Value = Convert.ToInt32(ValueText(0))
-                    hdNodePath.Value = objSelectedNode.ValuePath
-                    strSearchNodeTreeID = ValueText(2).ToString().Trim()
-                    hdnSelectedNodeTreeID.Value = strSearchNodeTreeID
+                        HdEquipmentID.Value = Convert.ToInt32(ValueText(1))
+                        hdSelectedNode.Value = Convert.ToInt32(ValueText(1))
+                        intNodeValue = Convert.ToInt32(ValueText(1))
+                        hdChildCount.Value = objSelectedNode.ChildNodes.Count
+                        hdNodeType.Value = Convert.ToInt32(ValueText(0))
+                        hdNodePath.Value = objSelectedNode.ValuePath
+                        strSearchNodeTreeID = ValueText(2).ToString().Trim()
+                        hdnSelectedNodeTreeID.Value = strSearchNodeTreeID
 
                         DisplayData()
                         lblGroupHead.Text = "Edit Group"

@@ -59,8 +59,6 @@ Partial Class Login
     Private count As Integer = 0
     Protected Sub Login1_LoggingIn(ByVal sender As Object, _
   ByVal e As LoginCancelEventArgs) Handles Login1.LoggingIn
-        ' Every case below ends in its own redirect; cancelling keeps the Login control from validating and
-        ' redirecting after it when the host lets the code run on past Response.Redirect.
         e.Cancel = True
         Try
             Dim dadal As New DataAccessLayer.DataAccess

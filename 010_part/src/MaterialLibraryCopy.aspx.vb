@@ -1420,7 +1420,6 @@ Partial Class Master_Library_MaterialLibraryCopy
 
                 Dim intAttchNo As Integer
                 Try
-                    ' Recorded once, under its renamed file, by SaveImage in the save below.
 
                 Catch ex As Exception
 

@@ -18,8 +18,7 @@ Partial Class Pager
     Dim TableDimension As String
     Dim ControlNm As String
     ''' <summary>
-    ''' This value lives in a field, not ViewState. Page_Load sets it only on the first request, so
-    ''' on a postback it is 0 unless the host sets it again.
+    ''' This value lives in a field, not ViewState: 3 on every request unless the host sets it.
     ''' </summary>
     Public Property PagerViewRange() As Integer
         Get

@@ -27,10 +27,10 @@ Public Class GridviewUsercontrol
 
     Public Sub SaveGridControl()
         Dim dt As DataTable = CType(ViewState("GridData"), DataTable)
-        For i As Integer = 0 To dt.Rows.Count - 1
-            For c As Integer = 0 To dt.Columns.Count - 1
-                Dim ddl As DropDownList = TryCast(tblGrid.FindControl("ddl_" & i & "_" & c), DropDownList)
-                If ddl IsNot Nothing AndAlso ddl.SelectedItem IsNot Nothing Then dt.Rows(i)(c) = ddl.SelectedItem.Text
+        For intRow As Integer = 0 To dt.Rows.Count - 1
+            For intColumn As Integer = 0 To dt.Columns.Count - 1
+                Dim ddl As DropDownList = TryCast(tblGrid.FindControl("ddl_" & intRow & "_" & intColumn), DropDownList)
+                If ddl IsNot Nothing AndAlso ddl.SelectedItem IsNot Nothing Then dt.Rows(intRow)(intColumn) = ddl.SelectedItem.Text
             Next
         Next
         ViewState("GridData") = dt
@@ -44,30 +44,30 @@ Public Class GridviewUsercontrol
             objHeader.Cells.Add(New TableHeaderCell() With {.Text = HttpUtility.HtmlEncode(objColumn.ColumnName)})
         Next
         tblGrid.Rows.Add(objHeader)
-        For i As Integer = 0 To dt.Rows.Count - 1
+        For intRow As Integer = 0 To dt.Rows.Count - 1
             Dim objRow As New TableRow()
             tblGrid.Rows.Add(objRow)
-            For c As Integer = 0 To dt.Columns.Count - 1
+            For intColumn As Integer = 0 To dt.Columns.Count - 1
                 Dim objCell As New TableCell()
                 objRow.Cells.Add(objCell)
-                If IsYesNoColumn(dt, c) Then
-                    Dim ddl As New DropDownList() With {.ID = "ddl_" & i & "_" & c}
+                If IsYesNoColumn(dt, intColumn) Then
+                    Dim ddl As New DropDownList() With {.ID = "ddl_" & intRow & "_" & intColumn}
                     objCell.Controls.Add(ddl)
                     If blnBind Then
-                        RaiseEvent SetDropDownListDataSource(ddl, i, c, dt)
+                        RaiseEvent SetDropDownListDataSource(ddl, intRow, intColumn, dt)
                         ddl.DataBind()
                     End If
                 Else
-                    objCell.Text = HttpUtility.HtmlEncode(Convert.ToString(dt.Rows(i)(c)))
+                    objCell.Text = HttpUtility.HtmlEncode(Convert.ToString(dt.Rows(intRow)(intColumn)))
                 End If
             Next
         Next
     End Sub
 
-    Private Function IsYesNoColumn(ByVal dt As DataTable, ByVal c As Integer) As Boolean
-        If dt.Columns(c).DataType IsNot GetType(String) Then Return False
+    Private Function IsYesNoColumn(ByVal dt As DataTable, ByVal intColumn As Integer) As Boolean
+        If dt.Columns(intColumn).DataType IsNot GetType(String) Then Return False
         For Each objRow As DataRow In dt.Rows
-            If Not IsDBNull(objRow(c)) AndAlso objRow(c).ToString() <> "Y" AndAlso objRow(c).ToString() <> "N" Then Return False
+            If Not IsDBNull(objRow(intColumn)) AndAlso objRow(intColumn).ToString() <> "Y" AndAlso objRow(intColumn).ToString() <> "N" Then Return False
         Next
         Return True
     End Function

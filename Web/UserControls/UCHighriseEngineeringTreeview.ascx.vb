@@ -115,36 +115,55 @@ Public Class UCHighriseEngineeringTreeview
         Dim enmLeaf, enmGroup As enumNodeTypes
         If TypeOf objRow Is ProjectTask Then
             Dim objTask As ProjectTask = objRow
-            strName = objTask.tasknm : strNo = objTask.TaskNo : strTreeID = objTask.Tree_Id
+            strName = objTask.tasknm
+            strNo = objTask.TaskNo
+            strTreeID = objTask.Tree_Id
             blnGroup = (objTask.Task_Type = enumNodeTypes.TaskGroup)
-            enmLeaf = enumNodeTypes.Task : enmGroup = enumNodeTypes.TaskGroup
+            enmLeaf = enumNodeTypes.Task
+            enmGroup = enumNodeTypes.TaskGroup
         ElseIf TypeOf objRow Is Labour Then
             Dim objLabour As Labour = objRow
-            strName = objLabour.LabourName : strNo = objLabour.LabourNo : strTreeID = objLabour.TreeID
+            strName = objLabour.LabourName
+            strNo = objLabour.LabourNo
+            strTreeID = objLabour.TreeID
             blnGroup = (objLabour.LabourChildNo > 0)
-            enmLeaf = enumNodeTypes.Labour : enmGroup = enumNodeTypes.LabourGroup
+            enmLeaf = enumNodeTypes.Labour
+            enmGroup = enumNodeTypes.LabourGroup
         ElseIf TypeOf objRow Is MaterialLibrary Then
             Dim objMaterial As MaterialLibrary = objRow
-            strName = objMaterial.MaterialName : strNo = objMaterial.MaterialNo : strTreeID = objMaterial.TreeId
+            strName = objMaterial.MaterialName
+            strNo = objMaterial.MaterialNo
+            strTreeID = objMaterial.TreeId
             blnGroup = (objMaterial.Librarychildpresent > 0)
-            enmLeaf = enumNodeTypes.Material : enmGroup = enumNodeTypes.MaterialGroup
+            enmLeaf = enumNodeTypes.Material
+            enmGroup = enumNodeTypes.MaterialGroup
         ElseIf TypeOf objRow Is EquipmentLibrary Then
             Dim objEquipment As EquipmentLibrary = objRow
-            strName = objEquipment.EquipName : strNo = objEquipment.EquipNo : strTreeID = objEquipment.TreeId
+            strName = objEquipment.EquipName
+            strNo = objEquipment.EquipNo
+            strTreeID = objEquipment.TreeId
             blnGroup = (objEquipment.LibChildNo > 0)
-            enmLeaf = enumNodeTypes.Equipment : enmGroup = enumNodeTypes.EquipmentGroup
+            enmLeaf = enumNodeTypes.Equipment
+            enmGroup = enumNodeTypes.EquipmentGroup
         ElseIf TypeOf objRow Is QualityCheck Then
             Dim objQC As QualityCheck = objRow
-            strName = objQC.QCName : strNo = objQC.QCLibId : strTreeID = objQC.TreeId
+            strName = objQC.QCName
+            strNo = objQC.QCLibId
+            strTreeID = objQC.TreeId
             blnGroup = (objQC.QCTypeId = 1)
-            enmLeaf = enumNodeTypes.QualityCheck : enmGroup = enumNodeTypes.QualityCheckGroup
+            enmLeaf = enumNodeTypes.QualityCheck
+            enmGroup = enumNodeTypes.QualityCheckGroup
         ElseIf TypeOf objRow Is Requisition Then
             Dim objRequisition As Requisition = objRow
-            strName = objRequisition.RequisitionName : strNo = objRequisition.RequisitionID : strTreeID = objRequisition.TreeID
+            strName = objRequisition.RequisitionName
+            strNo = objRequisition.RequisitionID
+            strTreeID = objRequisition.TreeID
             enmLeaf = enumNodeTypes.Requisition
         ElseIf TypeOf objRow Is WorkOrder Then
             Dim objWorkOrder As WorkOrder = objRow
-            strName = objWorkOrder.WorkOrderName : strNo = objWorkOrder.WONo : strTreeID = objWorkOrder.TreeID
+            strName = objWorkOrder.WorkOrderName
+            strNo = objWorkOrder.WONo
+            strTreeID = objWorkOrder.TreeID
             enmLeaf = enumNodeTypes.WorkOrder
         End If
 

@@ -36,19 +36,19 @@ Public Class TabContainer
 
     Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
         writer.RenderBeginTag(HtmlTextWriterTag.Div)
-        For i As Integer = 0 To Controls.Count - 1
-            Dim tab As TabPanel = TryCast(Controls(i), TabPanel)
+        For intIndex As Integer = 0 To Controls.Count - 1
+            Dim tab As TabPanel = TryCast(Controls(intIndex), TabPanel)
             If tab Is Nothing OrElse Not tab.Visible Then Continue For
-            writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "var d=document.getElementById('" & ClientID & "').children;for(var i=1;i<d.length-1;i++)d[i].style.display='none';document.getElementById('" & tab.ClientID & "').style.display='block';document.getElementById('" & ClientID & "_state').value='" & i & "';")
+            writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "var d=document.getElementById('" & ClientID & "').children;for(var i=1;i<d.length-1;i++)d[i].style.display='none';document.getElementById('" & tab.ClientID & "').style.display='block';document.getElementById('" & ClientID & "_state').value='" & intIndex & "';")
             writer.RenderBeginTag(HtmlTextWriterTag.Span)
             writer.WriteEncodedText(tab.HeaderText)
             writer.RenderEndTag()
         Next
         writer.RenderEndTag()
-        For i As Integer = 0 To Controls.Count - 1
-            Dim tab As TabPanel = TryCast(Controls(i), TabPanel)
+        For intIndex As Integer = 0 To Controls.Count - 1
+            Dim tab As TabPanel = TryCast(Controls(intIndex), TabPanel)
             If tab Is Nothing Then Continue For
-            tab.Style("display") = If(i = ActiveTabIndex, "block", "none")
+            tab.Style("display") = If(intIndex = ActiveTabIndex, "block", "none")
             tab.RenderControl(writer)
         Next
         writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden")

@@ -83,7 +83,7 @@ Namespace CrystalReports.Engine
         ' A name not yet seen is added, since no report file lists the formulas.
         Default Public ReadOnly Property Item(ByVal fieldName As String) As FormulaFieldDefinition
             Get
-                Dim field As FormulaFieldDefinition = mobjFields.Find(Function(f) String.Equals(f.Name, fieldName, StringComparison.OrdinalIgnoreCase))
+                Dim field As FormulaFieldDefinition = mobjFields.Find(Function(objField) String.Equals(objField.Name, fieldName, StringComparison.OrdinalIgnoreCase))
                 If field Is Nothing Then
                     field = New FormulaFieldDefinition(fieldName)
                     mobjFields.Add(field)

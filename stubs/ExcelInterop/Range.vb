@@ -127,16 +127,16 @@ Public Class Border
 
     ' The cells along this edge and their border item on that side.
     Private Function EdgeItem() As ExcelBorderItem
-        Dim r As Range = mobjRange
+        Dim objRange As Range = mobjRange
         Select Case mintIndex
             Case XlBordersIndex.xlEdgeTop
-                Return r.Sheet.Sheet.Cells(r.Row1, r.Col1, r.Row1, r.Col2).Style.Border.Top
+                Return objRange.Sheet.Sheet.Cells(objRange.Row1, objRange.Col1, objRange.Row1, objRange.Col2).Style.Border.Top
             Case XlBordersIndex.xlEdgeLeft
-                Return r.Sheet.Sheet.Cells(r.Row1, r.Col1, r.Row2, r.Col1).Style.Border.Left
+                Return objRange.Sheet.Sheet.Cells(objRange.Row1, objRange.Col1, objRange.Row2, objRange.Col1).Style.Border.Left
             Case XlBordersIndex.xlEdgeRight
-                Return r.Sheet.Sheet.Cells(r.Row1, r.Col2, r.Row2, r.Col2).Style.Border.Right
+                Return objRange.Sheet.Sheet.Cells(objRange.Row1, objRange.Col2, objRange.Row2, objRange.Col2).Style.Border.Right
             Case Else
-                Return r.Sheet.Sheet.Cells(r.Row2, r.Col1, r.Row2, r.Col2).Style.Border.Bottom
+                Return objRange.Sheet.Sheet.Cells(objRange.Row2, objRange.Col1, objRange.Row2, objRange.Col2).Style.Border.Bottom
         End Select
     End Function
 

@@ -53,7 +53,7 @@ Public Class Sheets
     ' A number counts from 1; a name is matched without regard to case, as in Excel.
     Default Public ReadOnly Property Item(ByVal Index As Object) As Object
         Get
-            If TypeOf Index Is String Then Return List.Find(Function(s) String.Equals(s.Sheet.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
+            If TypeOf Index Is String Then Return List.Find(Function(objSheet) String.Equals(objSheet.Sheet.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
             Return List(CInt(Index) - 1)
         End Get
     End Property

@@ -13,8 +13,8 @@ Namespace ServiceStandIns
             Using objConnection As New SqlConnection(ConfigurationManager.ConnectionStrings("ApplicationServices").ConnectionString)
                 Dim objCommand As New SqlCommand(strProcedure, objConnection)
                 objCommand.CommandType = CommandType.StoredProcedure
-                For i As Integer = 0 To arrNameValues.Length - 1 Step 2
-                    objCommand.Parameters.AddWithValue(arrNameValues(i), If(arrNameValues(i + 1) Is Nothing, DBNull.Value, arrNameValues(i + 1)))
+                For intIndex As Integer = 0 To arrNameValues.Length - 1 Step 2
+                    objCommand.Parameters.AddWithValue(arrNameValues(intIndex), If(arrNameValues(intIndex + 1) Is Nothing, DBNull.Value, arrNameValues(intIndex + 1)))
                 Next
                 Using objAdapter As New SqlDataAdapter(objCommand)
                     objAdapter.Fill(dsResult)

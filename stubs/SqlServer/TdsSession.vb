@@ -25,13 +25,13 @@ Public Class TdsSession
     Private objDb As MySqlConnection
     Private intPacketSize As Integer = 4096
     Private ReadOnly objReply As New MemoryStream()
-    Private ReadOnly w As BinaryWriter
+    Private ReadOnly objWriter As BinaryWriter
 
     Public Sub New(ByVal objTcpClient As TcpClient, ByVal strConnection As String)
         objClient = objTcpClient
         objStream = objTcpClient.GetStream()
         strMariaDb = strConnection
-        w = New BinaryWriter(objReply, Encoding.Unicode)
+        objWriter = New BinaryWriter(objReply, Encoding.Unicode)
     End Sub
 
     Public Sub Run()
@@ -41,11 +41,16 @@ Public Class TdsSession
                 Dim arrMessage As Byte() = ReadMessage(bytType)
                 If arrMessage Is Nothing Then Exit Do
                 Select Case bytType
-                    Case &H12 : PreLogin()
-                    Case &H10 : Login(arrMessage)
-                    Case &H1 : Batch(arrMessage)
-                    Case &H3 : Rpc(arrMessage)
-                    Case &H6 : Done(&HFD, &H20, 0, 0) ' attention: acknowledged, nothing is running
+                    Case &H12
+                        PreLogin()
+                    Case &H10
+                        Login(arrMessage)
+                    Case &H1
+                        Batch(arrMessage)
+                    Case &H3
+                        Rpc(arrMessage)
+                    Case &H6 ' attention: acknowledged, nothing is running
+                        Done(&HFD, &H20, 0, 0)
                     Case Else
                         ErrorToken(0, "TDS request type 0x" & bytType.ToString("X2") & " is not handled", "")
                         Done(&HFD, DoneError, 0, 0)
@@ -116,39 +121,39 @@ Public Class TdsSession
 
 #Region "Tokens"
     Private Sub BVarChar(ByVal strValue As String)
-        w.Write(CByte(strValue.Length))
-        w.Write(Encoding.Unicode.GetBytes(strValue))
+        objWriter.Write(CByte(strValue.Length))
+        objWriter.Write(Encoding.Unicode.GetBytes(strValue))
     End Sub
 
     Private Sub UsVarChar(ByVal strValue As String)
-        w.Write(CUShort(strValue.Length))
-        w.Write(Encoding.Unicode.GetBytes(strValue))
+        objWriter.Write(CUShort(strValue.Length))
+        objWriter.Write(Encoding.Unicode.GetBytes(strValue))
     End Sub
 
     ''' <summary>
     ''' Writes a token whose body starts with its own two-byte length.
     ''' </summary>
     Private Sub LengthToken(ByVal bytToken As Byte, ByVal objBody As Action)
-        w.Write(bytToken)
+        objWriter.Write(bytToken)
         Dim lngAt As Long = objReply.Position
-        w.Write(CUShort(0))
+        objWriter.Write(CUShort(0))
         objBody()
         Dim lngEnd As Long = objReply.Position
         objReply.Position = lngAt
-        w.Write(CUShort(lngEnd - lngAt - 2))
+        objWriter.Write(CUShort(lngEnd - lngAt - 2))
         objReply.Position = lngEnd
     End Sub
 
     Private Sub Done(ByVal bytToken As Byte, ByVal intStatus As Integer, ByVal intCommand As Integer, ByVal lngRows As Long)
-        w.Write(bytToken)
-        w.Write(CUShort(intStatus))
-        w.Write(CUShort(intCommand))
-        w.Write(lngRows)
+        objWriter.Write(bytToken)
+        objWriter.Write(CUShort(intStatus))
+        objWriter.Write(CUShort(intCommand))
+        objWriter.Write(lngRows)
     End Sub
 
     Private Sub EnvChange(ByVal bytType As Byte, ByVal strNew As String, ByVal strOld As String)
         LengthToken(&HE3, Sub()
-                              w.Write(bytType)
+                              objWriter.Write(bytType)
                               BVarChar(strNew)
                               BVarChar(strOld)
                           End Sub)
@@ -156,13 +161,13 @@ Public Class TdsSession
 
     Private Sub ErrorToken(ByVal intNumber As Integer, ByVal strMessage As String, ByVal strProcedure As String, Optional ByVal bytClass As Byte = 16)
         LengthToken(&HAA, Sub()
-                              w.Write(intNumber)
-                              w.Write(CByte(1))
-                              w.Write(bytClass)
+                              objWriter.Write(intNumber)
+                              objWriter.Write(CByte(1))
+                              objWriter.Write(bytClass)
                               UsVarChar(strMessage)
                               BVarChar("127.0.0.1")
                               BVarChar(strProcedure)
-                              w.Write(1)
+                              objWriter.Write(1)
                           End Sub)
     End Sub
 
@@ -185,22 +190,22 @@ Public Class TdsSession
             If objReader.FieldCount > 0 Then
                 Dim lstColumns = objReader.GetColumnSchema()
                 Dim arrTypes(lstColumns.Count - 1) As TdsType
-                w.Write(CByte(&H81))
-                w.Write(CUShort(lstColumns.Count))
-                For i As Integer = 0 To lstColumns.Count - 1
-                    arrTypes(i) = TdsType.ForColumn(lstColumns(i))
-                    w.Write(0UI)
-                    w.Write(CUShort(1))
-                    arrTypes(i).WriteInfo(w)
-                    BVarChar(lstColumns(i).ColumnName)
+                objWriter.Write(CByte(&H81))
+                objWriter.Write(CUShort(lstColumns.Count))
+                For intColumn As Integer = 0 To lstColumns.Count - 1
+                    arrTypes(intColumn) = TdsType.ForColumn(lstColumns(intColumn))
+                    objWriter.Write(0UI)
+                    objWriter.Write(CUShort(1))
+                    arrTypes(intColumn).WriteInfo(objWriter)
+                    BVarChar(lstColumns(intColumn).ColumnName)
                 Next
                 Dim lngRows As Long = 0
                 While objReader.Read()
                     Dim lngRowAt As Long = objReply.Position
                     Try
-                        w.Write(CByte(&HD1))
-                        For i As Integer = 0 To arrTypes.Length - 1
-                            arrTypes(i).WriteValue(w, objReader.GetValue(i))
+                        objWriter.Write(CByte(&HD1))
+                        For intColumn As Integer = 0 To arrTypes.Length - 1
+                            arrTypes(intColumn).WriteValue(objWriter, objReader.GetValue(intColumn))
                         Next
                     Catch
                         objReply.SetLength(lngRowAt) ' no half row before the ERROR token
@@ -219,13 +224,13 @@ Public Class TdsSession
         ' Options VERSION, ENCRYPTION (0x02: not supported), INSTOPT, MARS, then their data from offset 21.
         Dim arrOptions As Byte() = {0, 0, 21, 0, 6, 1, 0, 27, 0, 1, 2, 0, 28, 0, 1, 4, 0, 29, 0, 1, &HFF,
                                     11, 0, 0, 0, 0, 0, 2, 0, 0}
-        w.Write(arrOptions)
+        objWriter.Write(arrOptions)
     End Sub
 
-    Private Sub Login(ByVal m As Byte())
-        Dim intRequested As Integer = BitConverter.ToInt32(m, 8)
+    Private Sub Login(ByVal arrMessage As Byte())
+        Dim intRequested As Integer = BitConverter.ToInt32(arrMessage, 8)
         If intRequested >= 512 AndAlso intRequested <= 32767 Then intPacketSize = intRequested
-        Dim strDatabase As String = Encoding.Unicode.GetString(m, BitConverter.ToUInt16(m, 68), BitConverter.ToUInt16(m, 70) * 2)
+        Dim strDatabase As String = Encoding.Unicode.GetString(arrMessage, BitConverter.ToUInt16(arrMessage, 68), BitConverter.ToUInt16(arrMessage, 70) * 2)
         Try
             Dim objBuilder As New MySqlConnectionStringBuilder(strMariaDb)
             objBuilder.Database = strDatabase
@@ -238,16 +243,16 @@ Public Class TdsSession
         End Try
         EnvChange(1, strDatabase, "master")
         LengthToken(&HAD, Sub()
-                              w.Write(CByte(1))
-                              w.Write(New Byte() {&H74, 0, 0, 4})
+                              objWriter.Write(CByte(1))
+                              objWriter.Write(New Byte() {&H74, 0, 0, 4})
                               BVarChar("SQL Server stand-in")
-                              w.Write(New Byte() {11, 0, 0, 0})
+                              objWriter.Write(New Byte() {11, 0, 0, 0})
                           End Sub)
         LengthToken(&HE3, Sub()
-                              w.Write(CByte(7))
-                              w.Write(CByte(5))
-                              w.Write(New TdsType().Collation)
-                              w.Write(CByte(0))
+                              objWriter.Write(CByte(7))
+                              objWriter.Write(CByte(5))
+                              objWriter.Write(New TdsType().Collation)
+                              objWriter.Write(CByte(0))
                           End Sub)
         EnvChange(4, intPacketSize.ToString(), "4096")
         Done(&HFD, 0, 0, 0)
@@ -256,15 +261,15 @@ Public Class TdsSession
     ''' <summary>
     ''' A reader over the request after its ALL_HEADERS block.
     ''' </summary>
-    Private Shared Function RequestReader(ByVal m As Byte()) As BinaryReader
-        Dim r As New BinaryReader(New MemoryStream(m), Encoding.Unicode)
-        r.BaseStream.Position = r.ReadInt32()
-        Return r
+    Private Shared Function RequestReader(ByVal arrMessage As Byte()) As BinaryReader
+        Dim objRequest As New BinaryReader(New MemoryStream(arrMessage), Encoding.Unicode)
+        objRequest.BaseStream.Position = objRequest.ReadInt32()
+        Return objRequest
     End Function
 
-    Private Sub Batch(ByVal m As Byte())
-        Dim r As BinaryReader = RequestReader(m)
-        Dim strSql As String = Encoding.Unicode.GetString(r.ReadBytes(CInt(r.BaseStream.Length - r.BaseStream.Position)))
+    Private Sub Batch(ByVal arrMessage As Byte())
+        Dim objRequest As BinaryReader = RequestReader(arrMessage)
+        Dim strSql As String = Encoding.Unicode.GetString(objRequest.ReadBytes(CInt(objRequest.BaseStream.Length - objRequest.BaseStream.Position)))
         Try
             Using objCommand As New MySqlCommand(strSql, objDb)
                 Using objReader As MySqlDataReader = objCommand.ExecuteReader()
@@ -279,28 +284,28 @@ Public Class TdsSession
         End Try
     End Sub
 
-    Private Sub Rpc(ByVal m As Byte())
-        Dim r As BinaryReader = RequestReader(m)
-        Dim intNameLength As Integer = r.ReadUInt16()
+    Private Sub Rpc(ByVal arrMessage As Byte())
+        Dim objRequest As BinaryReader = RequestReader(arrMessage)
+        Dim intNameLength As Integer = objRequest.ReadUInt16()
         Dim strProcedure As String = "sp_executesql"
         If intNameLength <> &HFFFF Then
-            strProcedure = Encoding.Unicode.GetString(r.ReadBytes(intNameLength * 2))
+            strProcedure = Encoding.Unicode.GetString(objRequest.ReadBytes(intNameLength * 2))
             strProcedure = strProcedure.Substring(strProcedure.LastIndexOf("."c) + 1).Trim("["c, "]"c)
-        ElseIf r.ReadUInt16() <> 10 Then
+        ElseIf objRequest.ReadUInt16() <> 10 Then
             ErrorToken(2812, "Only named stored procedures and sp_executesql are handled", "")
             Done(&HFE, DoneError, 0, 0)
             Return
         End If
-        r.ReadUInt16() ' option flags
+        objRequest.ReadUInt16() ' option flags
         Dim lstParameters As New List(Of RpcParameter)
         Try
-            While r.BaseStream.Position < r.BaseStream.Length
-                Dim bytNameLength As Byte = r.ReadByte()
+            While objRequest.BaseStream.Position < objRequest.BaseStream.Length
+                Dim bytNameLength As Byte = objRequest.ReadByte()
                 If bytNameLength = &H80 OrElse bytNameLength = &HFF Then Exit While ' a second RPC in the batch is not handled
-                Dim objParameter As New RpcParameter With {.Name = Encoding.Unicode.GetString(r.ReadBytes(bytNameLength * 2))}
-                objParameter.IsOutput = (r.ReadByte() And &H1) <> 0
-                objParameter.Type = TdsType.Read(r)
-                objParameter.Value = objParameter.Type.ReadValue(r)
+                Dim objParameter As New RpcParameter With {.Name = Encoding.Unicode.GetString(objRequest.ReadBytes(bytNameLength * 2))}
+                objParameter.IsOutput = (objRequest.ReadByte() And &H1) <> 0
+                objParameter.Type = TdsType.Read(objRequest)
+                objParameter.Value = objParameter.Type.ReadValue(objRequest)
                 lstParameters.Add(objParameter)
             End While
             If intNameLength = &HFFFF Then
@@ -319,15 +324,15 @@ Public Class TdsSession
     ''' </summary>
     Private Sub ExecuteSql(ByVal lstParameters As List(Of RpcParameter))
         Using objCommand As New MySqlCommand(CStr(lstParameters(0).Value), objDb)
-            For i As Integer = 2 To lstParameters.Count - 1
-                objCommand.Parameters.AddWithValue(lstParameters(i).Name, lstParameters(i).Value)
+            For intIndex As Integer = 2 To lstParameters.Count - 1
+                objCommand.Parameters.AddWithValue(lstParameters(intIndex).Name, lstParameters(intIndex).Value)
             Next
             Using objReader As MySqlDataReader = objCommand.ExecuteReader()
                 ResultSets(objReader, &HFF)
             End Using
         End Using
-        w.Write(CByte(&H79))
-        w.Write(0)
+        objWriter.Write(CByte(&H79))
+        objWriter.Write(0)
         Done(&HFE, 0, 0, 0)
     End Sub
 
@@ -355,7 +360,7 @@ Public Class TdsSession
 
         Dim arrBound(lstNames.Count - 1) As RpcParameter
         For Each objParameter As RpcParameter In lstParameters
-            Dim intIndex As Integer = lstNames.FindIndex(Function(s) String.Equals(s, "p_" & objParameter.Name.TrimStart("@"c), StringComparison.OrdinalIgnoreCase))
+            Dim intIndex As Integer = lstNames.FindIndex(Function(strName) String.Equals(strName, "p_" & objParameter.Name.TrimStart("@"c), StringComparison.OrdinalIgnoreCase))
             If intIndex < 0 Then
                 ErrorToken(8145, objParameter.Name & " is not a parameter for procedure " & strProcedure & ".", strProcedure)
                 Done(&HFE, DoneError, 0, 0)
@@ -368,14 +373,14 @@ Public Class TdsSession
         Dim sbSql As New StringBuilder()
         Dim lstArguments As New List(Of String)
         Dim lstOutputs As New List(Of String)
-        For i As Integer = 0 To lstNames.Count - 1
-            objCall.Parameters.AddWithValue("@a" & i, If(arrBound(i) Is Nothing, DBNull.Value, arrBound(i).Value))
-            If lstModes(i) = "IN" Then
-                lstArguments.Add("@a" & i)
+        For intPosition As Integer = 0 To lstNames.Count - 1
+            objCall.Parameters.AddWithValue("@a" & intPosition, If(arrBound(intPosition) Is Nothing, DBNull.Value, arrBound(intPosition).Value))
+            If lstModes(intPosition) = "IN" Then
+                lstArguments.Add("@a" & intPosition)
             Else
-                sbSql.Append("SET @_o" & i & " = @a" & i & "; ")
-                lstArguments.Add("@_o" & i)
-                lstOutputs.Add("@_o" & i)
+                sbSql.Append("SET @_o" & intPosition & " = @a" & intPosition & "; ")
+                lstArguments.Add("@_o" & intPosition)
+                lstOutputs.Add("@_o" & intPosition)
             End If
         Next
         sbSql.Append("CALL `" & strProcedure.Replace("`", "``") & "`(" & String.Join(", ", lstArguments) & ")")
@@ -389,28 +394,28 @@ Public Class TdsSession
             Using objSelect As New MySqlCommand("SELECT " & String.Join(", ", lstOutputs), objDb)
                 Using objReader As MySqlDataReader = objSelect.ExecuteReader()
                     objReader.Read()
-                    For i As Integer = 0 To lstOutputs.Count - 1
-                        dicOutputs(CInt(lstOutputs(i).Substring(3))) = objReader.GetValue(i)
+                    For intOutput As Integer = 0 To lstOutputs.Count - 1
+                        dicOutputs(CInt(lstOutputs(intOutput).Substring(3))) = objReader.GetValue(intOutput)
                     Next
                 End Using
             End Using
         End If
 
-        Dim intReturn As Integer = lstNames.FindIndex(Function(s) String.Equals(s, "p_ReturnValue", StringComparison.OrdinalIgnoreCase))
-        w.Write(CByte(&H79))
-        w.Write(If(dicOutputs.ContainsKey(intReturn) AndAlso dicOutputs(intReturn) IsNot DBNull.Value, Convert.ToInt32(dicOutputs(intReturn)), 0))
+        Dim intReturn As Integer = lstNames.FindIndex(Function(strName) String.Equals(strName, "p_ReturnValue", StringComparison.OrdinalIgnoreCase))
+        objWriter.Write(CByte(&H79))
+        objWriter.Write(If(dicOutputs.ContainsKey(intReturn) AndAlso dicOutputs(intReturn) IsNot DBNull.Value, Convert.ToInt32(dicOutputs(intReturn)), 0))
         For intOrdinal As Integer = 0 To lstParameters.Count - 1
             Dim objParameter As RpcParameter = lstParameters(intOrdinal)
             If Not objParameter.IsOutput Then Continue For
             Dim intIndex As Integer = Array.IndexOf(arrBound, objParameter)
-            w.Write(CByte(&HAC))
-            w.Write(CUShort(intOrdinal))
+            objWriter.Write(CByte(&HAC))
+            objWriter.Write(CUShort(intOrdinal))
             BVarChar(objParameter.Name)
-            w.Write(CByte(1))
-            w.Write(0UI)
-            w.Write(CUShort(0))
-            objParameter.Type.WriteInfo(w)
-            objParameter.Type.WriteValue(w, If(dicOutputs.ContainsKey(intIndex), dicOutputs(intIndex), objParameter.Value))
+            objWriter.Write(CByte(1))
+            objWriter.Write(0UI)
+            objWriter.Write(CUShort(0))
+            objParameter.Type.WriteInfo(objWriter)
+            objParameter.Type.WriteValue(objWriter, If(dicOutputs.ContainsKey(intIndex), dicOutputs(intIndex), objParameter.Value))
         Next
         Done(&HFE, 0, 0, 0)
     End Sub
