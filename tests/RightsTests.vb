@@ -65,6 +65,31 @@ Public Class RightsTests
     End Sub
 
     <Fact>
+    Public Sub PageGuardEndsAStrangersAndARefusedRolesRequest()
+        Dim objRequest As Net.HttpWebRequest = CType(Net.WebRequest.Create(Browser.Site & "Transactions/MenuRights.aspx"), Net.HttpWebRequest)
+        objRequest.AllowAutoRedirect = False
+        Using objResponse As Net.WebResponse = objRequest.GetResponse(), objReader As New IO.StreamReader(objResponse.GetResponseStream())
+            Assert.DoesNotContain("imgSaveRights", objReader.ReadToEnd())
+        End Using
+
+        Dim objAdmin As Browser = EnterModule()
+        objAdmin.Open("Transactions/MenuRights.aspx")
+        Dim arrHeads As String() = Regex.Matches(objAdmin.Body, "<th>([^<]*)</th>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
+        Dim strField As String = RightField(objAdmin.Body, 124, Array.IndexOf(arrHeads, "Engineer"))
+        Dim objStranger As New Browser() With {.Url = objAdmin.Url, .Body = objAdmin.Body}
+        objStranger.PostBack(Form & "imgSaveRights", "", strField, "2")
+        Assert.Contains("/highrise/Login.aspx", objStranger.Url)
+        Query("UPDATE Role_Menu_Right SET Has_Right = 0 WHERE Role_Id = @Role AND Menu_Id = 128", "@Role", RoleId)
+        Try
+            objAdmin.PostBack(Form & "imgSaveRights", "", strField, "2")
+            Assert.Contains("/AccessDenied.aspx", objAdmin.Url)
+        Finally
+            Query("UPDATE Role_Menu_Right SET Has_Right = 1 WHERE Role_Id = @Role AND Menu_Id = 128", "@Role", RoleId)
+        End Try
+        Assert.Equal(1, CInt(Query("SELECT Has_Right FROM Role_Menu_Right WHERE Role_Id = @Role AND Menu_Id = 124", "@Role", RoleId).Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub SignedInUserChangesOwnPasswordFromTheMasterLink()
         Dim strUserId As String = Guid.NewGuid().ToString()
         Try

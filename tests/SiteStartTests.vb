@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports System.Net
 Imports System.Text
 Imports Xunit
@@ -58,6 +59,7 @@ Public Class SiteStartTests
         Dim objStranger As New Browser()
         objStranger.Open(strPlain)
         Assert.Contains("/SessionTimeout.aspx", objStranger.Url)
+        Assert.Contains("href=""Login.aspx""", objStranger.Body)
 
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open(strPlain)
@@ -101,7 +103,9 @@ Public Class SiteStartTests
         Dim strLogId As String = CStr(Query("INSERT INTO Login_Log (User_Id, GUID, Module_Id, Login_Status, Login_Time) VALUES (@User, 1, 103, 1, NOW()); SELECT LAST_INSERT_ID()", "@User", UserId).Rows(0)(0))
         Dim objBrowser As New Browser()
         objBrowser.Open("Master%20Library/Home.aspx" & ModuleQuery(strLogId:=strLogId))
+        Dim objWatch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
         objBrowser.PostBack("ctl00$LoginStatus1$ctl00", "")
+        Assert.InRange(objWatch.Elapsed.TotalSeconds, 0, 20)
         Assert.Contains("/highrise/Login.aspx", objBrowser.Url)
         Assert.Equal(0, CInt(Query("SELECT Login_Status FROM Login_Log WHERE Log_Id = @Log", "@Log", CInt(strLogId)).Rows(0)(0)))
         objBrowser.Open("Transactions/HsnSacCode.aspx")
@@ -132,14 +136,33 @@ Public Class SiteStartTests
     End Sub
 
     <Fact>
-    Public Sub HomeReturnsTheModuleMenuAsJson()
+    Public Sub HomeMenuOpensEachPageTheRoleMayOpen()
         Dim objBrowser As Browser = EnterModule()
+        Assert.Contains("PageMethods.LoadModuleWiseMenu", objBrowser.Body)
         Dim objClient As New WebClient()
         objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
         objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
         Dim strJson As String = objClient.UploadString(Browser.Site & "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}")
-        Assert.Contains("Menu_Caption", strJson)
-        Assert.Contains("HsnSacCode", strJson)
+        Dim arrUrls As String() = Text.RegularExpressions.Regex.Matches(strJson, "Navigation_URL\\"":\\""~/([^\\]*)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray()
+        Assert.Contains("Transactions/HsnSacCode.aspx", arrUrls)
+        Assert.DoesNotContain("uploaddoc.aspx", arrUrls)
+        Assert.DoesNotContain("uploadimage.aspx", arrUrls)
+        Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES ('Menu test', 1, 1)")
+        Dim lstFailed As New List(Of String)
+        For Each strUrl As String In arrUrls
+            objBrowser.Open(strUrl.Replace(" ", "%20"))
+            If objBrowser.Status <> 200 OrElse Not objBrowser.Url.Split("?"c)(0).EndsWith(strUrl) Then lstFailed.Add(strUrl & " -> " & objBrowser.Status & " " & objBrowser.Url)
+        Next
+        Assert.Empty(lstFailed)
+
+        Query("UPDATE Role_Menu_Right SET Has_Right = 0 WHERE Role_Id = @Role AND Menu_Id = 124", "@Role", RoleId)
+        Try
+            objBrowser.Open("Master%20Library/Home.aspx")
+            objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
+            Assert.DoesNotContain("HsnSacCode", objClient.UploadString(Browser.Site & "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}"))
+        Finally
+            Query("UPDATE Role_Menu_Right SET Has_Right = 1 WHERE Role_Id = @Role AND Menu_Id = 124", "@Role", RoleId)
+        End Try
     End Sub
 
     <Fact>
