@@ -66,6 +66,9 @@ ALTER TABLE Project_Task ADD COLUMN IF NOT EXISTS Duration INT NULL;
 ALTER TABLE Task_Dependency ADD COLUMN IF NOT EXISTS Reference INT NOT NULL DEFAULT 1;
 ALTER TABLE Task_Dependency ADD COLUMN IF NOT EXISTS Lag INT NOT NULL DEFAULT 0;
 
+-- The documents of a RERA submission (uploaded through uploaddoc.aspx).
+INSERT IGNORE INTO Document_Type (Doc_Type_Id, Doc_Type, Default_Location) VALUES (55, 'RERA', 'Documents/RERA');
+
 DELIMITER //
 
 -- ---------------------------------------------------------------- RERASubmissionDL
@@ -266,46 +269,15 @@ BEGIN
   SELECT v_Count AS Tasks;
 END //
 
-DROP PROCEDURE IF EXISTS SP_Web_MSP_GetTaskStatusForUpdateHighrise //
-CREATE PROCEDURE SP_Web_MSP_GetTaskStatusForUpdateHighrise(IN p_Number1 INT)
-BEGIN
-  SELECT Status FROM Project_Task WHERE Task_No = p_Number1;
-END //
-
-DROP PROCEDURE IF EXISTS SP_Web_MSP_UpdateStartAndFinishDateForMSPUpdate //
-CREATE PROCEDURE SP_Web_MSP_UpdateStartAndFinishDateForMSPUpdate(IN p_StartDate DATETIME, IN p_FinishDate DATETIME, IN p_Duration INT, IN p_Number1 INT)
-BEGIN
-  UPDATE Project_Task SET Start_Date = p_StartDate, Finish_Date = p_FinishDate, Duration = p_Duration WHERE Task_No = p_Number1;
-  SELECT ROW_COUNT() AS Result;
-END //
-
-DROP PROCEDURE IF EXISTS SP_Web_MSP_UpdateFinishDateForMSPUpdateHighrise //
-CREATE PROCEDURE SP_Web_MSP_UpdateFinishDateForMSPUpdateHighrise(IN p_FinishDate DATETIME, IN p_Duration INT, IN p_Number1 INT)
-BEGIN
-  UPDATE Project_Task SET Finish_Date = p_FinishDate, Duration = p_Duration WHERE Task_No = p_Number1;
-  SELECT ROW_COUNT() AS Result;
-END //
-
--- p_TaskNo depends on p_Dependency (a task of the same project), type p_Reference, lag p_Lag days.
-DROP PROCEDURE IF EXISTS SP_Web_MSP_ScheduleInsert //
-CREATE PROCEDURE SP_Web_MSP_ScheduleInsert(IN p_TaskNo INT, IN p_Dependency INT, IN p_Reference INT, IN p_Lag INT, IN p_Critical VARCHAR(1))
-BEGIN
-  INSERT INTO Task_Dependency (Task_No, Dependancy, Reference, Lag)
-  SELECT t.Task_No, d.Task_No, p_Reference, p_Lag FROM Project_Task t JOIN Project_Task d ON d.Projno = t.Projno AND d.Task_No = p_Dependency
-  WHERE t.Task_No = p_TaskNo AND d.Task_No <> t.Task_No
-  ON DUPLICATE KEY UPDATE Reference = p_Reference, Lag = p_Lag;
-  SELECT ROW_COUNT() AS Result;
-END //
-
--- The tasks under p_TreeId with their progress: WC is the quantity measured in the measurement book; dates not yet
--- reached are 1900-01-01.
+-- The tasks under p_TreeId with their progress: WC is the quantity measured in the measurement book; an actual start
+-- not yet reached is 1900-01-01, a completion not yet reached NULL.
 DROP PROCEDURE IF EXISTS SP_Web_MSP_GetScheduleforMSPUpdate //
 CREATE PROCEDURE SP_Web_MSP_GetScheduleforMSPUpdate(IN p_TreeId VARCHAR(200))
 BEGIN
   SELECT t.Task_No AS TaskNo, t.VolOfWork AS VOLOFWORK,
     (SELECT IFNULL(SUM(m.Qty), 0) FROM TaskMB m WHERE m.Task_No = t.Task_No AND m.Material_Id = 0) AS WC,
     IFNULL(t.Duration / 4800, IFNULL(DATEDIFF(t.Finish_Date, t.Start_Date) + 1, 0)) AS DaysReqd,
-    IFNULL(t.ActualStart_Date, TIMESTAMP '1900-01-01 00:00:00') AS actualstart_date, IFNULL(t.Completion_Date, TIMESTAMP '1900-01-01 00:00:00') AS Completion_date,
+    IFNULL(t.ActualStart_Date, TIMESTAMP '1900-01-01 00:00:00') AS actualstart_date, t.Completion_Date AS Completion_date,
     IF(t.Status = 5, 1, 0) AS is_Completed, t.Status, IF(t.Status >= 4, 'Y', 'N') AS is_started
   FROM Project_Task t WHERE p_TreeId <> '' AND t.Tree_Id LIKE CONCAT(p_TreeId, '%') AND t.Task_Type = 4 ORDER BY t.Tree_Id;
 END //

@@ -14,7 +14,7 @@
     <input type="button" value="Approve" onclick="call('UpdateRERASubmissionStatus', { intStatusID: 1, SubmissionIds: ids() })" />
     <input type="button" value="Submit" onclick="call('SubmitRERA', { SubmissionIds: ids() })" />
     <input type="button" value="Export to Excel" onclick="call('ExportToExcel', { intProjID: project() })" />
-    <asp:LinkButton ID="lnk_btnUploadDocs" runat="server" Text="Upload documents" />
+    <asp:LinkButton ID="lnk_btnUploadDocs" runat="server" Text="Upload documents" OnClientClick="return openAttachment(ids().split(',')[0], 'RERA', 55);" />
     <asp:UpdatePanel ID="UpdTable" runat="server">
       <ContentTemplate><table id="tblRERA"></table></ContentTemplate>
     </asp:UpdatePanel>

@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 15 through the running site: 074 RERASubmission and 049 RERASubmissionDetails (page methods), 077 MSPInterface
-''' (MS Project XML export, .xlsx import, updates both ways), each test on a project of its own.
+''' (MS Project XML export, .xlsx import, update of the XML from progress), each test on a project of its own.
 ''' </summary>
 Public Class ReraMspTests
     Private Const F As String = "ctl00$contentMain$"
@@ -195,6 +195,7 @@ Public Class ReraMspTests
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Transactions/MSPInterface.aspx")
         Assert.Equal(200, objBrowser.Status)
+        Assert.DoesNotContain("imageUpdateHighrise", objBrowser.Body)
         objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProj.ToString())
         Return objBrowser
     End Function
@@ -217,8 +218,9 @@ Public Class ReraMspTests
         Assert.Equal(4, objXml.SelectNodes("//p:Tasks/p:Task", objNs).Count)
         Dim objPlaster As XmlNode = objXml.SelectSingleNode("//p:Task[p:Name='Plaster']", objNs)
         Assert.Equal(arrTasks(1).ToString(), objPlaster.SelectSingleNode("p:ExtendedAttribute/p:Value", objNs).InnerText)
-        Assert.Equal(arrTasks(0).ToString(), objPlaster.SelectSingleNode("p:PredecessorLink/p:PredecessorLink/p:PredecessorUID", objNs).InnerText)
-        Assert.Equal("9600", objPlaster.SelectSingleNode("p:PredecessorLink/p:PredecessorLink/p:LinkLag", objNs).InnerText)
+        Assert.Equal(arrTasks(0).ToString(), objPlaster.SelectSingleNode("p:PredecessorLink/p:PredecessorUID", objNs).InnerText)
+        Assert.Equal("9600", objPlaster.SelectSingleNode("p:PredecessorLink/p:LinkLag", objNs).InnerText)
+        Assert.Equal("1.2", objPlaster.SelectSingleNode("p:OutlineNumber", objNs).InnerText)
         Assert.Equal("PT40H0M0S", objXml.SelectSingleNode("//p:Task[p:Name='Brickwork']/p:Duration", objNs).InnerText)
         Assert.Equal("2025-03-03T08:00:00", objXml.SelectSingleNode("/p:Project/p:StartDate", objNs).InnerText)
 
@@ -267,58 +269,12 @@ Public Class ReraMspTests
     End Sub
 
     <Fact>
-    Public Sub UpdateHighriseTakesDatesAndLinksFromAnMSProjectXml()
-        Dim arrTasks As Integer() = Nothing
-        Dim intProj As Integer = MspProject(Unique("Msp update highrise"), arrTasks)
-        Query("UPDATE Project_Task SET Status = 4 WHERE Task_No = @t", "@t", arrTasks(0))
-        Dim objBrowser As Browser = OpenMsp(intProj)
-        Dim strXml As String = ExportXml(objBrowser)
-        ' As MS Project saves it after rescheduling: new dates, each link a PredecessorLink of its task.
-        Dim objXml As New XmlDocument()
-        objXml.LoadXml(strXml)
-        Dim objNs As New XmlNamespaceManager(objXml.NameTable)
-        objNs.AddNamespace("p", "http://schemas.microsoft.com/project")
-        For Each objTask As XmlNode In objXml.SelectNodes("//p:Tasks/p:Task", objNs)
-            objTask("Start", objNs.LookupNamespace("p")).InnerText = "2025-04-01T08:00:00"
-            objTask("Finish", objNs.LookupNamespace("p")).InnerText = "2025-04-04T17:00:00"
-            objTask("Duration", objNs.LookupNamespace("p")).InnerText = "PT32H0M0S"
-            Dim objLinks As XmlNode = objTask("PredecessorLink", objNs.LookupNamespace("p"))
-            For Each objLink As XmlNode In objLinks.SelectNodes("p:PredecessorLink", objNs)
-                objTask.InsertBefore(objLink, objLinks)
-            Next
-            objTask.RemoveChild(objLinks)
-        Next
-
-        objBrowser = OpenMsp(intProj)
-        objBrowser.Post(F & "imageUpdateHighrise", "Update Highrise from MSP XML")
-        Assert.Equal("Please select .xml file", HttpUtility.HtmlDecode(Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_lblMessage""[^>]*>([^<]*)<").Groups(1).Value))
-        objBrowser.PostFile(F & "MSPFileUpload", "update" & intProj & ".xml", Encoding.UTF8.GetBytes(objXml.OuterXml), F & "imageUpdateHighrise", "Update Highrise from MSP XML")
-        Assert.Equal(200, objBrowser.Status)
-
-        Dim drPlaster As DataRow = Query("SELECT Start_Date, Finish_Date, Duration FROM Project_Task WHERE Task_No = @t", "@t", arrTasks(1)).Rows(0)
-        Assert.Equal(New DateTime(2025, 4, 1), CDate(drPlaster("Start_Date")))
-        Assert.Equal(New DateTime(2025, 4, 4), CDate(drPlaster("Finish_Date")))
-        Assert.Equal(32 * 600, CInt(drPlaster("Duration")))
-        ' Brickwork has started: only its finish follows the plan.
-        Dim drBrick As DataRow = Query("SELECT Start_Date, Finish_Date FROM Project_Task WHERE Task_No = @t", "@t", arrTasks(0)).Rows(0)
-        Assert.Equal(New DateTime(2025, 3, 3), CDate(drBrick("Start_Date")))
-        Assert.Equal(New DateTime(2025, 4, 4), CDate(drBrick("Finish_Date")))
-        ' Painting, after Plaster in the file, has no link of its own.
-        Dim dtLinks As DataTable = Query("SELECT Task_No, Dependancy, Reference, Lag FROM Task_Dependency WHERE Task_No IN (@a, @b, @c)", "@a", arrTasks(0), "@b", arrTasks(1), "@c", arrTasks(2))
-        Assert.Equal(1, dtLinks.Rows.Count)
-        Assert.Equal(arrTasks(1), CInt(dtLinks.Rows(0)("Task_No")))
-        Assert.Equal(arrTasks(0), CInt(dtLinks.Rows(0)("Dependancy")))
-        Assert.Equal(1, CInt(dtLinks.Rows(0)("Reference")))
-        Assert.Equal(2, CInt(dtLinks.Rows(0)("Lag")))
-        File.Delete(Path.Combine(SiteRoot, "Documents", "MSPXML", "update" & intProj & ".xml"))
-    End Sub
-
-    <Fact>
     Public Sub UpdateMspWritesTheProgressIntoTheXmlOnTheServer()
         Dim arrTasks As Integer() = Nothing
         Dim intProj As Integer = MspProject(Unique("Msp update msp"), arrTasks)
         Query("UPDATE Project_Task SET Status = 4, ActualStart_Date = '2025-03-04', VolOfWork = 20 WHERE Task_No = @t", "@t", arrTasks(0))
         Query("INSERT INTO TaskMB (Task_No, Description, Qty) VALUES (@t, 'Wall 1', 5)", "@t", arrTasks(0))
+        Query("UPDATE Project_Task SET Status = 5, ActualStart_Date = '2025-03-04', Completion_Date = '2025-03-10' WHERE Task_No = @t", "@t", arrTasks(2))
         Dim objBrowser As Browser = OpenMsp(intProj)
         Dim strXml As String = ExportXml(objBrowser)
 
@@ -334,12 +290,14 @@ Public Class ReraMspTests
         objXml.Load(Path.Combine(SiteRoot, "Documents", "MSPXML", strFile))
         Dim objNs As New XmlNamespaceManager(objXml.NameTable)
         objNs.AddNamespace("p", "http://schemas.microsoft.com/project")
-        ' The code adds PercentComplete and ActualStart without the project namespace (xmlns="").
         Dim objBrick As XmlNode = objXml.SelectSingleNode("//p:Task[p:Name='Brickwork']", objNs)
-        Assert.Equal("25", objBrick.SelectSingleNode("*[local-name()='PercentComplete']").InnerText)
-        Assert.Equal("2025-03-04", objBrick.SelectSingleNode("*[local-name()='ActualStart']").InnerText)
+        Assert.Equal("25", objBrick.SelectSingleNode("p:PercentComplete", objNs).InnerText)
+        Assert.Equal("2025-03-04", objBrick.SelectSingleNode("p:ActualStart", objNs).InnerText)
         Assert.Equal("2025-03-04", objBrick.SelectSingleNode("p:Start", objNs).InnerText)
-        Assert.Equal("0", objXml.SelectSingleNode("//p:Task[p:Name='Plaster']/*[local-name()='PercentComplete']", objNs).InnerText)
+        Assert.Equal("PT40H0M0S", objBrick.SelectSingleNode("p:Duration", objNs).InnerText)
+        Assert.Equal("0", objXml.SelectSingleNode("//p:Task[p:Name='Plaster']/p:PercentComplete", objNs).InnerText)
+        ' Painting, done Tuesday to Monday: five working days.
+        Assert.Equal("PT40H0M0S", objXml.SelectSingleNode("//p:Task[p:Name='Painting']/p:Duration", objNs).InnerText)
         File.Delete(Path.Combine(SiteRoot, "Documents", "MSPXML", strFile))
     End Sub
 End Class

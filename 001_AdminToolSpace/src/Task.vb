@@ -157,6 +157,7 @@ Public Class Task
     ''' <summary>
     ''' This list stays Nothing when no links are read, so callers must check it before looping.
     ''' </summary>
+    <XmlElement("PredecessorLink")>
     Public Property PredecessorLink As List(Of PredecessorLink)
 
     Public Property ExtendedAttribute As ExtendedAttribute

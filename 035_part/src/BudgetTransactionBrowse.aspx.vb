@@ -124,7 +124,7 @@ Partial Class Transactions_BudgetTransactionBrowse
             Dim strCount As String = JsonConvert.SerializeObject(ds.Tables(1))
             Return "{""Result"":""Success"",""DataList"":" & strData & ",""DataCount"":" & strCount & "}"
         Catch ex As Exception
-            Return "{""Result"":""Error"",""ErrorDesc"":""" & ex.Message & """}"
+            Return "{""Result"":""Error"",""ErrorDesc"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
         End Try
     End Function
 
@@ -162,7 +162,7 @@ Partial Class Transactions_BudgetTransactionBrowse
             Return "{""Result"":""Success"",""Data"":" & strController & "}"
 
         Catch ex As Exception
-            Return "{""Result"":""Error"",""ErrorDesc"":""" & ex.Message & """}"
+            Return "{""Result"":""Error"",""ErrorDesc"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
 
         End Try
     End Function

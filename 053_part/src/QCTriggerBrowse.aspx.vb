@@ -441,7 +441,7 @@ Partial Class QC_QCTriggerBrowse
 
         Catch ex As Exception
 
-            Return "{""Result"":""Error"",""ErrorDesc"":""" & ex.Message & """}"
+            Return "{""Result"":""Error"",""ErrorDesc"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
 
         End Try
 

@@ -346,7 +346,7 @@ Partial Class Transactions_BudgetEntry
             HttpContext.Current.Session("ProjectId") = ProjectId
             Message = "Success" & "-" & MessageBox & "-" & Trans_Type & "-" & "1"
         Catch ex As SqlException
-            Message = ex.Message
+            Message = ex.Errors(0).Message
         End Try
         Return Message
     End Function
@@ -403,7 +403,7 @@ Partial Class Transactions_BudgetEntry
             objLib.ApproveWbsTransaction(tarnsactionId, UserName, Compname)
             Result = "{""Result"":""Success""}"
         Catch ex As Exception
-            Result = "{""Result"":""Error"",""ErrorDesc"":""" & ex.Message & """}"
+            Result = "{""Result"":""Error"",""ErrorDesc"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
         End Try
         Return Result
     End Function
@@ -423,7 +423,7 @@ Partial Class Transactions_BudgetEntry
             objLib.DeleteWbsTransaction(tarnsactionId)
             Result = "{""Result"":""Success""}"
         Catch ex As Exception
-            Result = "{""Result"":""Error"",""ErrorDesc"":""" & ex.Message & """}"
+            Result = "{""Result"":""Error"",""ErrorDesc"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
         End Try
         Return Result
     End Function

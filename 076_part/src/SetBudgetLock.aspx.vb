@@ -40,7 +40,7 @@ Partial Class Transactions_SetBudgetLock
                 Return "{""Result"":""Error"",""ErrorDescription"":""Not Updated.""}"
             End If
         Catch ex As Exception
-            Return "{""Result"":""Error"",""ErrorDescription"":""" & ex.Message & """}"
+            Return "{""Result"":""Error"",""ErrorDescription"":""" & If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) & """}"
         End Try
 
     End Function

@@ -25,6 +25,7 @@ Partial Class Transactions_MSPInterface
 
     Protected Overrides Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         MyBase.Page_Load(sender, e)
+        imageUpdateHighrise.Visible = False
 
         If hdnSearchNodeTreeID.Value <> "-1" Then
             Dim count As Integer = 0
@@ -261,7 +262,6 @@ Partial Class Transactions_MSPInterface
             Dim dtResult As DataTable
 
             If xn.Name = "Task" Then
-                intTaskid = 0
                 For Each xn1 As XmlNode In xn.ChildNodes
                     If xn1.Name = "Start" Then
                         startDate = Mid(xn1.InnerText, 1, 10)
@@ -759,7 +759,6 @@ Partial Class Transactions_MSPInterface
                     For Each row As DataRow In dtMSPDetails.Rows
                         Dim strm As String = ""
 
-                        strOutLineNumberTobeCompared = row("Outline_Number").ToString().Trim()
                         If (row("Outline_Level").ToString()) = 1 Then
                             strm = "1"
                             strOutLineNumberTobeCompared = row("Outline_Number").ToString().Trim()
@@ -1266,6 +1265,9 @@ Partial Class Transactions_MSPInterface
                                         Dim kkVarIndex As Integer
                                         For kkVarIndex = 0 To CInt(DateDiff("d", NewAddPred("actualstart_date"), NewAddPred("Completion_date")))
                                             For tmpCount = 0 To UBound(tmpDaysPresent)
+                                                If tmpDaysPresent(tmpCount, 0) = DatePart(DateInterval.Weekday, ScheduleDate) And tmpDaysPresent(tmpCount, 1) = 1 Then
+                                                    LoopIndex = LoopIndex + 1
+                                                End If
                                             Next tmpCount
 
                                             ScheduleDate = DateAdd("d", 1, ScheduleDate)
@@ -1278,7 +1280,7 @@ Partial Class Transactions_MSPInterface
                                             If Val(xn2.InnerText) <> intTask Then
                                                 Exit For
                                             End If
-                                        ElseIf xn2.Name = "Duration" Then
+                                        ElseIf xn2.Name = "Duration" And LoopIndex > 0 Then
                                             xn2.InnerText = "PT" & Val(LoopIndex) * 8 & "H0M0S"
                                         ElseIf xn2.Name = "EarlyFinish" Then
                                             If NewAddPred("is_Completed") = 1 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
@@ -1301,7 +1303,7 @@ Partial Class Transactions_MSPInterface
 
                                                 If NewAddPred("Status") = 4 Then
                                                     Dim newxn2 As XmlElement
-                                                    newxn2 = xDoc.CreateElement("ActualStart")
+                                                    newxn2 = xDoc.CreateElement("ActualStart", xDoc.DocumentElement.NamespaceURI)
 
                                                     If NewAddPred("is_started") = "Y" And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
                                                         newxn2.InnerText = Format(NewAddPred("actualstart_date"), "yyyy-MM-dd")
@@ -1337,7 +1339,7 @@ Partial Class Transactions_MSPInterface
                                             Else
                                                 If NewAddPred("Status") = 5 Then
                                                     Dim newxn2 As XmlElement
-                                                    newxn2 = xDoc.CreateElement("ActualFinish")
+                                                    newxn2 = xDoc.CreateElement("ActualFinish", xDoc.DocumentElement.NamespaceURI)
 
                                                     If NewAddPred("is_started") = "Y" And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
                                                         newxn2.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd")
@@ -1359,7 +1361,7 @@ Partial Class Transactions_MSPInterface
                                                 xn2.NextSibling.InnerText = Per
                                             Else
                                                 Dim newxn2 As XmlElement
-                                                newxn2 = xDoc.CreateElement("PercentComplete")
+                                                newxn2 = xDoc.CreateElement("PercentComplete", xDoc.DocumentElement.NamespaceURI)
                                                 newxn2.InnerText = Per
                                                 Dim insertXn2 As XmlNode
                                                 insertXn2 = xn1.InsertBefore(newxn2, firstNode11)

@@ -55,7 +55,7 @@ Public Class Transactions_BudgetFormTreeControl
 
         Catch ex As Exception
 
-            Return "{""Result"":""Error"",""ErrorDesc"":""" + ex.Message + """}"
+            Return "{""Result"":""Error"",""ErrorDesc"":""" + If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) + """}"
         End Try
     End Function
     <WebMethod()> _
@@ -77,7 +77,7 @@ Public Class Transactions_BudgetFormTreeControl
 
         Catch ex As Exception
 
-            Return "{""Result"":""Error"",""ErrorDesc"":""" + ex.Message + """}"
+            Return "{""Result"":""Error"",""ErrorDesc"":""" + If(TryCast(ex, SqlClient.SqlException)?.Errors(0).Message, ex.Message) + """}"
         End Try
     End Function
 
@@ -207,7 +207,7 @@ Public Shared Function GetWBSBudgetDetails(WB_Id As Integer) As WBSBalanceDetail
             Return "Success" & "-" & strResult & "-" & Trans_Type & "-" & "1"
 
         Catch ex As SqlException
-            Return ex.Message
+            Return ex.Errors(0).Message
         End Try
     End Function
     Private Sub BindMasters()

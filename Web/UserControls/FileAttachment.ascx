@@ -5,3 +5,9 @@
   <asp:HiddenField ID="hdfServicePath" runat="server" />
   <asp:HiddenField ID="hdDev" runat="server" />
 </div>
+<script type="text/javascript">
+  function openAttachment(ref, docType, docTypeId) {
+    window.open('<%= ResolveUrl("~/uploaddoc.aspx") %>?DocRefID=' + encodeURIComponent(ref) + '&DocType=' + encodeURIComponent(docType) + '&DocTypeId=' + docTypeId, 'uploaddoc', 'width=700,height=500,scrollbars=yes');
+    return false;
+  }
+</script>
