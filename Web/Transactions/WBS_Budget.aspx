@@ -63,10 +63,11 @@
                   </asp:DropDownList>
                 </li>
                 <li id="li1" runat="server">
-                  <asp:Button ID="imgbtnRefresh" runat="server" Text="Refresh" />
+                  <asp:Button ID="imgbtnRefresh" runat="server" Text="Refresh" OnClientClick="loadReport(); return false;" />
                   <asp:Button ID="imgbtnReset" runat="server" Text="Reset" />
                 </li>
               </ul>
+              <table id="tblReport"></table>
             </Content>
           </ajaxToolkit:AccordionPane>
           <ajaxToolkit:AccordionPane ID="AccordionPane2" runat="server" Visible="false">
@@ -108,4 +109,35 @@
   <asp:HiddenField ID="HdIsPinned" runat="server" />
   <asp:HiddenField ID="HdSelectDropdownPinned" runat="server" />
   <asp:HiddenField ID="hdHelp" runat="server" />
+  <script type="text/javascript">
+    var columns = [];
+    function el(id) { return document.getElementById(id); }
+    function getData(parent, done) {
+      var template = parseInt(el('<%= drpTemplate.ClientID %>').value) || 0, select = document.querySelector('#<%= rdbtnSelect.ClientID %> input:checked');
+      PageMethods.GetAllData(parseInt(el('<%= ddlProject.ClientID %>').value), parent, 0, parseInt(el('<%= ddlLevel.ClientID %>').value), el('<%= txtFromDate.ClientID %>').value,
+        el('<%= txtToDate.ClientID %>').value, '<%= Session("username") %>', '<%= Session("CompName") %>', select ? parseInt(select.value) : 0, template, function (json) { done(JSON.parse(json)); });
+    }
+    function row(r) {
+      var tr = document.createElement('tr'), pad = new Array(parseInt(r.LevelId)).join('&nbsp;&nbsp;&nbsp;'), html = '<td>' + pad +
+        (r.Task_type == '31' ? '<a href="#" onclick="return expand(this, ' + r.Task_No + ')">+</a> ' : '') + r.Task_Name + '</td>';
+      columns.forEach(function (c) { html += '<td>' + r[c] + '</td>'; });
+      tr.innerHTML = html;
+      return tr;
+    }
+    function loadReport() {
+      getData(0, function (rows) {
+        var html = '<tr><th>Task</th>';
+        columns = Object.keys(rows[0]).filter(function (c) { return ['Task_No', 'Task_Name', 'Tree_id', 'Task_type', 'ParentId', 'LevelId'].indexOf(c) < 0; });
+        columns.forEach(function (c) { html += '<th>' + c + '</th>'; });
+        el('tblReport').innerHTML = html + '</tr>';
+        rows.slice(1).forEach(function (r) { el('tblReport').appendChild(row(r)); });
+      });
+    }
+    function expand(link, parent) {
+      var tr = link.parentNode.parentNode;
+      link.removeAttribute('onclick'); link.textContent = '-';
+      getData(parent, function (rows) { rows.forEach(function (r) { tr.parentNode.insertBefore(row(r), tr.nextSibling); }); });
+      return false;
+    }
+  </script>
 </asp:Content>
