@@ -78,7 +78,7 @@ Public Class BudgetTests
         Assert.Contains("""Est_Amount"":""80.00""", (PageMethod(objBrowser, P & "GetAllData", "{""ProjNo"":" & arrIds(0) & ",""Parent"":" & arrIds(1) & ",""identification"":0}")))
 
         Dim strSave As String = "{""TaskNo"":" & arrIds(2) & ",""BudgAmount"":{0},""ProjectId"":""" & arrIds(0) & """,""Remark"":""first cut"",""Trans_Type"":""1"",""ValidTill_Date"":""N/A"",""Ref_Type"":1}"
-        Assert.StartsWith("Budget amount must be greater than zero", PageMethod(objBrowser, P & "SaveBudgetData", strSave.Replace("{0}", "0")))
+        Assert.Equal("Budget amount must be greater than zero", PageMethod(objBrowser, P & "SaveBudgetData", strSave.Replace("{0}", "0")))
         Dim strResult As String = (PageMethod(objBrowser, P & "SaveBudgetData", strSave.Replace("{0}", "500")))
         Assert.Matches("^Success-\d+-1-1$", strResult)
         Dim intTrans As Integer = CInt(strResult.Split("-"c)(1))
@@ -128,7 +128,8 @@ Public Class BudgetTests
         Assert.Equal(New DateTime(2026, 12, 31), CDate(Scalar("SELECT ValidTill_Date FROM WBS_Budget_Trans WHERE WBTrans_Id = @i", "@i", intRelease)))
         Assert.StartsWith("Release amount exceeds the approved budget not yet released", PageMethod(objBrowser, P & "SaveBudgetData", strRelease.Replace("{0}", "301")))
 
-        Assert.Contains("cannot be deleted", (PageMethod(objBrowser, P & "DeleteWbsTransaction", "{""TransId"":""" & intBudget & """,""ProjectId"":""" & arrIds(0) & """}")))
+        Assert.Equal("{""Result"":""Error"",""ErrorDesc"":""An approved budget transaction cannot be deleted""}",
+                     PageMethod(objBrowser, P & "DeleteWbsTransaction", "{""TransId"":""" & intBudget & """,""ProjectId"":""" & arrIds(0) & """}"))
         Assert.Contains("Success", (PageMethod(objBrowser, P & "DeleteWbsTransaction", "{""TransId"":""" & intRelease & """,""ProjectId"":""" & arrIds(0) & """}")))
         Assert.Equal("1", Scalar("SELECT GROUP_CONCAT(Trans_Type) FROM WBS_Budget_Trans WHERE Task_No = @t", "@t", arrIds(2)).ToString())
     End Sub
@@ -145,6 +146,8 @@ Public Class BudgetTests
         Assert.Contains("value=""" & arrIds(0) & """", objBrowser.Body)
         Assert.Contains("""Budget_Approved"":1000.00", (PageMethod(objBrowser, P & "GetAllData", "{""ProjNo"":" & arrIds(0) & ",""Parent"":0}")))
 
+        Assert.Equal("Budget amount must be greater than zero", PageMethod(objBrowser, P & "SaveBudgetData", "{""TaskNo"":" & arrIds(2) & ",""BudgAmount"":0,""ProjectId"":""" & arrIds(0) &
+                                                   """,""Remark"":""N/A"",""Trans_Type"":""1"",""ValidTill_Date"":""N/A"",""Ref_Type"":1}"))
         Dim strResult As String = (PageMethod(objBrowser, P & "SaveBudgetData", "{""TaskNo"":" & arrIds(2) & ",""BudgAmount"":250,""ProjectId"":""" & arrIds(0) &
                                                    """,""Remark"":""steel"",""Trans_Type"":""2"",""ValidTill_Date"":"""",""Ref_Type"":3}"))
         Assert.Matches("^Success-\d+-2-1$", strResult)

@@ -131,6 +131,26 @@ Public Class ReraMspTests
         objFile.Delete()
     End Sub
 
+    ''' <summary>Upload documents opens uploaddoc.aspx (FileAttachment) for the checked submission; the pop-up stores the file under it.</summary>
+    <Fact>
+    Public Sub UploadDocumentsOpensTheUploadPopUpForTheSubmission()
+        Dim intProj As Integer = ReraProject(Unique("Rera documents"))
+        Dim objBrowser As Browser = EnterModule()
+        objBrowser.Open("RERASubmission.aspx")
+        Assert.Contains("onclick=""return openAttachment(ids().split(&#39;,&#39;)[0], &#39;RERA&#39;, 55);""", objBrowser.Body)
+        Assert.Contains("window.open('/highrise/uploaddoc.aspx?DocRefID=' + encodeURIComponent(ref) + '&DocType=' + encodeURIComponent(docType) + '&DocTypeId=' + docTypeId", objBrowser.Body)
+        PageMethod(objBrowser, "RERASubmission.aspx/NewRERASubmission", "{""intProjID"":" & intProj & "}")
+        Dim intId As Integer = CInt(Scalar("SELECT MAX(Submission_Id) FROM RERA_Submission WHERE Project_No = @p", "@p", intProj))
+
+        objBrowser.Open("uploaddoc.aspx?DocRefID=" & intId & "&DocType=RERA&DocTypeId=55")
+        objBrowser.PostFile("FileUpload1", "letter.txt", Encoding.UTF8.GetBytes("approval"), "btn_upload", "Upload", "txtRemark", "approval letter")
+        Dim strFile As String = Path.Combine(SiteRoot, "Documents", "RERA", intId & "_RERA_letter.txt")
+        Assert.Equal("approval letter", Scalar("SELECT Remark FROM Document WHERE Doc_Type_Id = 55 AND Doc_Ref_Id = @r AND Location = @l", "@r", intId, "@l", intId & "_RERA_letter.txt"))
+        Assert.Equal("approval", File.ReadAllText(strFile))
+        Query("DELETE FROM Document WHERE Doc_Type_Id = 55 AND Doc_Ref_Id = @r", "@r", intId)
+        File.Delete(strFile)
+    End Sub
+
     ' ------------------------------------------------------------------ 049 RERASubmissionDetails
 
     <Fact>

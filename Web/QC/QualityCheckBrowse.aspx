@@ -64,7 +64,7 @@
             <asp:BoundField DataField="Approve_User_Name" HeaderText="UserName" />
             <asp:BoundField DataField="Approve_Status_Date" HeaderText="Date" DataFormatString="{0:dd/MM/yyyy}" />
             <asp:TemplateField HeaderText="Doc">
-              <ItemTemplate><a href="#" data-qcid='<%# Eval("QC_Id") %>' onclick="return openAttachment(this.getAttribute('data-qcid'), 'QCCompletion', document.getElementById('<%= hdDocTypeID.ClientID %>').value);"><%# Eval("Doc_Count") %></a></ItemTemplate>
+              <ItemTemplate><a href="#" onclick="return openAttachment(this.getAttribute('data-qcid'), 'QCCompletion', document.getElementById('<%= hdDocTypeID.ClientID %>').value);" data-qcid='<%# Eval("QC_Id") %>'><%# Eval("Doc_Count") %></a></ItemTemplate>
             </asp:TemplateField>
           </Columns>
         </asp:GridView>
