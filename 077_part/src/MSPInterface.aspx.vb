@@ -758,6 +758,7 @@ Partial Class Transactions_MSPInterface
 
                     For Each row As DataRow In dtMSPDetails.Rows
                         Dim strm As String = ""
+                        If strOutLineNumberTobeCompared Is Nothing Then strOutLineNumberTobeCompared = row("Outline_Number").ToString().Trim()
 
                         If (row("Outline_Level").ToString()) = 1 Then
                             strm = "1"
