@@ -29,7 +29,7 @@
       fetch('RERASubmission.aspx/' + method, { method: 'POST', headers: { 'Content-Type': 'application/json; charset=utf-8' }, body: JSON.stringify(args) })
         .then(function (r) { return r.json(); }).then(function (r) { done(r.d); });
     }
-    function call(method, args) { post(method, args, function (msg) { el('<%= lblSuccessMessage.ClientID %>').textContent = msg; loadSubmissions(); }); }
+    function call(method, args) { post(method, args, function (msg) { var label = el('<%= lblSuccessMessage.ClientID %>'); label.textContent = msg; label.style.display = ''; loadSubmissions(); }); }
     function loadSubmissions() {
       post('GetRERA_Submission', { intProjID: project() || 0 }, function (json) {
         var rows = JSON.parse(json), html = '';
