@@ -1245,7 +1245,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             switch (eNodeType)
             {
                 case HighriseTreeView.enumNodeTypes.PrjTask:
-                case HighriseTreeView.enumNodeTypes._LBCostStr:
+                case HighriseTreeView.enumNodeTypes.TaskGroup:
                     {
                         List<ProjectTask> objTaskList = null;
                         // Child tasks are found by intParentNodeNo, which the expand event

@@ -107,7 +107,7 @@ Public Class Transactions_TaskAttachmentBrowse
             strTreeId = strSplitValueFromNodeValuePath(2).ToString().Trim()
             hdTreeId.Value = strTreeId.ToString()
             Select Case enumCurrentNodeType
-                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.Group
+                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.TaskGroup
                     Dim objlstProjectTask As List(Of HighriseEntityFramework.ProjectTask) = Nothing
 
                     objlstProjectTask = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, _

@@ -61,7 +61,6 @@ Public Enum enumNodeTypes
     ProjectTasks = 4
     PrjTask = 4
     Child_Task = 4
-    CommonTask = 4
     TentativeProjectTask = 4
     TaskNodeForTaskLibrary = 4
     TaskType = 4
@@ -154,7 +153,6 @@ Public Enum enumNodeTypes
     TaskDependencies = 1007
     Project_Project_Name = 0
     Project_ProjectTitle = 0
-    _LBCostStr = 1008
 End Enum
 
 Public Enum enumCallingApplication

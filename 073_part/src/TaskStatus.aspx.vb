@@ -111,7 +111,7 @@ Partial Public Class Transactions_TaskStatus
         Dim strTaskItem As String = ""
 
         ' With no parent node this loads the project's top-level tasks. On expansion, only Task
-        ' and CommonTask nodes get children; other node types add nothing.
+        ' and TaskGroup nodes get children; other node types add nothing.
         If (objParentNode Is Nothing) Then
             Dim ProjectTask_Collection As List(Of ProjectTask) = Nothing
 
@@ -141,7 +141,7 @@ Partial Public Class Transactions_TaskStatus
             strRelativeDir = parts(2).ToString.Trim
 
             Select Case strTaskLibrarySelectedNodeType
-                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.CommonTask
+                Case HighriseTreeView.enumNodeTypes.Task, HighriseTreeView.enumNodeTypes.TaskGroup
                     ' Get the child nodes of project
                     ProjectTask_Collection = Nothing
                     ProjectTask_Collection = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo)
@@ -393,8 +393,8 @@ Partial Public Class Transactions_TaskStatus
 
 
                 Select Case objType
-                    ' Only plain Task nodes load details. CommonTask nodes can still be expanded
-                    ' in PopulateTreeview, but selecting one hides the status panel like a group.
+                    ' Only plain Task nodes load details. Selecting a TaskGroup node (expanded in
+                    ' PopulateTreeview) hides the status panel.
                     Case HighriseTreeView.enumNodeTypes.Task ' Only get task details for tasks, not for the task groups.
                         divTaskStatus.Visible = True
                         dtTask = objTaskBL.GetTaskDetails(intTaskNo)
