@@ -59,7 +59,12 @@ CREATE TABLE IF NOT EXISTS Task_Estimate_Approval (
   Approve_Status TINYINT NOT NULL DEFAULT 0,
   Version_Id INT NULL,
   Approved_By VARCHAR(100) NULL,
-  Approved_On DATETIME NULL
+  Approved_On DATETIME NULL,
+  File_Name VARCHAR(500) NULL,
+  Token_Id INT NULL,
+  Transaction_Id INT NULL,
+  Estimate_App_Id INT NULL,
+  Comp_Name VARCHAR(200) NULL
 );
 
 -- Lock levels L0..L6 of a task (0 = unlocked).
@@ -77,7 +82,46 @@ CREATE TABLE IF NOT EXISTS Task_Dependency (
 );
 
 -- A task's QC requirement gets its own id: 004 removes one by the number its tree node carries.
-ALTER TABLE Project_Task_QC ADD COLUMN IF NOT EXISTS Task_QC_Id INT NOT NULL AUTO_INCREMENT UNIQUE KEY;
+ALTER TABLE Project_Task_QC ADD COLUMN IF NOT EXISTS Task_QC_Id INT NOT NULL AUTO_INCREMENT UNIQUE KEY,
+  ADD COLUMN IF NOT EXISTS Mandatory VARCHAR(1) NULL, ADD COLUMN IF NOT EXISTS Remark VARCHAR(500) NULL,
+  ADD COLUMN IF NOT EXISTS Checked_On DATETIME NULL, ADD COLUMN IF NOT EXISTS Checked VARCHAR(1) NULL, ADD COLUMN IF NOT EXISTS Checked_By VARCHAR(100) NULL;
+
+-- Requisitions of a task's material (with the purchase order line that orders it) and work orders of a task's labour:
+-- the purchase side writes them, no page of this module does.
+CREATE TABLE IF NOT EXISTS Purchase_Order (
+  PO_No INT PRIMARY KEY,
+  Supp_Name VARCHAR(200) NULL,
+  PO_Status VARCHAR(50) NULL
+);
+
+CREATE TABLE IF NOT EXISTS Material_Requisition (
+  Requisition_Id INT AUTO_INCREMENT PRIMARY KEY,
+  Requisition_Date DATETIME NULL,
+  Task_No INT NOT NULL,
+  Material_No INT NOT NULL,
+  Qty DECIMAL(18,4) NOT NULL DEFAULT 0,
+  PO_No INT NULL,
+  Podetail_Id INT NULL,
+  KEY (Task_No, Material_No)
+);
+
+CREATE TABLE IF NOT EXISTS Work_Order (
+  WO_No INT PRIMARY KEY,
+  WO_SrNo INT NOT NULL,
+  Contractor_Name VARCHAR(200) NULL,
+  Status VARCHAR(50) NULL
+);
+
+CREATE TABLE IF NOT EXISTS Work_Order_Detail (
+  WODetail_Id INT AUTO_INCREMENT PRIMARY KEY,
+  WO_No INT NOT NULL,
+  Task_No INT NOT NULL,
+  Labour_No INT NOT NULL,
+  WODetail_Date DATETIME NOT NULL,
+  Qty DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Conversion_Factor DECIMAL(18,4) NOT NULL DEFAULT 1,
+  KEY (Task_No, Labour_No)
+);
 
 INSERT IGNORE INTO Estimate_Reason (Reason_Id, Reason_Name) VALUES
   (1, 'Initial estimate'), (2, 'Estimate revised'), (3, 'Design change'), (4, 'Site condition'), (5, 'Re-estimate cost'), (6, 'Re-estimate quantity');
@@ -118,18 +162,21 @@ BEGIN
   FROM Project_Task_QC r JOIN QC_Lib q ON q.QC_Lib_Id = r.QC_Lib_Id WHERE r.Task_No = p_TaskNo ORDER BY q.QC_Name;
 END //
 
--- Requisitions and work orders belong to the purchase side, which is not part of this module's database: none.
 DROP PROCEDURE IF EXISTS SP_Web_Task_GetRequisitionsForTaskAndMaterial //
 CREATE PROCEDURE SP_Web_Task_GetRequisitionsForTaskAndMaterial(IN p_TaskNo INT, IN p_MaterialNo INT)
 BEGIN
-  SELECT 0 AS Requisition_id, CAST(NULL AS DATETIME) AS Requisition_Date, 0.0 AS Qty, CAST(NULL AS SIGNED) AS po_no, '' AS SuppNm,
-    '' AS PO_Status, CAST(NULL AS SIGNED) AS Podetail_Id FROM DUAL WHERE FALSE;
+  SELECT r.Requisition_Id AS Requisition_id, r.Requisition_Date, r.Qty, r.PO_No AS po_no, IFNULL(o.Supp_Name, '') AS SuppNm,
+    IFNULL(o.PO_Status, '') AS PO_Status, r.Podetail_Id
+  FROM Material_Requisition r LEFT JOIN Purchase_Order o ON o.PO_No = r.PO_No
+  WHERE r.Task_No = p_TaskNo AND r.Material_No = p_MaterialNo ORDER BY r.Requisition_Id;
 END //
 
 DROP PROCEDURE IF EXISTS SP_Web_Task_GetWorkOrdersForTaskAndLabour //
 CREATE PROCEDURE SP_Web_Task_GetWorkOrdersForTaskAndLabour(IN p_TaskNo INT, IN p_LabourNo INT)
 BEGIN
-  SELECT 0 AS WO_NO, 0 AS WO_SrNo, '' AS ContNm, NOW() AS WODetail_Date, 0.0 AS Qty, '' AS Status, 1.0 AS Conversion_Factor FROM DUAL WHERE FALSE;
+  SELECT w.WO_No AS WO_NO, w.WO_SrNo, IFNULL(w.Contractor_Name, '') AS ContNm, d.WODetail_Date, d.Qty, IFNULL(w.Status, '') AS Status, d.Conversion_Factor
+  FROM Work_Order_Detail d JOIN Work_Order w ON w.WO_No = d.WO_No
+  WHERE d.Task_No = p_TaskNo AND d.Labour_No = p_LabourNo ORDER BY d.WODetail_Date, w.WO_No;
 END //
 
 DROP PROCEDURE IF EXISTS SP_Web_Task_GetDependencies //
@@ -267,7 +314,8 @@ BEGIN
   IF EXISTS (SELECT 1 FROM Project_Task_QC WHERE Task_No = p_TaskNo AND QC_Lib_Id = p_QCNo) THEN
     SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'Quality check already exists in the task';
   END IF;
-  INSERT INTO Project_Task_QC (Task_No, QC_Lib_Id) VALUES (p_TaskNo, p_QCNo);
+  INSERT INTO Project_Task_QC (Task_No, QC_Lib_Id, Mandatory, Remark, Checked_On, Checked, Checked_By)
+  VALUES (p_TaskNo, p_QCNo, p_Mandatory, p_Remark, p_CheckedOn, p_Checked, p_CheckedBy);
   SELECT 1 AS Result;
 END //
 
@@ -371,10 +419,11 @@ BEGIN
   WHERE t.Projno = p_ProjNo ORDER BY l.Task_Name;
 END //
 
+-- 1 when the project has material rates of its own (Purchase_Control, kept by PurchaseControl.aspx), else 0.
 DROP PROCEDURE IF EXISTS SP_Web_ReEstimate_GetProjectWiseRate //
 CREATE PROCEDURE SP_Web_ReEstimate_GetProjectWiseRate(IN p_ProjNo INT)
 BEGIN
-  SELECT 0 AS Project_Wise_Rate;
+  SELECT IF(EXISTS (SELECT 1 FROM Purchase_Control WHERE Projno = p_ProjNo), 1, 0) AS Project_Wise_Rate;
 END //
 
 -- Rows = the user may re-estimate started and completed tasks (process 14, action 80).
@@ -486,15 +535,16 @@ BEGIN
   CALL SP_Web_ReEstimate_ReEstimateEquipmentQty(p_TreeId, 0, p_AddMissing, p_RemoveExtra, p_ReasonId, p_Remark, p_UserName, p_CompName, p_LibTaskNo, p_TypeNo);
 END //
 
--- Rate = the library rate now (p_TypeNo: +1 started and completed tasks too, +2 project-wise material rate, which this
--- database does not keep, so the library rate).
+-- Rate = the library rate now (p_TypeNo: +1 started and completed tasks too, +2 the project's own material rate in
+-- Purchase_Control where it holds one).
 DROP PROCEDURE IF EXISTS SP_Web_ReEstimate_ReEstimateMaterialCost //
 CREATE PROCEDURE SP_Web_ReEstimate_ReEstimateMaterialCost(IN p_TreeId VARCHAR(200), IN p_MaterialNo INT, IN p_ReasonId INT, IN p_Remark VARCHAR(500),
   IN p_AllTasks INT, IN p_UserName VARCHAR(100), IN p_CompName VARCHAR(200), IN p_LibTaskNo INT, IN p_TypeNo INT)
 BEGIN
   CALL SP_Web_ReEstimate_Scope(p_TreeId, p_LibTaskNo, p_TypeNo & 1);
   UPDATE Project_Task_Material r JOIN tmp_ReEstTask t ON t.Task_No = r.Task_No JOIN Material_Library m ON m.Material_No = r.Material_No
-  SET r.Rate = m.Price WHERE p_MaterialNo = 0 OR r.Material_No = p_MaterialNo;
+  JOIN Project_Task p ON p.Task_No = r.Task_No LEFT JOIN Purchase_Control c ON c.Projno = p.Projno AND c.Material_No = r.Material_No AND (p_TypeNo & 2) = 2
+  SET r.Rate = IFNULL(c.Price_Including_Tax, m.Price) WHERE p_MaterialNo = 0 OR r.Material_No = p_MaterialNo;
   INSERT INTO Estimate_Edit (Task_No, Item_Type, Item_No, Action, Qty, Rate, Reason_Id, Remark, User_Name, Comp_Name)
   SELECT r.Task_No, 2, r.Material_No, 'R', r.Qty_Required, r.Rate, p_ReasonId, p_Remark, p_UserName, p_CompName
   FROM Project_Task_Material r JOIN tmp_ReEstTask t ON t.Task_No = r.Task_No WHERE p_MaterialNo = 0 OR r.Material_No = p_MaterialNo;
@@ -674,28 +724,38 @@ BEGIN
   WHERE Projno = p_ProjNo AND Parent = IFNULL(p_Parent, 0) ORDER BY Seq_No, Tree_Id;
 END //
 
+-- A task's items (037, 020): p_Type 1 as last approved (the task's latest estimate version), else as estimated now.
 DROP PROCEDURE IF EXISTS SP_Web_CategoryBudget_GetMaterialDetails //
 CREATE PROCEDURE SP_Web_CategoryBudget_GetMaterialDetails(IN p_Type INT, IN p_TaskNo INT, IN p_ProjNo INT)
 BEGIN
   SELECT r.Material_No, m.Material_Name AS Material_name, IFNULL(u.Unit_Name, '') AS unit_name, r.Qty_Required AS v_qty_required, r.Rate AS v_price_expected
-  FROM Project_Task_Material r JOIN Material_Library m ON m.Material_No = r.Material_No LEFT JOIN Unit_Master u ON u.Unit_No = m.Unit_Technical
-  WHERE r.Task_No = p_TaskNo ORDER BY m.Material_Name;
+  FROM (SELECT Material_No, Qty_Required, Rate FROM Project_Task_Material WHERE p_Type <> 1 AND Task_No = p_TaskNo UNION ALL
+    SELECT Item_No, Qty, Rate FROM Estimate_Version_Item WHERE p_Type = 1 AND Task_No = p_TaskNo AND Item_Type = 2
+      AND Version_Id = (SELECT MAX(Version_Id) FROM Estimate_Version_Task WHERE Task_No = p_TaskNo)) r
+  JOIN Material_Library m ON m.Material_No = r.Material_No LEFT JOIN Unit_Master u ON u.Unit_No = m.Unit_Technical
+  ORDER BY m.Material_Name;
 END //
 
 DROP PROCEDURE IF EXISTS SP_Web_CategoryBudget_GetLabourDetails //
 CREATE PROCEDURE SP_Web_CategoryBudget_GetLabourDetails(IN p_Type INT, IN p_TaskNo INT, IN p_ProjNo INT)
 BEGIN
   SELECT r.Labour_No, l.Labour_Name AS labour_name, IFNULL(u.Unit_Name, '') AS unit_name, r.Qty_Required AS v_qty_required, r.Rate AS v_price_expected
-  FROM Project_Task_Labour r JOIN Labour_Lib l ON l.Labour_No = r.Labour_No LEFT JOIN Unit_Lib u ON u.Unit_No = l.Unit_No
-  WHERE r.Task_No = p_TaskNo ORDER BY l.Labour_Name;
+  FROM (SELECT Labour_No, Qty_Required, Rate FROM Project_Task_Labour WHERE p_Type <> 1 AND Task_No = p_TaskNo UNION ALL
+    SELECT Item_No, Qty, Rate FROM Estimate_Version_Item WHERE p_Type = 1 AND Task_No = p_TaskNo AND Item_Type = 3
+      AND Version_Id = (SELECT MAX(Version_Id) FROM Estimate_Version_Task WHERE Task_No = p_TaskNo)) r
+  JOIN Labour_Lib l ON l.Labour_No = r.Labour_No LEFT JOIN Unit_Lib u ON u.Unit_No = l.Unit_No
+  ORDER BY l.Labour_Name;
 END //
 
 DROP PROCEDURE IF EXISTS SP_Web_CategoryBudget_GetEquipmetDetails //
 CREATE PROCEDURE SP_Web_CategoryBudget_GetEquipmetDetails(IN p_Type INT, IN p_TaskNo INT, IN p_ProjNo INT)
 BEGIN
   SELECT r.Equip_No, e.Equip_Name AS equip_name, IFNULL(u.Unit_Name, '') AS unit_name, r.Qty_Required AS v_qty_required, r.Rate AS v_price_expected
-  FROM Project_Task_Equipment r JOIN Equipment_Lib e ON e.Equip_No = r.Equip_No LEFT JOIN Unit_Lib u ON u.Unit_No = e.Unit_No
-  WHERE r.Task_No = p_TaskNo ORDER BY e.Equip_Name;
+  FROM (SELECT Equip_No, Qty_Required, Rate FROM Project_Task_Equipment WHERE p_Type <> 1 AND Task_No = p_TaskNo UNION ALL
+    SELECT Item_No, Qty, Rate FROM Estimate_Version_Item WHERE p_Type = 1 AND Task_No = p_TaskNo AND Item_Type = 4
+      AND Version_Id = (SELECT MAX(Version_Id) FROM Estimate_Version_Task WHERE Task_No = p_TaskNo)) r
+  JOIN Equipment_Lib e ON e.Equip_No = r.Equip_No LEFT JOIN Unit_Lib u ON u.Unit_No = e.Unit_No
+  ORDER BY e.Equip_Name;
 END //
 
 -- Paged (p_PageIndex 0-based): the leaf tasks under p_TreeId ('' = the project) with their estimate and approval;
@@ -717,7 +777,8 @@ BEGIN
 END //
 
 -- p_EstimateLockStatus 1 approves the listed tasks (comma list) and takes the project's next estimate version with
--- them; 0 unapproves. Returns the number of tasks changed.
+-- them; 0 unapproves. The approver is p_UserId; the caller's file, token, transaction, approval id and host are kept
+-- with each task's approval. Returns the number of tasks changed.
 DROP PROCEDURE IF EXISTS SP_Web_TaskEstimateApproval_ApproveUnapprove //
 CREATE PROCEDURE SP_Web_TaskEstimateApproval_ApproveUnapprove(IN p_TaskNos VARCHAR(4000), IN p_ProjNo INT, IN p_UserId INT, IN p_FileName VARCHAR(500),
   IN p_Tokenid INT, IN p_TransactionId INT, IN p_HostName VARCHAR(200), IN p_EstimateLockStatus INT, IN p_EstimateAppId INT)
@@ -730,7 +791,7 @@ BEGIN
   END IF;
   IF p_EstimateLockStatus = 1 THEN
     INSERT INTO Estimate_Version (Projno, Version_No, Created_By)
-      VALUES (p_ProjNo, IFNULL((SELECT MAX(Version_No) FROM Estimate_Version WHERE Projno = p_ProjNo), 0) + 1, p_HostName);
+      VALUES (p_ProjNo, IFNULL((SELECT MAX(Version_No) FROM Estimate_Version WHERE Projno = p_ProjNo), 0) + 1, p_UserId);
     SET v_Version = LAST_INSERT_ID();
     INSERT INTO Estimate_Version_Item (Version_Id, Task_No, Item_Type, Item_No, Qty, Rate)
       SELECT v_Version, r.Task_No, 2, r.Material_No, r.Qty_Required, r.Rate FROM Project_Task_Material r JOIN Project_Task t ON t.Task_No = r.Task_No
@@ -743,10 +804,12 @@ BEGIN
       SELECT v_Version, t.Task_No, t.VolOfWork, IFNULL((SELECT SUM(i.Qty * i.Rate) FROM Estimate_Version_Item i WHERE i.Version_Id = v_Version AND i.Task_No = t.Task_No), 0)
       FROM Project_Task t WHERE t.Projno = p_ProjNo AND t.Task_Type = 4 AND FIND_IN_SET(t.Task_No, REPLACE(p_TaskNos, ' ', '')) > 0;
   END IF;
-  INSERT INTO Task_Estimate_Approval (Task_No, Approve_Status, Version_Id, Approved_By, Approved_On)
-    SELECT Task_No, IF(p_EstimateLockStatus = 1, 1, 0), v_Version, p_HostName, IF(p_EstimateLockStatus = 1, NOW(), NULL) FROM Project_Task
+  INSERT INTO Task_Estimate_Approval (Task_No, Approve_Status, Version_Id, Approved_By, Approved_On, File_Name, Token_Id, Transaction_Id, Estimate_App_Id, Comp_Name)
+    SELECT Task_No, IF(p_EstimateLockStatus = 1, 1, 0), v_Version, p_UserId, IF(p_EstimateLockStatus = 1, NOW(), NULL), p_FileName, p_Tokenid, p_TransactionId,
+      p_EstimateAppId, p_HostName FROM Project_Task
     WHERE Projno = p_ProjNo AND Task_Type = 4 AND FIND_IN_SET(Task_No, REPLACE(p_TaskNos, ' ', '')) > 0
-  ON DUPLICATE KEY UPDATE Approve_Status = VALUES(Approve_Status), Version_Id = VALUES(Version_Id), Approved_By = VALUES(Approved_By), Approved_On = VALUES(Approved_On);
+  ON DUPLICATE KEY UPDATE Approve_Status = VALUES(Approve_Status), Version_Id = VALUES(Version_Id), Approved_By = VALUES(Approved_By), Approved_On = VALUES(Approved_On),
+    File_Name = VALUES(File_Name), Token_Id = VALUES(Token_Id), Transaction_Id = VALUES(Transaction_Id), Estimate_App_Id = VALUES(Estimate_App_Id), Comp_Name = VALUES(Comp_Name);
   SELECT CAST(v_Count AS CHAR) AS Result;
 END //
 

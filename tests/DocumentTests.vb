@@ -203,6 +203,21 @@ Public Class DocumentTests
     ' ------------------------------------------------------------------ 030 TaskAttachmentBrowse
 
     <Fact>
+    Public Sub TaskAttachmentBrowseOpensATaskGroupIntoItsTasks()
+        Dim intProject As Integer = CInt(Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1); SELECT LAST_INSERT_ID()", "@n", "Attachment group " & UniqueNo()).Rows(0)(0))
+        Query("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, 0, CONCAT(@p, '.1.'), 'Foundations', 31); " &
+              "INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, LAST_INSERT_ID(), CONCAT(@p, '.1.1.'), 'Raft', 4)", "@p", intProject)
+        Dim objBrowser As Browser = EnterModule()
+        objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
+        objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())
+        Assert.DoesNotContain(">Raft", objBrowser.Body)
+        Dim objNode As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(ec[^&]*)&#39;\)""><img alt=""Expand Foundations""")
+        Assert.True(objNode.Success, "no group node")
+        objBrowser.PostBack(objNode.Groups(1).Value, objNode.Groups(2).Value)
+        Assert.Contains(">Raft", objBrowser.Body)
+    End Sub
+
+    <Fact>
     Public Sub TaskAttachmentsAreUploadedListedDownloadedAndRemoved()
         Dim strProject As String = "Attachment tower " & UniqueNo()
         Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strProject)

@@ -119,12 +119,37 @@ Public Class EstimateTests
         Next
         Assert.Contains("Quality check already exists in the task", objBrowser.Body)
         Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM Project_Task_QC WHERE Task_No = @t AND QC_Lib_Id = @q", "@t", intTask, "@q", intQC)))
+        Assert.Equal("Y,N", Scalar("SELECT CONCAT(Mandatory, ',', Checked) FROM Project_Task_QC WHERE Task_No = @t", "@t", intTask))
 
         ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Quality Checks", "ec")
         ClickNode(objBrowser, "tvw$tvHighriseEngineering", strQC)
         objBrowser.Post(F & "imgbtnQCDelete", "Remove quality check")
         Assert.Equal("Records Deleted Successfully", Text(objBrowser, "lblMessage"))
         Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM Project_Task_QC WHERE Task_No = @t", "@t", intTask)))
+    End Sub
+
+    <Fact>
+    Public Sub EditEstimateShowsTheRequisitionsAndWorkOrdersOfATasksItems()
+        Dim intProj As Integer = NewProject(Unique("EditReq"))
+        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Plinth", 4, 5)
+        Dim intMat As Integer = NewMaterial(Unique("Rebar"), 60)
+        Dim intLab As Integer = NewId("INSERT INTO Labour_Lib (Lib_No, Labour_Name, Tree_Id) VALUES (1, @n, CONCAT('1.t', UUID_SHORT(), '.'))", "@n", Unique("Fitter"))
+        Dim intPO As Integer = CInt(Scalar("SELECT IFNULL(MAX(PO_No), 0) + 1 FROM Purchase_Order"))
+        Query("INSERT INTO Project_Task_Material (Task_No, Material_No, Qty_Required, Rate) VALUES (@t, @m, 4, 60); " &
+              "INSERT INTO Project_Task_Labour (Task_No, Labour_No, Qty_Required, Rate) VALUES (@t, @l, 2, 300); " &
+              "INSERT INTO Purchase_Order (PO_No, Supp_Name, PO_Status) VALUES (@o, 'Steel Traders', 'Open'); " &
+              "INSERT INTO Material_Requisition (Requisition_Date, Task_No, Material_No, Qty, PO_No) VALUES ('2026-11-02', @t, @m, 4, @o); " &
+              "INSERT INTO Work_Order (WO_No, WO_SrNo, Contractor_Name, Status) VALUES (@o, 7, 'Kumar Contractors', 'Issued'); " &
+              "INSERT INTO Work_Order_Detail (WO_No, Task_No, Labour_No, WODetail_Date, Qty) VALUES (@o, @t, @l, '2026-11-03', 2)",
+              "@t", intTask, "@m", intMat, "@l", intLab, "@o", intPO)
+
+        Dim objBrowser As Browser = OpenWithProject("Transactions/EditEstimate.aspx", intProj)
+        ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Materials", "ec")
+        ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Requisitions", "ec")
+        Assert.Contains("02/11/2026  4.0000  -  PO NO: " & intPO & "  Steel Traders - Open", objBrowser.Body)
+        ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Labours", "ec")
+        ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Work Orders", "ec")
+        Assert.Contains("WO NO : 7   -- Kumar Contractors 03/11/2026  2 Issued", objBrowser.Body)
     End Sub
 
     ' ------------------------------------------------------------------ 014 ReEstimate
@@ -166,6 +191,23 @@ Public Class EstimateTests
         Assert.Equal(intMat & ":10@40", Scalar(strSql, "@t", intStarted))
     End Sub
 
+    <Fact>
+    Public Sub ReEstimateCostTakesTheProjectsOwnMaterialRate()
+        Dim intProj As Integer = NewProject(Unique("ReEstRate"))
+        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Lintel", 4, 10)
+        Dim intMat As Integer = NewMaterial(Unique("Cement"), 40)
+        Query("INSERT INTO Project_Task_Material (Task_No, Material_No, Qty_Required, Rate) VALUES (@t, @m, 3, 30); " &
+              "INSERT INTO Purchase_Control (Projno, Material_No, Lib_No, Rate, Price_Including_Tax) VALUES (@p, @m, 1, 42, 45)", "@t", intTask, "@m", intMat, "@p", intProj)
+
+        Dim objBrowser As Browser = OpenWithProject("Transactions/ReEstimate.aspx", intProj)
+        objBrowser.PostBack(F & "rdolstReEstimateType$1", "", F & "rdolstReEstimateType", "2")
+        objBrowser.Post(F & "imgbtnReEstimateCost", "Re-estimate cost", F & "ddlItems", intMat.ToString())
+        Assert.Equal("Reestimation done successfully !", Text(objBrowser, "lblSuccessMessage"))
+        Assert.Equal(40D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
+        objBrowser.Post(F & "imgbtnReEstimateCost", "Re-estimate cost", F & "ddlItems", intMat.ToString(), F & "chkProjwiseMatRate", "on")
+        Assert.Equal(45D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
+    End Sub
+
     ' ------------------------------------------------------------------ 007 EstimateChangeBrowse
 
     <Fact>
@@ -205,14 +247,16 @@ Public Class EstimateTests
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Transactions/TaskEstimateApproval.aspx")
         Assert.Contains("value=""" & intProj & """", objBrowser.Body)
+        Assert.Contains("PageMethods.ApproveUnapprove(", objBrowser.Body)
         Dim strList As String = PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/GetTaskEstimateApproval", "{""ProjNo"":" & intProj & ",""Treeid"":"""",""PageIndex"":0,""PageSize"":10}")
         Assert.Contains("Footing", strList)
         Assert.Matches("Estimated_Cost\W+80(\.0+)?[,}]", strList)
 
-        Dim strCall As String = "{""AllTaskno"":""{0}"",""Projno"":" & intProj & ",""UserId"":0,""FileName"":"""",""Tokenid"":""0"",""TransactionId"":0,""EstimateLockStatus"":{1},""EstimateAppId"":0}"
+        Dim strCall As String = "{""AllTaskno"":""{0}"",""Projno"":" & intProj & ",""UserId"":7,""FileName"":""sign.pdf"",""Tokenid"":""5"",""TransactionId"":9,""EstimateLockStatus"":{1},""EstimateAppId"":3}"
         Assert.Contains("Please select at least one task", PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", "").Replace("{1}", "1")))
         Assert.Contains("Success-1", PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", intTask.ToString()).Replace("{1}", "1")))
         Assert.Equal(1, CInt(Scalar("SELECT Approve_Status FROM Task_Estimate_Approval WHERE Task_No = @t", "@t", intTask)))
+        Assert.Equal("7,sign.pdf,5,9,3", Scalar("SELECT CONCAT_WS(',', Approved_By, File_Name, Token_Id, Transaction_Id, Estimate_App_Id) FROM Task_Estimate_Approval WHERE Task_No = @t", "@t", intTask))
         Assert.Equal(80D, CDec(Scalar("SELECT vt.Estimated_Cost FROM Estimate_Version_Task vt JOIN Estimate_Version v ON v.Version_Id = vt.Version_Id WHERE v.Projno = @p AND v.Version_No = 1", "@p", intProj)))
         Assert.Contains("Success-1", PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", intTask.ToString()).Replace("{1}", "0")))
         Assert.Equal(0, CInt(Scalar("SELECT Approve_Status FROM Task_Estimate_Approval WHERE Task_No = @t", "@t", intTask)))
@@ -229,13 +273,15 @@ Public Class EstimateTests
         Query("CALL SP_Web_TaskEstimateApproval_ApproveUnapprove(@t, @p, 0, '', 0, 0, 'tester', 1, 0)", "@t", intTask.ToString(), "@p", intProj)
         Query("UPDATE Project_Task_Material SET Qty_Required = 3 WHERE Task_No = @t", "@t", intTask)
         Query("CALL SP_Web_TaskEstimateApproval_ApproveUnapprove(@t, @p, 0, '', 0, 0, 'tester', 1, 0)", "@t", intTask.ToString(), "@p", intProj)
+        Query("UPDATE Project_Task_Material SET Qty_Required = 5 WHERE Task_No = @t", "@t", intTask)
 
         Dim objBrowser As Browser = OpenWithProject("Transactions/EstimateVersionBrowse_.aspx", intProj)
         objBrowser.Post(F & "imgbtnRefresh", "Refresh", F & "ddlLevel", "3")
         Assert.Contains("Version 1 ", objBrowser.Body)
         Assert.Contains("Version 2 ", objBrowser.Body)
         Assert.Matches("Structure</td><td[^>]*>[^<]*</td><td[^>]*>80\.00</td><td[^>]*>0\.00</td><td[^>]*>[^<]*</td><td[^>]*>120\.00</td>", objBrowser.Body)
-        Assert.Contains("(M)" & strMaterial, objBrowser.Body)
+        Assert.Matches(Regex.Escape("(M)" & strMaterial) & "[^<]*</td><td[^>]*>[^<]*</td><td[^>]*>120\.00</td>", objBrowser.Body)
+        Assert.DoesNotContain(">200.00<", objBrowser.Body)
 
         Dim strWbs As String = PostJson(objBrowser, "Transactions/EstimateVersionBrowse_.aspx/GetProjectWBS", "{""ProjNo"":" & intProj & ",""Parent"":0}")
         Assert.Contains("Structure", strWbs)
@@ -274,10 +320,12 @@ Public Class EstimateTests
     <Fact>
     Public Sub TaskStatusIsSetForCheckedTasksInTheTreeAndTheDateList()
         Dim intProj As Integer = NewProject(Unique("Status"))
-        Dim intFirst As Integer = NewTask(intProj, 0, ".1.", "Excavation", 4, 10)
+        Dim intGroup As Integer = NewTask(intProj, 0, ".1.", "Earthwork", 31)
+        Dim intFirst As Integer = NewTask(intProj, intGroup, ".1.1.", "Excavation", 4, 10)
         Dim intSecond As Integer = NewTask(intProj, 0, ".2.", "Backfill", 4, 10)
 
         Dim objBrowser As Browser = OpenWithProject("Transactions/TaskStatus.aspx", intProj)
+        ClickNode(objBrowser, "tvw$tvHighriseEngineering", "Earthwork", "ec")
         objBrowser.Post(F & "imgbtnSave", "Save", F & "rdolstTaskStatus", "4", F & "txtDate", "20/11/2026")
         Assert.Equal("Please select at least one task.", Text(objBrowser, "lblErrMessage"))
         Dim strBox As String = Regex.Match(objBrowser.Body, "name=""([^""]*tvHighriseEngineering_cs_[\d_]+)"" type=""checkbox"" title=""Excavation").Groups(1).Value

@@ -131,6 +131,20 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub EngineeringReportsOpensATaskGroupIntoItsTasks()
+        Dim intProj As Integer = NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", Unique("Rpt Group"))
+        Dim intGroup As Integer = NewId("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, 0, CONCAT(@p, '.1.'), 'Superstructure', 31)", "@p", intProj)
+        Query("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, @g, CONCAT(@p, '.1.1.'), 'Roof slab', 4)", "@p", intProj, "@g", intGroup)
+        Dim objBrowser As Browser = Open("ReportPages/EngineeringReports.aspx")
+        objBrowser.PostBack(F & "ddlProjectList", "", F & "ddlProjectList", intProj.ToString())
+        Assert.DoesNotContain("Roof slab", objBrowser.Body)
+        Dim objMatch As Match = Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_tvw_tvHighriseEngineering_([\d_]+)_txt""[^>]*>(?:(?!</a>|_txt"").)*?Superstructure")
+        Assert.True(objMatch.Success, "no group node")
+        objBrowser.PostBack(F & "tvw$tvHighriseEngineering", "ec|" & objMatch.Groups(1).Value)
+        Assert.Contains("Roof slab", objBrowser.Body)
+    End Sub
+
+    <Fact>
     Public Sub LabourCostBreakupCarriesTheBuiltUpAreaAndTheChosenTaskName()
         Dim intTask As Integer
         Dim intProj As Integer = NewProject(Unique("Rpt Built"), intTask)

@@ -75,7 +75,7 @@ Public Enum enumNodeTypes
     TaskLabour = 40
     LabourForOrderRec = 40
     LabourRequirement = 40
-    LabourEstimate = 40
+    LabourEstimate = 1006
     LabourPayment = 40
     enmParentMaterial = 51
     Material_Group = 51
@@ -86,7 +86,7 @@ Public Enum enumNodeTypes
     TaskMaterial = 50
     MaterialForOrderRec = 50
     MaterialRequirement = 50
-    MaterialEstimate = 50
+    MaterialEstimate = 1005
     MaterialPayment = 50
     enmParentEquipment = 61
     Equipment_Group = 61
@@ -112,8 +112,8 @@ Public Enum enumNodeTypes
     QualitySafetyCheck = 70
     Requisitions = 80
     ConstructionWorkOrder = 90
-    WorkOrderLibraryLabour = 90
-    WorkOrderLibraryMaterial = 80
+    WorkOrderLibraryLabour = 1006
+    WorkOrderLibraryMaterial = 1005
     TaskMaterials = 1001
     MaterialsContainerTask = 1001
     MaterialLibrary = 1001
