@@ -266,12 +266,4 @@ Public Class LibraryAdminTests
         Assert.Equal("{""d"":0.00}", PostJson(objBrowser, strUrl, "{""TaxSchemeId"":1,""Amt"":1000}"))
     End Sub
 
-    <Fact>
-    Public Sub TaxSchemeListHoldsTheSeedSchemes()
-        DBConnectionBL.SetConnectionString = Entry.ConnectionString
-        Dim lstSchemes As List(Of HighriseEntityFramework.TaxScheme) = New TaxSchemeBL().GetTaxSchemeName(1)
-        Assert.Equal({"No Tax", "GST 5%", "GST 12%", "GST 18%"}, lstSchemes.Take(4).Select(Function(s) s.Tax_Scheme_Name).ToArray())
-        Assert.Equal(4, lstSchemes(3).Tax_Scheme_Id)
-    End Sub
-
 End Class

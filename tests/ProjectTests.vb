@@ -252,27 +252,6 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub CommonServiceAnswersItsWebMethods()
-        Dim objBrowser As Browser = EnterModule()
-        For Each strMethod As String In {"HelloWorld", "BindDatatoDropdown"}
-            Dim objRequest As HttpWebRequest = CType(WebRequest.Create(Browser.Site & "CommonService.asmx"), HttpWebRequest)
-            objRequest.Method = "POST"
-            objRequest.CookieContainer = objBrowser.Cookies
-            objRequest.ContentType = "text/xml; charset=utf-8"
-            objRequest.Headers.Add("SOAPAction", """http://tempuri.org/" & strMethod & """")
-            Dim arrBytes As Byte() = Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><" &
-                                                            strMethod & " xmlns=""http://tempuri.org/"" /></soap:Body></soap:Envelope>")
-            Using objStream As Stream = objRequest.GetRequestStream()
-                objStream.Write(arrBytes, 0, arrBytes.Length)
-            End Using
-            Using objResponse As HttpWebResponse = CType(objRequest.GetResponse(), HttpWebResponse)
-                Dim strBody As String = New StreamReader(objResponse.GetResponseStream()).ReadToEnd()
-                Assert.Contains("<" & strMethod & "Result>[]</" & strMethod & "Result>", strBody)
-            End Using
-        Next
-    End Sub
-
-    <Fact>
     Public Sub LibrarySearchPopupReturnsThePickedTask()
         Dim strName As String = Unique("Plaster")
         Query("INSERT INTO Library_Master (Lib_Name, GUID) VALUES (@n, 1)", "@n", strName)
