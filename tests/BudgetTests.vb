@@ -13,19 +13,6 @@ Imports Xunit
 Public Class BudgetTests
     Private Const F As String = "ctl00$contentMain$"
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
-    Private Shared Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
-        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
-    End Function
-
-    Private Shared Function Scalar(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Object
-        Dim dt As DataTable = Query(strSql, arrParameters)
-        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0))
-    End Function
-
     ''' <summary>A project (budget lock intLock) with group Structure and task Footing (volume 10, one material 2 x 40); returns {project, group, task}.</summary>
     Private Shared Function NewBudgetProject(ByVal strName As String, Optional ByVal intLock As Integer = 4) As Integer()
         Dim intProj As Integer = NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID, Use_BudgetLock) VALUES (@n, 1, 1, @l)", "@n", strName, "@l", intLock)
@@ -39,17 +26,6 @@ Public Class BudgetTests
     Private Shared Function NewTrans(ByVal intTask As Integer, ByVal intType As Integer, ByVal decAmount As Decimal, ByVal intStatus As Integer) As Integer
         Return NewId("INSERT INTO WBS_Budget_Trans (Task_No, Trans_Type, Trans_Amt, Status, Ref_Type, User_Name) VALUES (@t, @y, @a, @s, @y, 'engineer')",
                      "@t", intTask, "@y", intType, "@a", decAmount, "@s", intStatus)
-    End Function
-
-    ''' <summary>Calls a page method as the page's script does: its "d" value, a string unescaped, anything else as JSON text.</summary>
-    Private Shared Function PageMethod(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Dim strResult As String = objClient.UploadString(Browser.Site & strUrl, strJson)
-        Dim objString As Match = Regex.Match(strResult, "^\{""d"":""(.*)""\}$", RegexOptions.Singleline)
-        If objString.Success Then Return Regex.Unescape(objString.Groups(1).Value)
-        Return Regex.Match(strResult, "^\{""d"":(.*)\}$", RegexOptions.Singleline).Groups(1).Value
     End Function
 
     Private Shared Function Text(ByVal objBrowser As Browser, ByVal strId As String) As String

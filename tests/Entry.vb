@@ -40,4 +40,48 @@ Public Module Entry
             Return dtResult
         End Using
     End Function
+
+    ''' <summary>A name of its own for the run: strName and a number from the clock.</summary>
+    Public Function Unique(ByVal strName As String) As String
+        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
+    End Function
+
+    ''' <summary>Runs an INSERT with parameters and returns the new row's id.</summary>
+    Public Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
+        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
+    End Function
+
+    ''' <summary>The first value of the first row, or Nothing where there is no row.</summary>
+    Public Function Scalar(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Object
+        Dim dtResult As DataTable = Query(strSql, arrParameters)
+        Return If(dtResult.Rows.Count = 0, Nothing, dtResult.Rows(0)(0))
+    End Function
+
+    ''' <summary>A project of the seed's organisation on library 1.</summary>
+    Public Function NewProject(ByVal strName As String) As Integer
+        Return NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strName)
+    End Function
+
+    ''' <summary>A task or group (intType) of the project under intParent, its tree id the project's number and strTree.</summary>
+    Public Function NewTask(ByVal intProjNo As Integer, ByVal intParent As Integer, ByVal strTree As String, ByVal strName As String, ByVal intType As Integer,
+                            Optional ByVal decVol As Decimal = 0, Optional ByVal intLibTask As Integer = 0) As Integer
+        Return NewId("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type, VolOfWork, Lib_Task_No) VALUES (@p, @g, CONCAT(@p, @t), @n, @y, @v, @l)",
+                     "@p", intProjNo, "@g", intParent, "@t", strTree, "@n", strName, "@y", intType, "@v", decVol, "@l", intLibTask)
+    End Function
+
+    ''' <summary>Posts JSON to a page method or script service as the page's script does, with the browser's cookies; returns the answer.</summary>
+    Public Function PostJson(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
+        Dim objClient As New Net.WebClient()
+        objClient.Headers(Net.HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
+        objClient.Headers(Net.HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
+        Return objClient.UploadString(Browser.Site & strUrl, strJson)
+    End Function
+
+    ''' <summary>Calls a page method as the page's script does: its "d" value, a string unescaped, anything else as JSON text.</summary>
+    Public Function PageMethod(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
+        Dim strResult As String = PostJson(objBrowser, strUrl, strJson)
+        Dim objString As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(strResult, "^\{""d"":""(.*)""\}$", Text.RegularExpressions.RegexOptions.Singleline)
+        If objString.Success Then Return Text.RegularExpressions.Regex.Unescape(objString.Groups(1).Value)
+        Return Text.RegularExpressions.Regex.Match(strResult, "^\{""d"":(.*)\}$", Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value
+    End Function
 End Module

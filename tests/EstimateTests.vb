@@ -12,24 +12,6 @@ Public Class EstimateTests
     Private Const F As String = "ctl00$contentMain$"
     Private Const TaskTree As String = "ctl00$contentMain$tvw$tvHighriseEngineering"
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
-    Private Shared Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
-        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
-    End Function
-
-    Private Shared Function NewProject(ByVal strName As String) As Integer
-        Return NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strName)
-    End Function
-
-    Private Shared Function NewTask(ByVal intProjNo As Integer, ByVal intParent As Integer, ByVal strTree As String, ByVal strName As String, ByVal intType As Integer,
-                                    Optional ByVal decVol As Decimal = 0, Optional ByVal intLibTask As Integer = 0) As Integer
-        Return NewId("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type, VolOfWork, Lib_Task_No) VALUES (@p, @g, CONCAT(@p, @t), @n, @y, @v, @l)",
-                     "@p", intProjNo, "@g", intParent, "@t", strTree, "@n", strName, "@y", intType, "@v", decVol, "@l", intLibTask)
-    End Function
-
     Private Shared Function NewMaterial(ByVal strName As String, ByVal decPrice As Decimal) As Integer
         Return NewId("INSERT INTO Material_Library (Lib_No, Material_Name, Price, Tree_Id) VALUES (1, @n, @r, CONCAT('1.t', UUID_SHORT(), '.'))", "@n", strName, "@r", decPrice)
     End Function
@@ -57,13 +39,6 @@ Public Class EstimateTests
         Assert.True(objMatch.Success, "no tree node " & strText)
         objBrowser.PostBack(F & strTree, strAction & "|" & objMatch.Groups(1).Value)
     End Sub
-
-    Private Shared Function PostJson(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Return objClient.UploadString(Browser.Site & strUrl, strJson)
-    End Function
 
     ' ------------------------------------------------------------------ 004 EditEstimate
 

@@ -15,22 +15,6 @@ Public Class ReraMspTests
     Private Const F As String = "ctl00$contentMain$"
     Private Shared ReadOnly SiteRoot As String = WebFolder
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
-    Private Shared Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
-        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
-    End Function
-
-    Private Shared Function Scalar(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Object
-        Return Query(strSql, arrParameters).Rows(0)(0)
-    End Function
-
-    Private Shared Function NewProject(ByVal strName As String) As Integer
-        Return NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strName)
-    End Function
-
     Private Shared Function NewTask(ByVal intProj As Integer, ByVal intParent As Integer, ByVal strTree As String, ByVal strName As String, ByVal intType As Integer,
                                     Optional ByVal intStatus As Integer = 1, Optional ByVal decAmount As Decimal = 0, Optional ByVal intBuilding As Integer = 0, Optional ByVal intStage As Integer = 0) As Integer
         Return NewId("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type, Status, Est_Amount, Identification1, Identification4) VALUES (@p, @g, CONCAT(@p, @t), @n, @y, @s, @a, @b, @st)",
@@ -39,15 +23,6 @@ Public Class ReraMspTests
 
     Private Shared Function NewIdentification(ByVal strName As String, ByVal intType As Integer) As Integer
         Return NewId("INSERT INTO Task_Identification (Name, Type, GUID, Is_Building) VALUES (@n, @t, 1, @t = 1)", "@n", strName, "@t", intType)
-    End Function
-
-    ''' <summary>Calls a page method as the page's script does, with the browser's cookies; returns the "d" value.</summary>
-    Private Shared Function PageMethod(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Dim strReply As String = objClient.UploadString(Browser.Site & strUrl, strJson)
-        Return CStr(Newtonsoft.Json.Linq.JObject.Parse(strReply)("d"))
     End Function
 
     ''' <summary>A project with building A (stages Plinth, Slab) and building B (Plinth): four tasks, one of A's completed.</summary>
