@@ -293,9 +293,9 @@ Public Class ReportTests
         Dim strReport As String = HttpUtility.HtmlDecode(objBrowser.Body)
         Assert.Contains("Report: Labour.rpt", strReport)
         Assert.Contains("{labour_lib.Lib_No} = 1 and {labour_lib.Tree_Id} like '1.4.'+'*'", strReport)
-        objBrowser.Open("ReportPages/ViewReport.aspx?FileName=MB_Steel&MbId=7&Mode=1")
+        objBrowser.Open("ReportPages/ViewReport.aspx?FileName=MB_Steel&MbId=7,9&Mode=1")
         Assert.Contains("Report: TaskMB.Rpt", objBrowser.Body)
-        Assert.Contains("Record selection: {TaskMB.TaskMB_Id} = 7", objBrowser.Body)
+        Assert.Contains("Record selection: {TaskMB.TaskMB_Id} in [7,9]", objBrowser.Body)
     End Sub
 
     ' ------------------------------------------------------------------ 001 HighchartService's procedures

@@ -115,7 +115,26 @@ Partial Public Class ReportPages_BuiltUpReports
         txtBuiltUpArea.Text = 0
     End Sub
 
+    ''' <summary>
+    ''' Opens the viewer for the chosen built-up report as EngineeringReports does: with no tree node
+    ''' chosen, the whole project ("<ProjNo>.") is reported.
+    ''' </summary>
     Protected Sub imgbtnPrint_Click(sender As Object, e As EventArgs) Handles imgbtnPrint.Click
+        Try
+            Dim strTreeId As String = hdTreeId.Value
+            If CDbl(hdTaskNo.Value) = 0 Then
+                strTreeId = ddlProjectList.SelectedItem.Value & "."
+            End If
+            Dim strBuiltUpArea As String = IIf(txtBuiltUpArea.Text.Trim = "", "0", txtBuiltUpArea.Text.Trim)
+            Dim strReportUrl As String = "../ReportViewer.aspx?TreeID=" & HttpUtility.UrlEncode(strTreeId) & "&FileName=BuiltUpReports&ProjectNo=" & ddlProjectList.SelectedItem.Value & _
+                                         "&ReportId=" & rdolstReportList.SelectedValue & "&BuiltUpArea=" & HttpUtility.UrlEncode(strBuiltUpArea) & "&TaskName=" & HttpUtility.UrlEncode(hdTaskName.Value.Trim)
+            Page.ClientScript.RegisterStartupScript(Me.GetType, "r", "<script type='text/javascript'>window.open('" & HttpUtility.JavaScriptStringEncode(strReportUrl) & _
+                                                    "', '_blank', 'toolbar=yes, scrollbars=yes, resizable=yes, top=0, left=0, width=1000, height=650');</script>")
+        Catch ex As Exception
+            Dim sbdAdditionalInfo As New StringBuilder
+            sbdAdditionalInfo.Append("User=" & Session("username"))
+            ExceptionHandler(ex, sbdAdditionalInfo.ToString())
+        End Try
     End Sub
 
     Protected Sub ddlProjectList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddlProjectList.SelectedIndexChanged

@@ -232,7 +232,7 @@ Partial Class ReportViewer
                     strTreeID = Request.QueryString("TreeID").ToString().Trim
                     strTaskName = Request.QueryString("TaskName").ToString().Trim
                     Select Case Selected_ReportId
-                        Case 9
+                        Case 9, 1
 
                             ReportName = "MatConsumptionBuiltUpAreawise.rpt"
                             ReportPath = Services.ReportCall(ReportName)
@@ -241,7 +241,7 @@ Partial Class ReportViewer
                             builder.Append("{V_MatReqCategoryWise.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
 
-                        Case 10
+                        Case 10, 2
                             ReportName = "MatCostBreakUp1.rpt"
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
@@ -249,14 +249,14 @@ Partial Class ReportViewer
                             builder.Append("{TASK.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
 
-                        Case 11
+                        Case 11, 3
                             ReportName = "TaskCostBreakUp.rpt"
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
                             builder.Append("{TASK.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
-                        Case 12
+                        Case 12, 4
                             ReportName = "LabCostBreakUp.rpt"
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)

@@ -178,6 +178,11 @@ Partial Class ReportPages_TaskVarianceReport
                 Exit Sub
             End If
 
+            ' The viewer reads this user's variance rows, so they are written for this project first (as on
+            ' EngineeringReports, without the date and status filter).
+            objreportBL.TaskVaraince_Insert(CInt(hdTaskNo.Value), Convert.ToString(Session("username")), IIf(intSelectedReport = ReportOptions.MatLabVariance, 1, 0),
+                                            CInt(ddlProjectList.SelectedItem.Value), Session("CompName").ToString, "", 0, New Date(1900, 1, 1), New Date(2099, 1, 1), SessionManager.GUID, 0)
+
             ' When no tree node has been selected, the project number followed by a dot is sent as
             ' the task number. For example, project 12 sends Taskno=12.
             If hdTaskNo.Value = 0 Then

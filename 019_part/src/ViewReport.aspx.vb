@@ -263,7 +263,7 @@ Public Class ViewReport
                         Iduser = Request.QueryString("MbId")
                     End If
                     strReportName = "TaskMB.Rpt"
-                    strSelectionFormula.Append("{TaskMB.TaskMB_Id} = " & Val(Iduser))
+                    strSelectionFormula.Append("{TaskMB.TaskMB_Id} in [" & String.Join(",", (Iduser & "").Split(","c).Select(Function(strId) Val(strId).ToString())) & "]")
                     strReportPath = Services.ReportCall(strReportName)
                     rptDoc.Load(strReportPath)
 
