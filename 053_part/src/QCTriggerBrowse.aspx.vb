@@ -220,6 +220,7 @@ Partial Class QC_QCTriggerBrowse
                 End If
 
             Next
+            GridRowEventGridBinding()
         Catch ex As Exception
             Dim strbExceptionInfo As New StringBuilder()
             strbExceptionInfo.Append("User=" & Page.Session("username"))
