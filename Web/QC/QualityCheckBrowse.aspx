@@ -5,18 +5,18 @@
   <h2>Quality check browse</h2>
   <div id="lblSuccessMsg" runat="server" style="display:none"></div>
   <div id="lblErrorMsg" runat="server"></div>
-  <asp:DropDownList ID="ddlProject" runat="server" />
+  <asp:DropDownList ID="ddlProject" runat="server" onchange="pick(this, 'hdProjectId'); projectChanged()" />
   <asp:RequiredFieldValidator ID="RequiredFieldValidator1" runat="server" ControlToValidate="ddlProject" InitialValue="0" ErrorMessage="Select project" ValidationGroup="Browse" />
-  <asp:DropDownList ID="ddlQcTriggerType" runat="server">
+  <asp:DropDownList ID="ddlQcTriggerType" runat="server" onchange="pick(this, 'hdQcTriggerType'); projectChanged()">
     <asp:ListItem Value="0" Text="All" />
     <asp:ListItem Value="1" Text="Task" />
     <asp:ListItem Value="2" Text="Labour" />
   </asp:DropDownList>
-  <asp:DropDownList ID="ddlManualTaskCategory" runat="server" />
-  <asp:DropDownList ID="ddlLabourLibTask" runat="server" />
-  <asp:DropDownList ID="ddlQcList" runat="server" />
-  <asp:DropDownList ID="ddlSpotList" runat="server" />
-  <select id="TaskStatus" runat="server" multiple="true">
+  <asp:DropDownList ID="ddlManualTaskCategory" runat="server" onchange="pick(this, 'hdTaCategory'); categoryChanged()" />
+  <asp:DropDownList ID="ddlLabourLibTask" runat="server" onchange="pick(this, 'hdLibLabourTask')" />
+  <asp:DropDownList ID="ddlQcList" runat="server" onchange="pick(this, 'hdQcList')" />
+  <asp:DropDownList ID="ddlSpotList" runat="server" onchange="pick(this, 'hdSpotList')" />
+  <select id="TaskStatus" runat="server" multiple="true" onchange="statusChanged()">
     <option value="1">Tentative</option>
     <option value="2">Normal</option>
     <option value="3">Confirm</option>
@@ -45,7 +45,7 @@
     <ContentTemplate>
       <asp:Label ID="lblRecordCount" runat="server" />
       <asp:Button ID="imgbtnExportToExcel" runat="server" Text="Export to Excel" />
-      <asp:Button ID="imgbtnPrint" runat="server" Text="Print" OnClientClick="return false;" />
+      <asp:Button ID="imgbtnPrint" runat="server" Text="Print" OnClientClick="printReport(); return false;" />
       <div id="divGrid" runat="server">
         <asp:GridView ID="gvQcBrowse" runat="server" AutoGenerateColumns="false">
           <Columns>
@@ -82,4 +82,42 @@
   <asp:HiddenField ID="hdTaskStatus" runat="server" />
   <asp:HiddenField ID="hdGUID" runat="server" />
   <asp:HiddenField ID="hdDocTypeID" runat="server" />
+  <script type="text/javascript">
+    function el(strId) { return document.getElementById('ctl00_contentMain_' + strId); }
+    // Fills a list from a page method's JSON rows (value, text columns) and chooses the value its hidden field keeps.
+    function fill(strList, json, strValue, strText, strHidden) {
+      var list = el(strList), rows = JSON.parse(json);
+      list.options.length = 0;
+      list.options.add(new Option('--Select--', '0'));
+      for (var i = 0; i < rows.length; i++) list.options.add(new Option(rows[i][strText], rows[i][strValue]));
+      list.value = el(strHidden).value;
+      if (list.selectedIndex < 0) list.selectedIndex = 0;
+    }
+    function pick(list, strHidden) { el(strHidden).value = list.value; }
+    function statusChanged() {
+      var arrStatus = [], list = el('TaskStatus');
+      for (var i = 0; i < list.options.length; i++) if (list.options[i].selected) arrStatus.push(list.options[i].value);
+      el('hdTaskStatus').value = arrStatus.join(',');
+    }
+    // The lists follow the project and the trigger type (1 task, 2 labour).
+    function projectChanged() {
+      var intProject = +el('hdProjectId').value;
+      PageMethods.GetQCBrowse_QcList(intProject, function (json) { fill('ddlQcList', json, 'QCList_Id', 'QCL_Name', 'hdQcList'); });
+      PageMethods.GetQCBrowse_SpotList(intProject, function (json) { fill('ddlSpotList', json, 'SpotList_Id', 'Spot_Name', 'hdSpotList'); });
+      PageMethods.GetQcBrowse_TaskCategory(intProject, +el('hdQcTriggerType').value, 0, function (json) { fill('ddlManualTaskCategory', json, 'Category_Id', 'Category_Name', 'hdTaCategory'); categoryChanged(); });
+    }
+    function categoryChanged() {
+      PageMethods.GetQcBrowse_TaskLibByCategory(+el('hdTaCategory').value, +el('hdQcTriggerType').value, +el('hdProjectId').value, function (json) {
+        fill('ddlLabourLibTask', json, 'Lib_Labour_Task_Id', 'Lib_labTaskName', 'hdLibLabourTask');
+      });
+    }
+    function printReport() {
+      PageMethods.PrintBill(el('hdProjectId').value, el('hdTaskStatus').value, el('hdQcTriggerType').value, el('hdLibLabourTask').value, el('hdQcList').value,
+                            el('hdSpotList').value, el('txtFromDate').value, el('txtToDate').value, function (strUrl) { if (strUrl) window.open(strUrl, '_blank'); });
+    }
+    PageMethods.getProjectListByName(function (json) {
+      fill('ddlProject', json, 'ProjNo', 'ProjNM', 'hdProjectId');
+      if (el('hdProjectId').value != '0') projectChanged();
+    });
+  </script>
 </asp:Content>
