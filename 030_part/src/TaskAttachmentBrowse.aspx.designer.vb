@@ -309,4 +309,8 @@ Partial Public Class Transactions_TaskAttachmentBrowse
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents hdfFileexist As Global.System.Web.UI.WebControls.HiddenField
+
+    Protected WithEvents DocumentUpload1 As Global.DocumentUpload
+
+    Protected WithEvents MeasurementBook1 As Global.UserControls_MeasurementBook
 End Class

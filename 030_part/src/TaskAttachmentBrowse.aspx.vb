@@ -249,6 +249,20 @@ Public Class Transactions_TaskAttachmentBrowse
                 hdTreeId.Value = strSplitValueFromNodeValuePath(2)
                 hdnNodeValuePath.Value = objSelectedNode.ValuePath
 
+                ' A task's engineering documents and measurement book.
+                DocumentUpload1.Visible = hdnNodeType.Value = "4"
+                MeasurementBook1.Visible = DocumentUpload1.Visible
+                If DocumentUpload1.Visible Then
+                    DocumentUpload1.DocRefID = hdNodeSelected.Value
+                    DocumentUpload1.DocTypeID = Constants.DocTypeID.Engineering_Task
+                    DocumentUpload1.DocType = System.Enum.GetName(GetType(Constants.DocTypeID), Constants.DocTypeID.Engineering_Task)
+                    DocumentUpload1.FillGrid()
+                    MeasurementBook1.TaskID = hdNodeSelected.Value
+                    MeasurementBook1.TaskName = objSelectedNode.Text
+                    MeasurementBook1.DocType = DocumentUpload1.DocType
+                    MeasurementBook1.DocTypeId = DocumentUpload1.DocTypeID
+                    MeasurementBook1.InitialiseControl()
+                End If
             End If
             ScriptManager.RegisterStartupScript(Me.Page, Page.GetType(), "pageLoad", "pageLoadSearch();", True)
 

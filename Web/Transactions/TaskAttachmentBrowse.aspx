@@ -1,6 +1,8 @@
 <%@ Page Language="VB" AutoEventWireup="false" MasterPageFile="~/MainMaster.master" Inherits="Transactions_TaskAttachmentBrowse" %>
 <%@ Register Src="~/UserControls/UCHighriseEngineeringTreeview_ContextMenu.ascx" TagPrefix="uc" TagName="Tree" %>
 <%@ Register Src="~/UserControls/Pager.ascx" TagPrefix="uc" TagName="Pager" %>
+<%@ Register Src="~/UserControls/DocumentUpload.ascx" TagPrefix="uc" TagName="DocumentUpload" %>
+<%@ Register Src="~/UserControls/MeasurementBook.ascx" TagPrefix="uc" TagName="MeasurementBook" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">
   <h2>Task attachments</h2>
   <span id="lblMessage" runat="server"></span>
@@ -60,6 +62,8 @@
         </ajaxToolkit:AccordionPane>
       </Panes>
     </ajaxToolkit:Accordion>
+    <uc:DocumentUpload ID="DocumentUpload1" runat="server" Visible="false" />
+    <uc:MeasurementBook ID="MeasurementBook1" runat="server" Visible="false" />
   </div>
   <asp:HiddenField ID="hdIsFirstRecord" runat="server" />
   <asp:HiddenField ID="hdFilePaths" runat="server" />

@@ -26,7 +26,7 @@
 <asp:GridView ID="gvMBSteel" runat="server" AutoGenerateColumns="false">
   <Columns>
     <asp:BoundField DataField="TaskMB_Id" />
-    <asp:TemplateField HeaderText="Description"><ItemTemplate><asp:TextBox ID="textDescription" runat="server" Text='<%# Eval("Description") %>' /></ItemTemplate></asp:TemplateField>
+    <asp:TemplateField HeaderText="Description"><ItemTemplate><asp:TextBox ID="textDescription" runat="server" Text='<%# Eval("Description") %>' /><input type="hidden" class="mbid" value='<%# Eval("TaskMB_Id") %>' /></ItemTemplate></asp:TemplateField>
     <asp:TemplateField HeaderText="Material"><ItemTemplate><asp:DropDownList ID="ddlMaterial" runat="server" /><asp:HiddenField ID="hdMaterialId" runat="server" Value='<%# Eval("Material_Id") %>' /><asp:HiddenField ID="hdDiaofrod" runat="server" Value='<%# Eval("Number") %>' /></ItemTemplate></asp:TemplateField>
     <asp:TemplateField HeaderText="Dia"><ItemTemplate><asp:TextBox ID="textNumber" runat="server" Text='<%# Eval("Number") %>' /></ItemTemplate></asp:TemplateField>
     <asp:TemplateField HeaderText="Length"><ItemTemplate><asp:TextBox ID="textLength" runat="server" Text='<%# Eval("Length") %>' /></ItemTemplate></asp:TemplateField>
@@ -39,7 +39,7 @@
 <asp:Button ID="btnSave_MBSteel" runat="server" Text="Save" />
 <asp:Button ID="btnReomve_MBSteel" runat="server" Text="Remove" />
 <asp:Button ID="btnClose_MBSteel" runat="server" Text="Close" />
-<asp:Button ID="btnPrint_MBSteel" runat="server" Text="Print" />
+<asp:Button ID="btnPrint_MBSteel" runat="server" Text="Print" OnClientClick="printSteel()" />
 <span id="btnPrintMbClick" runat="server"></span>
 <asp:HiddenField ID="hdTotalQty" runat="server" />
 <asp:HiddenField ID="hdMode" runat="server" />
@@ -52,3 +52,45 @@
 <asp:HiddenField ID="hdAllTaskMB_Id" runat="server" />
 <asp:HiddenField ID="ismbsuccess" runat="server" />
 <asp:HiddenField ID="ismbsteelsuccess" runat="server" />
+<script type="text/javascript">
+  // A measurement row's quantity is number x length x breadth x depth, summed into the total; a steel row takes its rod
+  // diameter and unit weight from the chosen material (MeasurementBook.asmx), its quantity being length x breadth x depth x unit weight.
+  function mbField(row, strName) { return row.querySelector('[id*="_' + strName + '"]'); }
+  function mbValue(row, strName) { return parseFloat(mbField(row, strName).value) || 0; }
+  function mbRows(strGrid) { return Array.prototype.filter.call(document.getElementById(strGrid).rows, function (row) { return mbField(row, 'textLength'); }); }
+  function measure() {
+    var decTotal = 0;
+    mbRows('<%= gvDocument.ClientID %>').forEach(function (row) {
+      var decQty = mbValue(row, 'textNumber') * mbValue(row, 'textLength') * mbValue(row, 'textBreadth') * mbValue(row, 'textDepth');
+      mbField(row, 'textQty').value = mbField(row, 'hdQty').value = decQty;
+      decTotal += decQty;
+    });
+    document.getElementById('<%= textTotalQty.ClientID %>').value = document.getElementById('<%= hdTotalQty.ClientID %>').value = decTotal;
+  }
+  function weighSteel(row) {
+    mbField(row, 'textQty').value = mbField(row, 'hdQty').value = mbValue(row, 'textLength') * mbValue(row, 'textBreadth') * mbValue(row, 'textDepth') * (row.unitWeight || 0);
+  }
+  function loadSteel(row) {
+    var request = new XMLHttpRequest();
+    request.open('POST', '<%= ResolveUrl("~/MeasurementBook.asmx/GetMBSteelData") %>');
+    request.setRequestHeader('Content-Type', 'application/json; charset=utf-8');
+    request.onload = function () {
+      var steel = JSON.parse(JSON.parse(request.responseText).d).SteelData[0] || { Dia_Of_Rod: 0, Unit_Weight: 0 };
+      mbField(row, 'textNumber').value = mbField(row, 'hdDiaofrod').value = steel.Dia_Of_Rod;
+      row.unitWeight = steel.Unit_Weight;
+      weighSteel(row);
+    };
+    request.send(JSON.stringify({ MaterialId: +mbField(row, 'ddlMaterial').value }));
+  }
+  function printSteel() {
+    var arrIds = [];
+    Array.prototype.forEach.call(document.querySelectorAll('#<%= gvMBSteel.ClientID %> .mbid'), function (input) { if (input.value) arrIds.push(input.value); });
+    document.getElementById('<%= hdAllTaskMB_Id.ClientID %>').value = arrIds.join(',') + ',';
+  }
+  document.getElementById('<%= gvDocument.ClientID %>').addEventListener('input', measure);
+  mbRows('<%= gvMBSteel.ClientID %>').forEach(function (row) {
+    mbField(row, 'ddlMaterial').addEventListener('change', function () { loadSteel(row); });
+    row.addEventListener('input', function () { weighSteel(row); });
+    if (mbField(row, 'ddlMaterial').value != '0') loadSteel(row);
+  });
+</script>
