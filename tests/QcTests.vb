@@ -339,6 +339,8 @@ Public Class QcTests
         objBrowser.PostBack(P & "ChkAllDetails", "", P & "ChkAllDetails", "")
         objBrowser.Post(Row(objBrowser, "gvQcTriggerBrowse", "hdQCT_Id", intF1Trigger.ToString()) & "$chkTask", "on", P & "btnDelete", "Delete")
         Assert.Contains("MsgBox('success', 'Deleted Sucessfully');", objBrowser.Body)
+        Assert.Contains("Total Record : 1", objBrowser.Body)
+        Assert.DoesNotContain(">Footing F1<", objBrowser.Body)
         Assert.Equal(2L, Convert.ToInt64(Scalar("SELECT COUNT(*) FROM QC_Trigger WHERE Project_Id = @p", "@p", intProj)))
 
         objBrowser.Post(P & "imgbtnExportToExcel", "Export to Excel")

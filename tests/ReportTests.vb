@@ -53,10 +53,10 @@ Public Class ReportTests
         Return HttpUtility.HtmlDecode(objBrowser.Body)
     End Function
 
-    Private Shared Sub ClickNode(ByVal objBrowser As Browser, ByVal strText As String)
-        Dim objMatch As Match = Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_tvw_tvHighriseEngineering_([\d_]+)_txt""[^>]*>(?:(?!</a>|_txt"").)*?" & Regex.Escape(HttpUtility.HtmlEncode(strText)))
+    Private Shared Sub ClickNode(ByVal objBrowser As Browser, ByVal strText As String, Optional ByVal strTree As String = F & "tvw")
+        Dim objMatch As Match = Regex.Match(objBrowser.Body, "id=""" & strTree.Replace("$", "_") & "_tvHighriseEngineering_([\d_]+)_txt""[^>]*>(?:(?!</a>|_txt"").)*?" & Regex.Escape(HttpUtility.HtmlEncode(strText)))
         Assert.True(objMatch.Success, "no tree node " & strText)
-        objBrowser.PostBack(F & "tvw$tvHighriseEngineering", "sel|" & objMatch.Groups(1).Value)
+        objBrowser.PostBack(strTree & "$tvHighriseEngineering", "sel|" & objMatch.Groups(1).Value)
     End Sub
 
     Private Shared Function PostJson(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
@@ -195,6 +195,11 @@ Public Class ReportTests
         ClickNode(objBrowser, "Walls Rpt BuA")
         Assert.Matches("id=""ctl00_contentMain_lblTaskDetails"">Walls Rpt BuA", objBrowser.Body)
         Assert.Contains("id=""ctl00_contentMain_hdTaskNo"" name=""ctl00$contentMain$hdTaskNo"" value=""" & intTask & """", objBrowser.Body)
+        objBrowser.Post(F & "imgbtnPrint", "View", F & "txtBuiltUpArea", "1200")
+        Dim strReport As String = OpenReportWindow(objBrowser)
+        Assert.Contains("Report: TaskCostBreakUp.rpt", strReport)
+        Assert.Contains("<td>Builtup</td><td>1200</td>", strReport)
+        Assert.Contains("{TASK.Tree_Id} like """ & intProj & ".1.*""", strReport)
     End Sub
 
     <Fact>
@@ -214,6 +219,9 @@ Public Class ReportTests
         Assert.Contains("Report: Rpt_taskvariance.rpt", strReport)
         Assert.Contains("<td>Summary_Val</td><td>'1'</td>", strReport)
         Assert.Contains("{Rpt_taskvariance.login_name} = 'engineer'", strReport)
+        Dim dtProjects As DataTable = Query("SELECT DISTINCT Projno FROM Rpt_taskvariance WHERE login_name = 'engineer'")
+        Assert.Equal(1, dtProjects.Rows.Count)
+        Assert.Equal(intProj, CInt(dtProjects.Rows(0)(0)))
     End Sub
 
     ' ------------------------------------------------------------------ 084 MIS, 052 MIS home, 070 BalanceCostReport
@@ -313,5 +321,18 @@ Public Class ReportTests
         Assert.Equal(450D, CDec(dtAct.Rows(0)("Material Cost")))
         Assert.Equal(200D, CDec(dtAct.Rows(0)("Labour Cost")))
         Assert.Equal(0D, CDec(dtAct.Rows(0)("Equipment Cost")))
+    End Sub
+
+    <Fact>
+    Public Sub BudgetCostChartShowsTheCostOfTheTaskChosenInTheTree()
+        Dim intTask As Integer
+        Dim strName As String = Unique("Rpt Chart page")
+        Dim intProj As Integer = NewProject(strName, intTask)
+        Dim objBrowser As Browser = Open("Transactions/BudgetCostChart.aspx")
+        Assert.DoesNotContain("if ('" & intTask & "' != '')", objBrowser.Body)
+        objBrowser.PostBack("ctl00$ddlProject", "", "ctl00$ddlProject", intProj.ToString())
+        ClickNode(objBrowser, "Walls " & strName, "ctl00$tvw")
+        Assert.Contains("if ('" & intTask & "' != '')", objBrowser.Body)
+        Assert.Contains("""TASKNM"":""Walls " & strName & """,""Labour"":600.000000,""Material"":500.000000", PostJson(objBrowser, "HighchartService.asmx/GetEstCostBreakup", "{}"))
     End Sub
 End Class
