@@ -6,9 +6,10 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 17 through the running site: 071 UploadDoc, 030 TaskAttachmentBrowse, the controls 041 DocumentUpload,
-''' 064 FileAttachment and 054 MeasurementBook (which have no host page in the program: each test writes a plain
-''' host page under Web/Temp for the run) and MeasurementBook.asmx. Files land in the document folders of 20_services.sql.
+''' Issue 17 through the running site: 071 UploadDoc, 030 TaskAttachmentBrowse with the controls 041 DocumentUpload and
+''' 054 MeasurementBook it hosts for the chosen task (issue 26), 064 FileAttachment (which has no host page in the program:
+''' its test writes a plain host page under Web/Temp for the run) and MeasurementBook.asmx. Files land in the document
+''' folders of 20_services.sql.
 ''' </summary>
 Public Class DocumentTests
     Private Const F As String = "ctl00$contentMain$"
@@ -53,6 +54,30 @@ Public Class DocumentTests
             File.Delete(DocumentFile(strFolder, drDoc("Location").ToString()))
         Next
         Query("DELETE FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef)
+    End Sub
+
+    ''' <summary>A new project with the task "Excavation"; returns the project (its task in intTask).</summary>
+    Private Shared Function NewTaskProject(ByRef intTask As Integer) As Integer
+        Dim strProject As String = "Attachment tower " & UniqueNo()
+        Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strProject)
+        Dim intProject As Integer = CInt(Query("SELECT Projno FROM Project_Master WHERE Projnm = @n", "@n", strProject).Rows(0)(0))
+        Query("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, 0, CONCAT(@p, '.1.'), 'Excavation', 4)", "@p", intProject)
+        intTask = CInt(Query("SELECT Task_No FROM Project_Task WHERE Projno = @p", "@p", intProject).Rows(0)(0))
+        Return intProject
+    End Function
+
+    ''' <summary>Opens TaskAttachmentBrowse and chooses the project's task "Excavation" in its tree.</summary>
+    Private Shared Sub ChooseTask(ByVal objBrowser As Browser, ByVal intProject As Integer)
+        objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
+        objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())
+        Dim objNode As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(sel[^&]*)&#39;\)""[^>]*>Excavation - [^<]*</a>")
+        Assert.True(objNode.Success, "no task node")
+        objBrowser.PostBack(objNode.Groups(1).Value, objNode.Groups(2).Value)
+    End Sub
+
+    Private Shared Sub RemoveProject(ByVal intProject As Integer)
+        Query("DELETE FROM Project_Task WHERE Projno = @p", "@p", intProject)
+        Query("DELETE FROM Project_Master WHERE Projno = @p", "@p", intProject)
     End Sub
 
     ' ------------------------------------------------------------------ 071 UploadDoc
@@ -102,31 +127,31 @@ Public Class DocumentTests
     ' ------------------------------------------------------------------ 041 DocumentUpload, 064 FileAttachment
 
     <Fact>
-    Public Sub DocumentUploadAttachesListsDownloadsAndRemovesDocuments()
-        Dim intRef As Integer = UniqueNo()
-        Dim strHost As String = WriteHost("DocumentUpload.ascx", "DocumentUpload", "DocumentUpload1.DocTypeID = 20 : DocumentUpload1.DocType = ""Material"" : DocumentUpload1.DocRefID = " & intRef & " : DocumentUpload1.FillGrid()")
-        Dim C As String = "DocumentUpload1$"
+    Public Sub DocumentUploadAttachesListsDownloadsAndRemovesTheTasksDocuments()
+        Dim intTask As Integer
+        Dim intProject As Integer = NewTaskProject(intTask)
+        Dim C As String = F & "DocumentUpload1$"
         Try
             Dim objBrowser As Browser = EnterModule()
-            objBrowser.Open(strHost)
+            ChooseTask(objBrowser, intProject)
             objBrowser.Post(C & "btnAttachDoc", "Attach document")
             PostFile(objBrowser, C & "FileUpload1", "", "", C & "btn_upload", "Upload")
-            Assert.Equal("Browse File To Upload", Text(objBrowser, "DocumentUpload1_lblErrorMessage"))
+            Assert.Equal("Browse File To Upload", Text(objBrowser, "ctl00_contentMain_DocumentUpload1_lblErrorMessage"))
             PostFile(objBrowser, C & "FileUpload1", "layout.txt", "layout", C & "btn_upload", "Upload", C & "txtRemark", "layout")
             PostFile(objBrowser, C & "FileUpload1", "levels.txt", "levels", C & "btn_upload", "Upload", C & "txtRemark", "levels")
-            Assert.Equal(2, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @r AND Remark IN ('layout', 'levels')", "@r", intRef).Rows(0)(0)))
-            Assert.Equal(intRef & "_Material_layout.txt", Text(objBrowser, "DocumentUpload1_gvDocument_ctl02_lblLocation_0"))
+            Assert.Equal(2, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @r AND Doc_Type_Id = 23", "@r", intTask).Rows(0)(0)))
+            Assert.Equal(intTask & "_Engineering_Task_layout.txt", Text(objBrowser, "ctl00_contentMain_DocumentUpload1_gvDocument_ctl02_lblLocation_0"))
 
             objBrowser.PostBack(C & "gvDocument$ctl02$imgbtnDownload", "")
             Assert.Equal("layout", objBrowser.Body)
 
-            objBrowser.Open(strHost)
+            ChooseTask(objBrowser, intProject)
             objBrowser.PostBack(C & "gvDocument$ctl02$lnkDelete", "")
-            Assert.Equal(intRef & "_Material_levels.txt", Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @r", "@r", intRef).Rows(0)(0))
-            Assert.False(File.Exists(DocumentFile("Material", intRef & "_Material_layout.txt")))
+            Assert.Equal(intTask & "_Engineering_Task_levels.txt", Query("SELECT Location FROM Document WHERE Doc_Ref_Id = @r", "@r", intTask).Rows(0)(0))
+            Assert.False(File.Exists(DocumentFile("EngineeringTask", intTask & "_Engineering_Task_layout.txt")))
         Finally
-            RemoveHost(strHost)
-            RemoveDocuments(intRef, "Material")
+            RemoveDocuments(intTask, "EngineeringTask")
+            RemoveProject(intProject)
         End Try
     End Sub
 
@@ -147,20 +172,21 @@ Public Class DocumentTests
     ' ------------------------------------------------------------------ 054 MeasurementBook, MeasurementBook.asmx
 
     <Fact>
-    Public Sub MeasurementBookRecordsMeasurementsAndSteelAndPrintsTheSteel()
-        Dim intTask As Integer = UniqueNo()
+    Public Sub MeasurementBookRecordsTheTasksMeasurementsAndSteelAndPrintsTheSteel()
+        Dim intTask As Integer
+        Dim intProject As Integer = NewTaskProject(intTask)
         Dim strSteel As String = "TMT bar 12 mm " & intTask
         Query("INSERT INTO Material_Library (Lib_No, Material_Name) VALUES (1, @n)", "@n", strSteel)
         Dim intMaterial As Integer = CInt(Query("SELECT Material_No FROM Material_Library WHERE Material_Name = @n", "@n", strSteel).Rows(0)(0))
         Query("INSERT INTO MB_Steel_Data (Material_No, Dia_Of_Rod, Unit_Weight) VALUES (@m, 12, 0.888)", "@m", intMaterial)
-        Dim strHost As String = WriteHost("MeasurementBook.ascx", "MeasurementBook", "MeasurementBook1.TaskID = " & intTask & " : MeasurementBook1.TaskName = ""Footing"" : MeasurementBook1.InitialiseControl()")
-        Dim M As String = "MeasurementBook1$gvDocument$ctl02$"
-        Dim S As String = "MeasurementBook1$gvMBSteel$ctl02$"
+        Dim B As String = F & "MeasurementBook1$"
+        Dim M As String = B & "gvDocument$ctl02$"
+        Dim S As String = B & "gvMBSteel$ctl02$"
         Try
             Dim objBrowser As Browser = EnterModule()
-            objBrowser.Open(strHost)
-            Assert.Equal("Footing", Text(objBrowser, "MeasurementBook1_lblTaskName"))
-            objBrowser.Post("MeasurementBook1$imgbtnSave", "Save", M & "textDescription", "Footing F1", M & "textNumber", "2", M & "textLength", "3.5",
+            ChooseTask(objBrowser, intProject)
+            Assert.StartsWith("Excavation - ", Text(objBrowser, "ctl00_contentMain_MeasurementBook1_lblTaskName"))
+            objBrowser.Post(B & "imgbtnSave", "Save", M & "textDescription", "Footing F1", M & "textNumber", "2", M & "textLength", "3.5",
                             M & "textBreadth", "1.2", M & "textDepth", "0.3", M & "hdQty", "2.52", M & "textRemark", "grid A",
                             M & "txtChainageFrom", "0+100", M & "txtChainageTo", "0+120", M & "ddlSide", "LHS")
             Dim drRow As DataRow = Query("SELECT Description, Number, Length, Qty, Road_Side, Chainage_From, Material_Id FROM TaskMB WHERE Task_No = @t", "@t", intTask).Rows(0)
@@ -168,20 +194,20 @@ Public Class DocumentTests
             Assert.Equal(3.5D, CDec(drRow("Length")))
             Assert.Equal("LHS", drRow("Road_Side"))
             Assert.Equal(0, CInt(drRow("Material_Id")))
-            Assert.Equal(2.52D, CDec(Regex.Match(objBrowser.Body, "value=""([^""]*)"" name=""MeasurementBook1\$textTotalQty""").Groups(1).Value))
+            Assert.Equal(2.52D, CDec(Regex.Match(objBrowser.Body, "value=""([^""]*)"" name=""ctl00\$contentMain\$MeasurementBook1\$textTotalQty""").Groups(1).Value))
             Assert.Matches("selected=""selected"" value=""LHS""", objBrowser.Body)
 
-            objBrowser.Post("MeasurementBook1$btnSave_MBSteel", "Save", S & "textDescription", "F1 bars", S & "ddlMaterial", intMaterial.ToString(),
+            objBrowser.Post(B & "btnSave_MBSteel", "Save", S & "textDescription", "F1 bars", S & "ddlMaterial", intMaterial.ToString(),
                             S & "hdDiaofrod", "12", S & "textLength", "6", S & "textBreadth", "10", S & "textDepth", "1", S & "hdQty", "53.28")
             Dim drSteel As DataRow = Query("SELECT TaskMB_Id, Number, Qty FROM TaskMB WHERE Task_No = @t AND Material_Id = @m", "@t", intTask, "@m", intMaterial).Rows(0)
             Assert.Equal(12D, CDec(drSteel("Number")))
             Assert.Equal(53.28D, CDec(drSteel("Qty")))
             Assert.Equal(2, CInt(Query("SELECT COUNT(*) FROM TaskMB WHERE Task_No = @t", "@t", intTask).Rows(0)(0)))
 
-            objBrowser.Post("MeasurementBook1$btnPrint_MBSteel", "Print", "MeasurementBook1$hdAllTaskMB_Id", drSteel("TaskMB_Id").ToString() & ",")
+            objBrowser.Post(B & "btnPrint_MBSteel", "Print", B & "hdAllTaskMB_Id", drSteel("TaskMB_Id").ToString() & ",")
             Assert.Contains("ReportPages/ViewReport.aspx?FileName=MB_Steel&MbId=" & drSteel("TaskMB_Id").ToString() & "&Mode=1", objBrowser.Body)
         Finally
-            RemoveHost(strHost)
+            RemoveProject(intProject)
             Query("DELETE FROM TaskMB WHERE Task_No = @t", "@t", intTask)
             Query("DELETE FROM MB_Steel_Data WHERE Material_No = @m", "@m", intMaterial)
             Query("DELETE FROM Material_Library WHERE Material_No = @m", "@m", intMaterial)
@@ -204,19 +230,12 @@ Public Class DocumentTests
 
     <Fact>
     Public Sub TaskAttachmentsAreUploadedListedDownloadedAndRemoved()
-        Dim strProject As String = "Attachment tower " & UniqueNo()
-        Query("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", strProject)
-        Dim intProject As Integer = CInt(Query("SELECT Projno FROM Project_Master WHERE Projnm = @n", "@n", strProject).Rows(0)(0))
-        Query("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type) VALUES (@p, 0, CONCAT(@p, '.1.'), 'Excavation', 4)", "@p", intProject)
-        Dim intTask As Integer = CInt(Query("SELECT Task_No FROM Project_Task WHERE Projno = @p", "@p", intProject).Rows(0)(0))
+        Dim intTask As Integer
+        Dim intProject As Integer = NewTaskProject(intTask)
         Dim strFile As String = "0_" & intTask & "_soil-report.txt"
         Try
             Dim objBrowser As Browser = EnterModule()
-            objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
-            objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())
-            Dim objNode As Match = Regex.Match(objBrowser.Body, "__doPostBack\(&#39;([^&]*)&#39;,&#39;(sel[^&]*)&#39;\)""[^>]*>Excavation - [^<]*</a>")
-            Assert.True(objNode.Success, "no task node")
-            objBrowser.PostBack(objNode.Groups(1).Value, objNode.Groups(2).Value)
+            ChooseTask(objBrowser, intProject)
             objBrowser.Post(F & "imgbtnAdd", "Add attachment")
             PostFile(objBrowser, F & "FileUpload1", "soil-report.txt", "soil", F & "btn_upload", "Upload", F & "txtRemark", "soil")
             Assert.Equal("Document Uploaded Successfully", Text(objBrowser, "ctl00_contentMain_lblMessage"))
@@ -243,8 +262,7 @@ Public Class DocumentTests
         Finally
             RemoveDocuments(intTask, "InstrumentBook")
             File.Delete(DocumentFile("InstrumentBook", "soil-report.txt"))
-            Query("DELETE FROM Project_Task WHERE Projno = @p", "@p", intProject)
-            Query("DELETE FROM Project_Master WHERE Projno = @p", "@p", intProject)
+            RemoveProject(intProject)
         End Try
     End Sub
 
