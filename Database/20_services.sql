@@ -399,7 +399,8 @@ INSERT IGNORE INTO Menu_Master (Menu_Id, Module_Id, Menu_Type, Menu_Caption, Nav
 (151, 103, 4, 'MaterialBrands_Old', '~/Master Library/MaterialBrands_old.aspx', 'MaterialBrands_old.aspx'),
 (152, 103, 3, 'MIS', '~/ReportPages/MIS.aspx', 'MIS.aspx'),
 (153, 103, 3, 'TasksTreeviewPopup', '~/TasksTreeviewPopup.aspx', 'TasksTreeviewPopup.aspx'),
-(154, 103, 6, 'EngineeringReports', '~/ReportPages/EngineeringReports.aspx', 'EngineeringReports.aspx');
+(154, 103, 6, 'EngineeringReports', '~/ReportPages/EngineeringReports.aspx', 'EngineeringReports.aspx'),
+(155, 103, 1, 'BudgetCostChart', '~/Transactions/BudgetCostChart.aspx', 'BudgetCostChart.aspx');
 
 INSERT IGNORE INTO Role_Menu_Right (Role_Id, Menu_Id, Has_Right)
 SELECT '6f0e1c9a-3b7d-4e52-9a41-0c2d5e8f1a03', Menu_Id, 1 FROM Menu_Master WHERE Module_Id = 103;

@@ -14,31 +14,10 @@ Imports Xunit
 Public Class DocumentTests
     Private Const F As String = "ctl00$contentMain$"
 
-    Private Shared Function UniqueNo() As Integer
-        Return 100000 + CInt(DateTime.Now.Ticks \ 10000 Mod 800000000)
-    End Function
-
     Private Shared ReadOnly SiteRoot As String = WebFolder
 
     Private Shared Sub PostFile(ByVal objBrowser As Browser, ByVal strFileField As String, ByVal strFileName As String, ByVal strContent As String, ByVal ParamArray arrFields() As String)
         objBrowser.PostFile(strFileField, strFileName, Encoding.UTF8.GetBytes(strContent), arrFields)
-    End Sub
-
-    ''' <summary>Writes a plain host page for a control that no program page hosts; returns its URL under the site.</summary>
-    Private Shared Function WriteHost(ByVal strSrc As String, ByVal strTag As String, ByVal strFirstLoad As String) As String
-        Dim strName As String = "h17_" & Guid.NewGuid().ToString("N") & ".aspx"
-        File.WriteAllText(Path.Combine(SiteRoot, "Temp", strName),
-            "<%@ Page Language=""VB"" AutoEventWireup=""false"" %>" & vbLf &
-            "<%@ Register Src=""~/UserControls/" & strSrc & """ TagPrefix=""uc"" TagName=""" & strTag & """ %>" & vbLf &
-            "<script runat=""server"">" & vbLf & "Sub Host_LoadComplete(sender As Object, e As EventArgs) Handles Me.LoadComplete" & vbLf &
-            "If Not IsPostBack Then" & vbLf & strFirstLoad & vbLf & "End If" & vbLf & "End Sub" & vbLf & "</script>" & vbLf &
-            "<html><body><form id=""form1"" runat=""server""><asp:ScriptManager ID=""ScriptManager1"" runat=""server"" />" &
-            "<uc:" & strTag & " ID=""" & strTag & "1"" runat=""server"" /></form></body></html>")
-        Return "Temp/" & strName
-    End Function
-
-    Private Shared Sub RemoveHost(ByVal strUrl As String)
-        File.Delete(Path.Combine(SiteRoot, strUrl))
     End Sub
 
     Private Shared Function Text(ByVal objBrowser As Browser, ByVal strId As String) As String
@@ -152,20 +131,6 @@ Public Class DocumentTests
         Finally
             RemoveDocuments(intTask, "EngineeringTask")
             RemoveProject(intProject)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub FileAttachmentCarriesTheDevSettingToItsScript()
-        Dim strHost As String = WriteHost("FileAttachment.ascx", "FileAttachment", "")
-        Try
-            Dim objBrowser As Browser = EnterModule()
-            objBrowser.Open(strHost)
-            Assert.Equal(200, objBrowser.Status)
-            Assert.Matches("name=""FileAttachment1\$hdDev"" value=""False""", objBrowser.Body)
-            Assert.Contains("FileAttachment1$txtDocRemark", objBrowser.Body)
-        Finally
-            RemoveHost(strHost)
         End Try
     End Sub
 

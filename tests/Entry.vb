@@ -46,6 +46,11 @@ Public Module Entry
         Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
     End Function
 
+    ''' <summary>A number of its own for the run, from the clock.</summary>
+    Public Function UniqueNo() As Integer
+        Return 100000 + CInt(DateTime.Now.Ticks \ 10000 Mod 800000000)
+    End Function
+
     ''' <summary>Runs an INSERT with parameters and returns the new row's id.</summary>
     Public Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
         Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))

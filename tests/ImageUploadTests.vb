@@ -10,10 +10,6 @@ Public Class ImageUploadTests
     Private Shared ReadOnly SiteRoot As String = WebFolder
     Private Shared ReadOnly Png As Byte() = {137, 80, 78, 71, 13, 10, 26, 10}
 
-    Private Shared Function UniqueNo() As Integer
-        Return 100000 + CInt(DateTime.Now.Ticks \ 10000 Mod 800000000)
-    End Function
-
     Private Shared Function MaterialFile(ByVal strName As String) As String
         Return Path.Combine(SiteRoot, "Documents", "Material", strName)
     End Function

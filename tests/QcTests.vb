@@ -31,23 +31,8 @@ Public Class QcTests
         Return strTag & " " & strName
     End Function
 
-    Private Shared Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
-        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
-    End Function
-
-    Private Shared Function Scalar(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Object
-        Dim dt As DataTable = Query(strSql, arrParameters)
-        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0))
-    End Function
-
     Private Function NewProject(ByVal strName As String) As Integer
         Return NewId("INSERT INTO Project_Master (Projnm, Lib_No, GUID) VALUES (@n, 1, 1)", "@n", Name(strName))
-    End Function
-
-    Private Shared Function NewTask(ByVal intProjNo As Integer, ByVal intParent As Integer, ByVal strTree As String, ByVal strName As String, ByVal intType As Integer,
-                                    Optional ByVal intLibTask As Integer = 0) As Integer
-        Return NewId("INSERT INTO Project_Task (Projno, Parent, Tree_Id, TaskNm, Task_Type, Lib_Task_No) VALUES (@p, @g, CONCAT(@p, @t), @n, @y, @l)",
-                     "@p", intProjNo, "@g", intParent, "@t", strTree, "@n", strName, "@y", intType, "@l", intLibTask)
     End Function
 
     Private Function NewLibTask(ByVal strName As String) As Integer
@@ -89,10 +74,7 @@ Public Class QcTests
 
     ''' <summary>Posts JSON to a page method with the browser's cookies; returns the answer with the inner JSON unescaped.</summary>
     Private Shared Function PageMethod(ByVal objBrowser As Browser, ByVal strPage As String, ByVal strMethod As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Return Regex.Unescape(objClient.UploadString(Browser.Site & strPage & "/" & strMethod, strJson))
+        Return Regex.Unescape(PostJson(objBrowser, strPage & "/" & strMethod, strJson))
     End Function
 
     ''' <summary>The value of the input of that name.</summary>
@@ -184,9 +166,9 @@ Public Class QcTests
         Dim intLib As Integer = NewLibTask("Plaster")
         Dim intProj As Integer = NewProject("Tower")
         Dim intBlock As Integer = NewTask(intProj, 0, ".1.", "Block A", 31)
-        Dim intWall As Integer = NewTask(intProj, intBlock, ".1.2.", "Wall plaster", 4, intLib)
-        Dim intCeiling As Integer = NewTask(intProj, intBlock, ".1.3.", "Ceiling plaster", 4, intLib)
-        NewTask(intProj, 0, ".4.", "Lobby plaster", 4, intLib)
+        Dim intWall As Integer = NewTask(intProj, intBlock, ".1.2.", "Wall plaster", 4, intLibTask:=intLib)
+        Dim intCeiling As Integer = NewTask(intProj, intBlock, ".1.3.", "Ceiling plaster", 4, intLibTask:=intLib)
+        NewTask(intProj, 0, ".4.", "Lobby plaster", 4, intLibTask:=intLib)
         Dim intQcList As Integer = NewQcList("Plaster checks", "Thickness")
         Dim intSpotList As Integer = NewSpotList("Walls", "North wall")
         Dim objBrowser As Browser = EnterModule()
@@ -262,7 +244,7 @@ Public Class QcTests
     Public Sub ManualRowsOfTheTriggersRecordQualityChecks()
         Dim intLib As Integer = NewLibTask("Concreting")
         Dim intProj As Integer = NewProject("Manual site")
-        Dim intSlab As Integer = NewTask(intProj, 0, ".1.", "Slab", 4, intLib)
+        Dim intSlab As Integer = NewTask(intProj, 0, ".1.", "Slab", 4, intLibTask:=intLib)
         Dim intQcList As Integer = NewQcList("Concrete checks", "Slump", "Cube test")
         Dim intSpotList As Integer = NewSpotList("Bays", "Bay 1", "Bay 2")
         Dim intTrigger As Integer = NewTrigger(intProj, intSlab, 1, intLib, intQcList, intSpotList, 3)
@@ -299,9 +281,9 @@ Public Class QcTests
     Private Function TriggerSite(ByVal strProject As String, ByVal intLib As Integer, ByVal intQcList As Integer, ByVal intSpotList As Integer) As Integer
         Dim intProj As Integer = NewProject(strProject)
         Dim intBlock As Integer = NewTask(intProj, 0, ".1.", "Block B", 31)
-        NewTrigger(intProj, NewTask(intProj, intBlock, ".1.2.", "Footing F1", 4, intLib), 1, intLib, intQcList, intSpotList)
-        NewTrigger(intProj, NewTask(intProj, intBlock, ".1.3.", "Footing F2", 4, intLib), 1, intLib, intQcList, intSpotList)
-        NewTrigger(intProj, NewTask(intProj, 0, ".4.", "Footing F3", 4, intLib), 1, intLib, intQcList, intSpotList)
+        NewTrigger(intProj, NewTask(intProj, intBlock, ".1.2.", "Footing F1", 4, intLibTask:=intLib), 1, intLib, intQcList, intSpotList)
+        NewTrigger(intProj, NewTask(intProj, intBlock, ".1.3.", "Footing F2", 4, intLibTask:=intLib), 1, intLib, intQcList, intSpotList)
+        NewTrigger(intProj, NewTask(intProj, 0, ".4.", "Footing F3", 4, intLibTask:=intLib), 1, intLib, intQcList, intSpotList)
         Return intProj
     End Function
 
@@ -358,9 +340,9 @@ Public Class QcTests
         Dim intSource As Integer = TriggerSite("Copy source", intLib, intQcList, intSpotList)
         Dim intTarget As Integer = NewProject("Copy target")
         Dim intZone As Integer = NewTask(intTarget, 0, ".1.", "Zone 1", 31)
-        Dim intT1 As Integer = NewTask(intTarget, intZone, ".1.2.", "Footing T1", 4, intLib)
+        Dim intT1 As Integer = NewTask(intTarget, intZone, ".1.2.", "Footing T1", 4, intLibTask:=intLib)
         NewTask(intTarget, intZone, ".1.3.", "Slab T1", 4, NewLibTask("Slab"))
-        NewTask(intTarget, 0, ".4.", "Footing T2", 4, intLib)
+        NewTask(intTarget, 0, ".4.", "Footing T2", 4, intLibTask:=intLib)
 
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("QC/QCTriggerBrowse.aspx")
@@ -389,7 +371,7 @@ Public Class QcTests
         Dim intPainter As Integer = NewLabour("Painter")
         Query("UPDATE Labour_Lib SET LCat1 = @c WHERE Labour_No = @l", "@c", intLabourCat, "@l", intPainter)
         Dim intProj As Integer = NewProject("Filter site")
-        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Lobby painting", 4, intLib)
+        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Lobby painting", 4, intLibTask:=intLib)
         Dim intQcList As Integer = NewQcList("Paint checks", "Gloss")
         Dim intSpotList As Integer = NewSpotList("Paint spots", "Lobby")
         NewTrigger(intProj, intTask, 1, intLib, intQcList, intSpotList)
@@ -423,7 +405,7 @@ Public Class QcTests
     Public Sub QualityChecksAreBrowsedByStageWithReworkExportedAndPrinted()
         Dim intLib As Integer = NewLibTask("Shuttering")
         Dim intProj As Integer = NewProject("Check site")
-        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Beam B1", 4, intLib)
+        Dim intTask As Integer = NewTask(intProj, 0, ".1.", "Beam B1", 4, intLibTask:=intLib)
         Dim intQcList As Integer = NewQcList("Shutter checks", "Alignment")
         Dim intSpotList As Integer = NewSpotList("Beam spots", "Span")
         Dim intTrigger As Integer = NewTrigger(intProj, intTask, 1, intLib, intQcList, intSpotList)

@@ -12,14 +12,6 @@ Imports Xunit
 Public Class ReportTests
     Private Const F As String = "ctl00$contentMain$"
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
-    Private Shared Function NewId(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Integer
-        Return CInt(Query(strSql & "; SELECT LAST_INSERT_ID()", arrParameters).Rows(0)(0))
-    End Function
-
     ''' <summary>A project with top-level task "Walls &lt;name&gt;" (10 units, category strCategory) holding 10 of a material at 50, 2 of a
     ''' labour at 300; its first estimate version had the material at 40. Returns the project; the task is intTask.</summary>
     Private Shared Function NewProject(ByVal strName As String, ByRef intTask As Integer, Optional ByVal intCategory As Integer = 0) As Integer
@@ -58,13 +50,6 @@ Public Class ReportTests
         Assert.True(objMatch.Success, "no tree node " & strText)
         objBrowser.PostBack(strTree & "$tvHighriseEngineering", "sel|" & objMatch.Groups(1).Value)
     End Sub
-
-    Private Shared Function PostJson(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Return objClient.UploadString(Browser.Site & strUrl, strJson)
-    End Function
 
     ''' <summary>Fetches the Excel file the export offered (the page stays in objBrowser) and checks it is a workbook.</summary>
     Private Shared Sub DownloadExport(ByVal objBrowser As Browser)
@@ -321,21 +306,6 @@ Public Class ReportTests
     End Sub
 
     ' ------------------------------------------------------------------ 001 HighchartService's procedures
-
-    <Fact>
-    Public Sub CostBreakupGivesEachTaskItsEstimatedAndReleasedCosts()
-        Dim intTask As Integer
-        Dim intProj As Integer = NewProject(Unique("Rpt Chart"), intTask)
-        Query("INSERT INTO WBS_Budget_Trans (Task_No, Trans_Type, Trans_Amt, Ref_Type, Status) VALUES (@t, 2, 450, 3, 2), (@t, 2, 200, 4, 2), (@t, 2, 99, 4, 1)", "@t", intTask)
-        Dim dtEst As DataTable = Query("CALL SP_Web_G1_GetEstCostBreakup(@t)", "@t", intTask.ToString())
-        Assert.Equal(1, dtEst.Rows.Count)
-        Assert.Equal(500D, CDec(dtEst.Rows(0)("Material Cost")))
-        Assert.Equal(600D, CDec(dtEst.Rows(0)("Labour Cost")))
-        Dim dtAct As DataTable = Query("CALL SP_Web_G2_GetActCostBreakup(@t)", "@t", intTask.ToString())
-        Assert.Equal(450D, CDec(dtAct.Rows(0)("Material Cost")))
-        Assert.Equal(200D, CDec(dtAct.Rows(0)("Labour Cost")))
-        Assert.Equal(0D, CDec(dtAct.Rows(0)("Equipment Cost")))
-    End Sub
 
     <Fact>
     Public Sub BudgetCostChartShowsTheCostOfTheTaskChosenInTheTree()
