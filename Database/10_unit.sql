@@ -108,13 +108,13 @@ BEGIN
 END //
 
 -- A row in any of the three sets means the master unit is in use: T0 library units taken from it, T1 library
--- units carrying its name, T2 its uses by library items (none held yet: the item tables join in with their areas).
+-- units carrying its name, T2 the materials measured in it (materials take the master's units).
 DROP PROCEDURE IF EXISTS SP_Web_UnitLibrary_CheckUnitMaster //
 CREATE PROCEDURE SP_Web_UnitLibrary_CheckUnitMaster(IN p_UnitNo INT)
 BEGIN
   SELECT Unit_No, Lib_No FROM Unit_Lib WHERE Master_No = p_UnitNo;
   SELECT l.Unit_No, l.Lib_No FROM Unit_Lib l JOIN Unit_Master m ON m.Unit_Name = l.Unit_Name WHERE m.Unit_No = p_UnitNo;
-  SELECT l.Unit_No, l.Lib_No FROM Unit_Lib l WHERE FALSE;
+  SELECT Unit_Technical AS Unit_No, Lib_No FROM Material_Library WHERE Unit_Technical = p_UnitNo;
 END //
 
 DELIMITER ;

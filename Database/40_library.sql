@@ -107,6 +107,18 @@ END //
 DROP PROCEDURE IF EXISTS SP_Web_LibraryManager_LibraryManagerDelete //
 CREATE PROCEDURE SP_Web_LibraryManager_LibraryManagerDelete(IN p_LibNo INT)
 BEGIN
+  DELETE b FROM Material_Brand b JOIN Material_Library m ON m.Tree_Id = b.Mat_Tree_Id WHERE m.Lib_No = p_LibNo;
+  DELETE FROM Material_Quality_Check WHERE Lib_No = p_LibNo;
+  DELETE FROM Material_Library WHERE Lib_No = p_LibNo;
+  DELETE FROM Labour_Lib WHERE Lib_No = p_LibNo;
+  DELETE FROM Labour_Category WHERE Lib_No = p_LibNo;
+  DELETE FROM Equipment_Lib WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Lib_Material WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Lib_Labour WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Lib_Equipment WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Lib_QC WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Lib WHERE Lib_No = p_LibNo;
+  DELETE FROM Task_Category WHERE Lib_No = p_LibNo;
   DELETE FROM Unit_Lib WHERE Lib_No = p_LibNo;
   DELETE FROM Library_Master WHERE Lib_No = p_LibNo;
   SELECT ROW_COUNT() AS Rows_Deleted;

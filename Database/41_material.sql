@@ -202,16 +202,19 @@ BEGIN
   END IF;
 END //
 
--- Excel export (010 btnexcel): T0 page info, T1 heading rows, T2 data, T3 columns; p_TreeId "<lib>." = whole library.
+-- Excel export (010 btnexcel): T0 page info, T1 heading rows, T2 data (page p_PageNo of 5000 rows), T3 columns;
+-- p_TreeId "<lib>." = whole library.
 DROP PROCEDURE IF EXISTS SP_ENGG_ExpRpt_MatLib //
 CREATE PROCEDURE SP_ENGG_ExpRpt_MatLib(IN p_LibNo INT, IN p_TreeId VARCHAR(500), IN p_PageNo INT)
 BEGIN
-  SELECT 1 AS Total_Pages, 'MaterialLibrary' AS ReportFileName, '' AS LogoFilePath;
+  DECLARE v_Offset INT DEFAULT (GREATEST(IFNULL(p_PageNo, 1), 1) - 1) * 5000;
+  SELECT GREATEST(CEILING(COUNT(*) / 5000), 1) AS Total_Pages, 'MaterialLibrary' AS ReportFileName, '' AS LogoFilePath
+  FROM Material_Library WHERE Lib_No = p_LibNo AND Tree_Id LIKE CONCAT(p_TreeId, '%');
   SELECT CONCAT('Material Library : ', Lib_Name) AS Heading FROM Library_Master WHERE Lib_No = p_LibNo;
   SELECT m.Tree_Id, m.Material_Name, IF(m.Lib_childpresent = 1, 'Group', 'Material') AS Node_Type, IFNULL(u.Unit_Name, '') AS Unit,
     m.Price_Basic, m.Tax_Amt, m.Price
   FROM Material_Library m LEFT JOIN Unit_Master u ON u.Unit_No = m.Unit_Technical
-  WHERE m.Lib_No = p_LibNo AND m.Tree_Id LIKE CONCAT(p_TreeId, '%') ORDER BY m.Tree_Id;
+  WHERE m.Lib_No = p_LibNo AND m.Tree_Id LIKE CONCAT(p_TreeId, '%') ORDER BY m.Tree_Id LIMIT v_Offset, 5000;
   SELECT 'Tree_Id' AS Column_Name, 1 AS SeqNo, 'Text' AS Datatype, '' AS DataFormat, 15 AS Colwidth
   UNION ALL SELECT 'Material_Name', 2, 'Text', '', 40
   UNION ALL SELECT 'Node_Type', 3, 'Text', '', 12

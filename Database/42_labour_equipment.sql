@@ -416,16 +416,16 @@ BEGIN
   SELECT RM_Id, RM_Name FROM Rate_List WHERE Lib_No = p_LibType AND Item_Type = 1 ORDER BY RM_Name;
 END //
 
--- The materials (not groups) under tree id p_TreeId ("0", the tree's root, = all), paged from page index 0.
+-- The materials (not groups) under tree id p_TreeId ("<lib>." = the whole library), paged from page index 0.
 DROP PROCEDURE IF EXISTS SP_Web_UpdateLibraryRate_GetMaterialLibraryRate //
 CREATE PROCEDURE SP_Web_UpdateLibraryRate_GetMaterialLibraryRate(IN p_TreeId VARCHAR(500), IN p_PageIndex INT, IN p_PageSize INT)
 BEGIN
   DECLARE v_Offset INT DEFAULT GREATEST(IFNULL(p_PageIndex, 0), 0) * p_PageSize;
   SELECT Material_No, Material_Name AS material_name, Price AS price FROM Material_Library
-  WHERE Lib_childpresent = 0 AND (p_TreeId = '0' OR Tree_Id LIKE CONCAT(p_TreeId, '%'))
+  WHERE Lib_childpresent = 0 AND Tree_Id LIKE CONCAT(p_TreeId, '%')
   ORDER BY Material_Name LIMIT v_Offset, p_PageSize;
   SELECT COUNT(*) AS TotalRecords FROM Material_Library
-  WHERE Lib_childpresent = 0 AND (p_TreeId = '0' OR Tree_Id LIKE CONCAT(p_TreeId, '%'));
+  WHERE Lib_childpresent = 0 AND Tree_Id LIKE CONCAT(p_TreeId, '%');
 END //
 
 DROP PROCEDURE IF EXISTS SP_Web_UpdateLibraryRate_GetLabourLibraryRate //
@@ -433,10 +433,10 @@ CREATE PROCEDURE SP_Web_UpdateLibraryRate_GetLabourLibraryRate(IN p_TreeId VARCH
 BEGIN
   DECLARE v_Offset INT DEFAULT GREATEST(IFNULL(p_PageIndex, 0), 0) * p_PageSize;
   SELECT Labour_No, Labour_Name AS Labour_name, Labour_Rate FROM Labour_Lib
-  WHERE Lib_Child_No = 0 AND (p_TreeId = '0' OR Tree_Id LIKE CONCAT(p_TreeId, '%'))
+  WHERE Lib_Child_No = 0 AND Tree_Id LIKE CONCAT(p_TreeId, '%')
   ORDER BY Labour_Name LIMIT v_Offset, p_PageSize;
   SELECT COUNT(*) AS TotalRecords FROM Labour_Lib
-  WHERE Lib_Child_No = 0 AND (p_TreeId = '0' OR Tree_Id LIKE CONCAT(p_TreeId, '%'));
+  WHERE Lib_Child_No = 0 AND Tree_Id LIKE CONCAT(p_TreeId, '%');
 END //
 
 -- The material's rate line dated within the range, of rate list p_RMId (0 = any): p_Type 1 latest, 2 lowest, 3 highest

@@ -1143,6 +1143,6 @@ Partial Class Master_Library_EquipmentLibrary
             objExportExcelResponse.IsSuccess = False
             objExportExcelResponse.ClientMessage = ex.Message.ToString()
         End Try
-        ScriptManager.RegisterStartupScript(Me, Me.[GetType](), "ajax", "ExportExcel(" & JsonConvert.SerializeObject(objExportExcelResponse) & ")", True)
+        ScriptManager.RegisterStartupScript(Me, Me.[GetType](), "ajax", "ExportExcel(" & JsonConvert.SerializeObject(objExportExcelResponse) & ");", True)
     End Sub
 End Class

@@ -1375,7 +1375,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             Dim filePath As String
 
-            CommonFunctions.RemoveImage(hDDocType.Value.ToString.Trim, hdMaterialNo.Value, hdDocTypeID.Value, imgbtnImageUpload)
+
             If FileUpload1.HasFile Then
 
                 If Not IsImageFileName(FileUpload1.FileName) Then
@@ -1383,6 +1383,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                     lblErrorMessage.InnerText = "Please select an image file"
                     Exit Sub
                 End If
+                CommonFunctions.RemoveImage(hDDocType.Value.ToString.Trim, hdMaterialNo.Value, hdDocTypeID.Value, imgbtnImageUpload)
 
                 filePath = FileUpload1.PostedFile.FileName.ToString()
                 Dim flatFolder As Boolean = False
@@ -1740,7 +1741,7 @@ Partial Class Master_Library_MaterialLibraryCopy
             objResponse.IsSuccess = False
             objResponse.ClientMessage = ex.Message.ToString()
         End Try
-        ScriptManager.RegisterStartupScript(DirectCast(Me, Page), Me.GetType(), "ajax", "ExportExcel(" & Newtonsoft.Json.JsonConvert.SerializeObject(objResponse) & ")", True)
+        ScriptManager.RegisterStartupScript(DirectCast(Me, Page), Me.GetType(), "ajax", "ExportExcel(" & Newtonsoft.Json.JsonConvert.SerializeObject(objResponse) & ");", True)
 
     End Sub
 

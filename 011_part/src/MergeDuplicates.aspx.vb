@@ -385,7 +385,10 @@ Partial Class Transactions_MergeDuplicates
                 Case 3
                     ShowMessage("Please select Task at Both Side", "error") ' Task Condition
             End Select
+            Exit Sub
         End If
+        PopulateTreeview_LibraryWise(ddlLibrary.SelectedItem.Value, ddltype.SelectedItem.Value, Nothing, 0, "-1")
+        PopulateTreeview_LibraryWise1(ddlLibrary.SelectedItem.Value, ddltype.SelectedItem.Value, Nothing, 0, "-1")
     End Sub
 
 #End Region

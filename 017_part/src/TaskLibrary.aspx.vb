@@ -2065,7 +2065,7 @@ Public Partial Class Master_Library_TaskLibrary
 
         ' The serialized object is written directly as the argument of the client ExportExcel
         ' call.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ajax", "ExportExcel(" & Newtonsoft.Json.JsonConvert.SerializeObject(objExportExcelResponse) & ")", True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ajax", "ExportExcel(" & Newtonsoft.Json.JsonConvert.SerializeObject(objExportExcelResponse) & ");", True)
 
     End Sub
 End Class

@@ -34,10 +34,9 @@ Partial Class Master_Library_MaterialBrands
 
             PopulateTreeview_LibraryWise(ddlLibrary.SelectedItem.Value)
 
-            ' BrandDt is kept in the application Cache, not in Session. All users and open copies
-            ' of the page share this entry, and every first load replaces it with an empty table.
-            Cache.Remove("BrandDt")
-            Cache("BrandDt") = createTable()
+            ' BrandDt is kept in the user's Session, and every first load replaces it with an empty table.
+            Session.Remove("BrandDt")
+            Session("BrandDt") = createTable()
 
         End If
     End Sub
@@ -137,8 +136,8 @@ Partial Class Master_Library_MaterialBrands
             ' refuse to run until a new node is selected.
             PopulateTreeview_LibraryWise(ddlLibrary.SelectedItem.Value)
             lblMaterialDetails.Text = ""
-            Cache.Remove("BrandDt")
-            Cache("BrandDt") = createTable()
+            Session.Remove("BrandDt")
+            Session("BrandDt") = createTable()
             gvSelectedBrand.DataSource = Nothing
             gvSelectedBrand.DataBind()
             hdTreeId.Value = ""
@@ -158,7 +157,8 @@ Partial Class Master_Library_MaterialBrands
             Exit Sub
         End If
         GetBrand()
-        gvSelectedBrand.DataSource = Cache("BrandDt")
+        If lblMessage.Visible Then Exit Sub
+        gvSelectedBrand.DataSource = Session("BrandDt")
         gvSelectedBrand.DataBind()
         ' Adding saves at once, and the save reads the table that GetBrand just built.
         imgbtnSave_Click(sender, e)
@@ -185,11 +185,11 @@ Partial Class Master_Library_MaterialBrands
         Dim chk As Boolean = False
         ' The entry is removed before it is read, so the lookup below normally returns Nothing and
         ' a fresh table is built. The merge then starts from the ticked grid rows only.
-        Cache.Remove("BrandDt")
+        Session.Remove("BrandDt")
         lblMessage.Visible = False
         lblMessage.InnerText = ""
         Dim ds As New DataTable
-        ds = Cache("BrandDt")
+        ds = Session("BrandDt")
         If ds Is Nothing Then
             ds = createTable()
         End If
@@ -235,7 +235,7 @@ Partial Class Master_Library_MaterialBrands
             End If
         Next
 outer:
-        Cache("BrandDt") = ds
+        Session("BrandDt") = ds
 
     End Sub
     ''' <summary>
@@ -243,7 +243,7 @@ outer:
     ''' this request's unticked rows.
     ''' </summary>
     Private Sub GetBrand1()
-        Cache.Remove("BrandDt")
+        Session.Remove("BrandDt")
 
         If (dt1 Is Nothing) Then
             dt1 = createTable()
@@ -277,7 +277,7 @@ outer:
             End If
         Next
 outer:
-        Cache("BrandDt") = dt1
+        Session("BrandDt") = dt1
 
     End Sub
 
@@ -361,9 +361,9 @@ outer:
         End If
 
         Dim dt As New DataTable
-        dt = Cache("BrandDt")
+        dt = Session("BrandDt")
 
-        ' Rows holds only the current page of gvSelectedBrand. Brands on other pages of the cached
+        ' Rows holds only the current page of gvSelectedBrand. Brands on other pages of the session
         ' table are not written in this pass.
         For i As Integer = 0 To gvSelectedBrand.Rows.Count - 1
             Dim lblId As String = DirectCast(gvSelectedBrand.Rows(i).FindControl("lblId1"), Label).Text.Trim()
@@ -379,7 +379,7 @@ outer:
         ' ones (the ticked ones are shown again after it). For example, a page showing A ticked, B unticked and C ticked inserts A and C
         ' above, then deletes B below.
         GetBrand1()
-        gvSelectedBrand.DataSource = Cache("BrandDt")
+        gvSelectedBrand.DataSource = Session("BrandDt")
         gvSelectedBrand.DataBind()
 
         For i As Integer = 0 To gvSelectedBrand.Rows.Count - 1
@@ -389,7 +389,7 @@ outer:
 
 
         Next
-        Cache("BrandDt") = dt
+        Session("BrandDt") = dt
         gvSelectedBrand.DataSource = dt
         gvSelectedBrand.DataBind()
 
@@ -429,8 +429,8 @@ outer:
     End Sub
     Protected Sub gvSelectedBrand_PageIndexChanging(ByVal sender As Object, ByVal e As GridViewPageEventArgs) Handles gvSelectedBrand.PageIndexChanging
         gvSelectedBrand.PageIndex = e.NewPageIndex
-        ' Paging rebinds from the cached table. Its rows reflect the last add, save or remove.
-        gvSelectedBrand.DataSource = Cache("BrandDt")
+        ' Paging rebinds from the session table. Its rows reflect the last add, save or remove.
+        gvSelectedBrand.DataSource = Session("BrandDt")
         gvSelectedBrand.DataBind()
     End Sub
 
@@ -442,8 +442,8 @@ outer:
 
             Dim lblId As String = DirectCast(row.FindControl("lblId1"), Label).Text.Trim()
             Dim dt As New DataTable
-            If Cache("BrandDt") IsNot Nothing Then
-                dt = (Cache("BrandDt"))
+            If Session("BrandDt") IsNot Nothing Then
+                dt = (Session("BrandDt"))
                 For i As Integer = 0 To dt.Rows.Count - 1
                     ' Brand is Int32 and lblId is a string, so this is a late-bound comparison
                     ' that converts them.
@@ -455,15 +455,15 @@ outer:
                         Exit For
                     End If
                 Next
-                ' The link is removed from the database even when the brand was not found in the
-                ' cached table.
-                objMaterialbrand.MaterialBrandDelete(hdTreeId.Value, Convert.ToInt32(lblId))
-                Cache("BrandDt") = dt
-                gvSelectedBrand.DataSource = Cache("BrandDt")
-                gvSelectedBrand.DataBind()
-                lblMessage.Visible = True
-                lblMessage.InnerText = "Record deleted successfully!"
             End If
+            ' The link is removed from the database even when the brand was not found in the
+            ' table of this session.
+            objMaterialbrand.MaterialBrandDelete(hdTreeId.Value, Convert.ToInt32(lblId))
+            Session("BrandDt") = dt
+            gvSelectedBrand.DataSource = Session("BrandDt")
+            gvSelectedBrand.DataBind()
+            lblMessage.Visible = True
+            lblMessage.InnerText = "Record deleted successfully!"
         End If
     End Sub
     Protected Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSearch.Click

@@ -411,6 +411,8 @@ Partial Public Class Tools_UpdateLibraryRate
             hdnSearchNodeTreeID.Value = hdnDummySearchNodeTreeID.Value
         End If
         Dim objUpdateLibraryRateBL As BusinessLogicLayer.UpdateLibraryRateBL = New BusinessLogicLayer.UpdateLibraryRateBL()
+        ' The root ("All", tree id 0) stands for the selected library, whose tree ids begin with its number.
+        Dim strTreeId As String = IIf(hdNodeSelected.Value = "0", ddlLibrary.SelectedValue & ".", hdNodeSelected.Value)
         If rbtnLibrary.SelectedValue = 0 Then
             objds = New DataSet()
             ' Only the material branch honours a searched node. The labour branch always queries
@@ -424,11 +426,11 @@ Partial Public Class Tools_UpdateLibraryRate
                 ' node whose number matches the search id.
                 ViewState("SaveRecord") = "SaveRecord"
             Else
-                objds = objUpdateLibraryRateBL.GetMaterialLibraryRate(hdNodeSelected.Value, Convert.ToDateTime(txtFromRate.Text).ToString("yyyy-MM-dd"), Convert.ToDateTime(txtToDate.Text).ToString("yyyy-MM-dd"), ddlRateList.SelectedValue, ddlUpdateRate.SelectedValue, RequiredRecPage, GridViewPager1.PagerDataContainerSize)
+                objds = objUpdateLibraryRateBL.GetMaterialLibraryRate(strTreeId, Convert.ToDateTime(txtFromRate.Text).ToString("yyyy-MM-dd"), Convert.ToDateTime(txtToDate.Text).ToString("yyyy-MM-dd"), ddlRateList.SelectedValue, ddlUpdateRate.SelectedValue, RequiredRecPage, GridViewPager1.PagerDataContainerSize)
             End If
         Else
             objds = New DataSet()
-            objds = objUpdateLibraryRateBL.GetLabourLibraryRate(hdNodeSelected.Value, Convert.ToDateTime(txtFromRate.Text).ToString("yyyy-MM-dd"), Convert.ToDateTime(txtToDate.Text).ToString("yyyy-MM-dd"), ddlRateList.SelectedValue, ddlUpdateRate.SelectedValue, RequiredRecPage, GridViewPager1.PagerDataContainerSize)
+            objds = objUpdateLibraryRateBL.GetLabourLibraryRate(strTreeId, Convert.ToDateTime(txtFromRate.Text).ToString("yyyy-MM-dd"), Convert.ToDateTime(txtToDate.Text).ToString("yyyy-MM-dd"), ddlRateList.SelectedValue, ddlUpdateRate.SelectedValue, RequiredRecPage, GridViewPager1.PagerDataContainerSize)
         End If
         ' The pager stays hidden unless the page returned has rows.
         GridViewPager1.Visible = False
@@ -541,6 +543,7 @@ Partial Public Class Tools_UpdateLibraryRate
     Protected Sub imgbtnRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles imgbtnRefresh.Click
         Try
             GridViewPager1.SetPagerFirstPage()
+            BindGrid()
             GridViewPager1.PopulatePager(GridViewPager1.PagerCurrentPage)
             divResult.Visible = True
             ' The results pane is opened with the name of the selected node in its caption.
@@ -673,7 +676,7 @@ Partial Public Class Tools_UpdateLibraryRate
             ' configured reporting URL.
             Dim isExceedReportLimit As Boolean = Convert.ToBoolean(System.Configuration.ConfigurationManager.AppSettings("IsExeceedReportLimit"))
             If isExceedReportLimit = True Then
-                Dim myReportURL As String = "GUID=" + CStr(SessionManager.GUID) + "&FileName=" + strReportName + "&Report_FromDate=" + txtFromRate.Text + "&Report_ToDate=" + txtToDate.Text + "&Lib_Name=" + ddlLibrary.SelectedItem.Text + "&RateList_Name =" + ddlRateList.SelectedItem.Text + "&MatLab_Name=" + MatLabName.Value + "&username=" & Session("username") & "&CompName=" & Session("CompName")
+                Dim myReportURL As String = "GUID=" + CStr(SessionManager.GUID) + "&FileName=" + strReportName + "&Report_FromDate=" + txtFromRate.Text + "&Report_ToDate=" + txtToDate.Text + "&Lib_Name=" + ddlLibrary.SelectedItem.Text + "&RateList_Name=" + ddlRateList.SelectedItem.Text + "&MatLab_Name=" + MatLabName.Value + "&username=" & Session("username") & "&CompName=" & Session("CompName")
 
                 Dim encryptUrl = Message.Encrypt(myReportURL)
                 Dim reportUrl As String = System.Configuration.ConfigurationManager.AppSettings("ReportingUrl").ToString()
@@ -683,7 +686,7 @@ Partial Public Class Tools_UpdateLibraryRate
                 ' passed to window.open.
                 script = "window.open('" + System.Web.HttpUtility.JavaScriptStringEncode(UrlWithEncryptedParams) + "', '_blank', 'toolbar=yes, scrollbars=yes, resizable=yes, top=0, left=0, width=1000, height=650');"
             Else
-                Dim viewerUrl As String = "../ReportViewer.aspx?FileName=" + System.Web.HttpUtility.UrlEncode(strReportName) + "&Report_FromDate=" + System.Web.HttpUtility.UrlEncode(txtFromRate.Text) + "&Report_ToDate=" + System.Web.HttpUtility.UrlEncode(txtToDate.Text) + "&Lib_Name=" + System.Web.HttpUtility.UrlEncode(ddlLibrary.SelectedItem.Text) + "&RateList_Name =" + System.Web.HttpUtility.UrlEncode(ddlRateList.SelectedItem.Text) + "&MatLab_Name=" + System.Web.HttpUtility.UrlEncode(MatLabName.Value) + " "
+                Dim viewerUrl As String = "../ReportViewer.aspx?FileName=" + System.Web.HttpUtility.UrlEncode(strReportName) + "&Report_FromDate=" + System.Web.HttpUtility.UrlEncode(txtFromRate.Text) + "&Report_ToDate=" + System.Web.HttpUtility.UrlEncode(txtToDate.Text) + "&Lib_Name=" + System.Web.HttpUtility.UrlEncode(ddlLibrary.SelectedItem.Text) + "&RateList_Name=" + System.Web.HttpUtility.UrlEncode(ddlRateList.SelectedItem.Text) + "&MatLab_Name=" + System.Web.HttpUtility.UrlEncode(MatLabName.Value) + " "
                 script = "window.open('" + System.Web.HttpUtility.JavaScriptStringEncode(viewerUrl) + "','_blank', 'toolbar=yes, scrollbars=yes, resizable=yes, top=0, left=0, width=1000, height=650');"
             End If
             ' Registering against the UpdatePanel lets the window.open script run after a partial

@@ -1505,7 +1505,7 @@ Public Class LabourLibrary
 
         ' The result always goes to the client-side ExportExcel function as JSON, whether it
         ' succeeded, failed or threw.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(objResponseExcel) + ")", True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(objResponseExcel) + ");", True)
 
     End Sub
 #End Region

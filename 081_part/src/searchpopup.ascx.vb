@@ -383,12 +383,15 @@ Partial Class UserControls_SearchPopup
     End Sub
 
     Protected Sub txtSearch_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSearch.TextChanged
-        ' The selection comes from the hidden fields, not from the typed text. An empty or
+        ' The selection comes from the hidden fields, not from the typed text: text typed without a pick
+        ' (hdSelectedValue 0) selects nothing, and a pick is handed on once. An empty or
         ' non-numeric hdSelectedValue makes CInt throw here, and nothing catches it.
+        If hdSelectedValue.Value = "0" Then Exit Sub
         SelectedText = hdSelectedText.Value
         SelectedValue = CInt(hdSelectedValue.Value)
         Call SetOtherValues(SearchType, SelectedValue)
         RaiseEvent SearchText_SearchSelected()
+        hdSelectedValue.Value = "0"
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

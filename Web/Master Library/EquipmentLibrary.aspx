@@ -32,8 +32,8 @@
     <asp:Label ID="lblEquipHead" runat="server" />
     <asp:TextBox ID="txtEqpName" runat="server" />
     <asp:DropDownList ID="ddlUnit" runat="server" />
-    <asp:TextBox ID="txtHireRate" runat="server" />
-    <asp:DropDownList ID="ddlTaxScheme" runat="server" />
+    <asp:TextBox ID="txtHireRate" runat="server" onchange="calcTax(this)" />
+    <asp:DropDownList ID="ddlTaxScheme" runat="server" onchange="calcTax(this)" />
     <asp:Label ID="lblTaxAmount" runat="server" />
     <asp:HiddenField ID="hdfTaxAmount" runat="server" />
     <asp:Label ID="lblPriceIncludingtax" runat="server" />
@@ -65,4 +65,25 @@
   <asp:HiddenField ID="hdnLibraryNoForCutNode" runat="server" />
   <asp:HiddenField ID="hdnSelectedNodeType" runat="server" />
   <asp:HiddenField ID="hdnSelectedNodeNo" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function ExportExcel(r) {
+      if (r.IsSuccess) { for (var i = 0; i < r.ExportExcelFileList.length; i++) window.open('../' + r.ExportExcelFileList[i].FileNmae); }
+      else alert(r.ClientMessage || 'Export failed');
+    }
+    function calcTax(el) {
+      var f = function (id) { return document.querySelector('[id$="_' + id + '"]'); };
+      var amt = parseFloat(f('txtHireRate').value) || 0, scheme = f('ddlTaxScheme').value, x = new XMLHttpRequest();
+      var show = function (tax) {
+        f('lblTaxAmount').innerHTML = f('hdfTaxAmount').value = tax.toFixed(2);
+        f('lblPriceIncludingtax').innerHTML = f('hdfPriceIncludingtax').value = (amt + tax).toFixed(2);
+      };
+      if (scheme == '0') return show(0);
+      x.open('POST', '../TaxSchemeService.asmx/GetTaxSchemelist');
+      x.setRequestHeader('Content-Type', 'application/json');
+      x.onload = function () { show(JSON.parse(x.responseText).d); };
+      x.send(JSON.stringify({ TaxSchemeId: scheme, Amt: amt }));
+    }
+  </script>
 </asp:Content>

@@ -33,8 +33,8 @@
     <asp:Label ID="lblMaterialHead" runat="server" />
     <asp:TextBox ID="txtMaterialName" runat="server" />
     <asp:DropDownList ID="ddlUnit" runat="server" />
-    <asp:TextBox ID="txtPricePerUnit" runat="server" />
-    <asp:DropDownList ID="ddlTaxScheme" runat="server" />
+    <asp:TextBox ID="txtPricePerUnit" runat="server" onchange="calcTax(this)" />
+    <asp:DropDownList ID="ddlTaxScheme" runat="server" onchange="calcTax(this)" />
     <asp:Label ID="lblTaxAmount" runat="server" />
     <asp:HiddenField ID="hdfTaxAmount" runat="server" />
     <asp:Label ID="lblPriceIncludingtax" runat="server" />
@@ -89,6 +89,19 @@
     function pageLoadSearch() { }
     function MaintainScrollPosition() { }
     function swal(o) { alert(o.text); }
+    function calcTax(el) {
+      var f = function (id) { return document.querySelector('[id$="_' + id + '"]'); };
+      var amt = parseFloat(f('txtPricePerUnit').value) || 0, scheme = f('ddlTaxScheme').value, x = new XMLHttpRequest();
+      var show = function (tax) {
+        f('lblTaxAmount').innerHTML = f('hdfTaxAmount').value = tax.toFixed(2);
+        f('lblPriceIncludingtax').innerHTML = f('hdfPriceIncludingtax').value = (amt + tax).toFixed(2);
+      };
+      if (scheme == '0') return show(0);
+      x.open('POST', '../TaxSchemeService.asmx/GetTaxSchemelist');
+      x.setRequestHeader('Content-Type', 'application/json');
+      x.onload = function () { show(JSON.parse(x.responseText).d); };
+      x.send(JSON.stringify({ TaxSchemeId: scheme, Amt: amt }));
+    }
     function ExportExcel(r) {
       if (r.IsSuccess) { for (var i = 0; i < r.ExportExcelFileList.length; i++) window.open('../' + r.ExportExcelFileList[i].FileNmae); }
       else alert(r.ClientMessage || 'Export failed');

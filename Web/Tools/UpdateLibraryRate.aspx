@@ -79,4 +79,9 @@
   <asp:UpdateProgress ID="UpdateProUpdateLibraryRate" runat="server" AssociatedUpdatePanelID="UpPnlUpdateLibraryRate">
     <ProgressTemplate>Please wait...</ProgressTemplate>
   </asp:UpdateProgress>
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function swal(o) { alert(o.text); }
+  </script>
 </asp:Content>

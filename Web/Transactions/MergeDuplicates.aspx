@@ -36,4 +36,9 @@
   <asp:HiddenField ID="hdnodetypeno" runat="server" />
   <asp:HiddenField ID="hdnodeno1" runat="server" />
   <asp:HiddenField ID="hdnodetypeno1" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function swal(o) { alert(o.text); }
+  </script>
 </asp:Content>

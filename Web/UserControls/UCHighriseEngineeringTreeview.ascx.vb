@@ -235,8 +235,8 @@ Public Class UCHighriseEngineeringTreeview
             RaiseEvent UCHighriseEngineeringTreeview_TreeNode_NodeSelected(tnNode)
         ElseIf strSearch.StartsWith(strCurrentNodeTreeID) Then
             Constants.ISTREENODESELECT = True
-            tnNode.Expand()
             RaiseEvent UCHighriseEngineeringTreeview_TreeNode_NodeSelected(tnNode)
+            tnNode.Expand()
         End If
     End Sub
 

@@ -1,6 +1,9 @@
 <%@ Control Language="VB" AutoEventWireup="false" Inherits="UserControls_SearchPopup" %>
 <asp:Panel ID="pnlSearchPopup" runat="server">
-  <asp:TextBox ID="txtSearch" runat="server" AutoPostBack="true" />
+  <span data-url="<%: ResolveUrl(AutoCompleteExtenderSearchList.ServicePath) & "/" & AutoCompleteExtenderSearchList.ServiceMethod %>" data-key="<%: AutoCompleteExtenderSearchList.ContextKey %>">
+    <asp:TextBox ID="txtSearch" runat="server" AutoPostBack="true" autocomplete="off" />
+    <span></span>
+  </span>
   <ajaxToolkit:AutoCompleteExtender ID="AutoCompleteExtenderSearchList" runat="server" TargetControlID="txtSearch" ServicePath="~/AutoCompleteService.asmx" MinimumPrefixLength="1" />
   <ajaxToolkit:TextBoxWatermarkExtender ID="wtProject" runat="server" TargetControlID="txtSearch" WatermarkText="Search" />
   <asp:ImageButton ID="imgSearch" runat="server" AlternateText="Search" />
@@ -24,3 +27,35 @@
 <asp:HiddenField ID="hdSelectedItemValue2" runat="server" />
 <asp:HiddenField ID="hdProjNo" runat="server" />
 <asp:HiddenField ID="hdTaskType" runat="server" />
+<script type="text/javascript">
+  // The auto-complete list: the configured service offers items for the typed text; a pick fills the hidden value and posts the text.
+  if (!window.searchPopupList) {
+    window.searchPopupList = true;
+    document.addEventListener('input', function (e) {
+      var box = e.target, url = box.parentNode.getAttribute && box.parentNode.getAttribute('data-url'), x = new XMLHttpRequest();
+      if (!url || box.value.length < 1) return;
+      x.open('POST', url);
+      x.setRequestHeader('Content-Type', 'application/json');
+      x.onload = function () {
+        var list = box.nextElementSibling, d = JSON.parse(x.responseText).d;
+        list.innerHTML = '';
+        for (var i = 0; d && d.map && i < d.length; i++) {
+          var item = JSON.parse(d[i]), a = document.createElement('a');
+          a.href = '#';
+          a.textContent = item.First;
+          a.setAttribute('data-value', item.Second);
+          a.onmousedown = function (ev) {
+            ev.preventDefault();
+            box.value = this.textContent;
+            document.getElementById(box.id.replace(/txtSearch$/, 'hdSelectedText')).value = this.textContent;
+            document.getElementById(box.id.replace(/txtSearch$/, 'hdSelectedValue')).value = this.getAttribute('data-value');
+            __doPostBack(box.name, '');
+          };
+          list.appendChild(a);
+          list.appendChild(document.createElement('br'));
+        }
+      };
+      x.send(JSON.stringify({ prefixText: box.value, count: 10, contextKey: box.parentNode.getAttribute('data-key') }));
+    });
+  }
+</script>
