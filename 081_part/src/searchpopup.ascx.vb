@@ -400,9 +400,11 @@ Partial Class UserControls_SearchPopup
             pnlSearchPopup.BorderStyle = BorderStyle.None
             BtnClose.Visible = False
         End If
+    End Sub
 
-        ' This runs on every load because SearchType lives in view state and the extender is set
-        ' again each request. The host must set SearchType before this Load runs.
+    ' The extender is set again each request, at PreRender, after the host's handlers have set
+    ' SearchType and AutoExtenderContextKey (both live in view state).
+    Protected Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreRender
         Select Case SearchType
             Case SelectSearchType.PackageNo
                 AutoCompleteExtenderSearchList.ContextKey = AutoExtenderContextKey
