@@ -303,11 +303,29 @@ Public Class LabourEquipmentTests
 
         objBrowser.Post(F & "imgbtnPrint", "Print")
         Assert.Contains("window.open('../ReportViewer.aspx?FileName=Labour_Rate&", objBrowser.Body)
+        Assert.Contains("&RateList_Name=" & HttpUtility.UrlEncode(strList) & "&", objBrowser.Body)
         Dim drPrinted As DataRow = Row("SELECT Library_Rate, Selected_Rate FROM MatLab_Lib_Rate WHERE Item_No = @n AND User_Name = 'engineer'", "@n", intLabour)
         Assert.Equal({590D, 580D}, {CDec(drPrinted(0)), CDec(drPrinted(1))})
+        ' Refresh lists the rates of a new date range: the 700 of 60 days ago is now the highest.
+        objBrowser.Post(F & "txtFromRate", DateTime.Today.AddDays(-90).ToString("dd/MM/yyyy"), F & "imgbtnRefresh", "Refresh")
+        Assert.Matches("(?s)>600\.0*<.*>580\.0*<.*>700\.0*<", Regex.Match(objBrowser.Body, ">" & Regex.Escape(strLabour) & "</span>.*?</tr>", RegexOptions.Singleline).Value)
         objBrowser.Post(F & "imgbtnReset", "Reset")
         Assert.Contains(">All</span>", objBrowser.Body)
         Assert.DoesNotContain("txtSelectedRate", objBrowser.Body)
+    End Sub
+
+    <Fact>
+    Public Sub ARateSearchPickSelectsTheMaterialFoundNotItsGroup()
+        Dim strGroup As String = Unique("Rate group"), strMaterial As String = Unique("Rate sand")
+        Query("INSERT INTO Material_Library (Lib_No, Material_Name, Lib_childpresent, Unit_Technical) VALUES (1, @n, 1, 1)", "@n", strGroup)
+        Query("INSERT INTO Material_Library (Lib_No, Material_Name, Parent_No, Unit_Technical) SELECT 1, @m, Material_No, 1 FROM Material_Library WHERE Material_Name = @n", "@n", strGroup, "@m", strMaterial)
+        Query("UPDATE Material_Library SET Tree_Id = IF(Parent_No = 0, CONCAT('1.', Material_No, '.'), CONCAT('1.', Parent_No, '.', Material_No, '.')) WHERE Material_Name IN (@n, @m)", "@n", strGroup, "@m", strMaterial)
+        Dim drMaterial As DataRow = Row("SELECT Material_No, Tree_Id FROM Material_Library WHERE Material_Name = @n", "@n", strMaterial)
+        Dim objBrowser As Browser = EnterModule()
+        objBrowser.Open("Tools/UpdateLibraryRate.aspx")
+        objBrowser.PostBack(F & "ddlLibrary", "", F & "ddlLibrary", "1")
+        Search(objBrowser, "SearchMaterialPopUp", CInt(drMaterial(0)), strMaterial)
+        Assert.Equal(drMaterial(1).ToString(), Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_hdNodeSelected""[^>]*value=""([^""]*)""").Groups(1).Value)
     End Sub
 
     <Fact>
@@ -331,6 +349,7 @@ Public Class LabourEquipmentTests
         objBrowser.PostBack(arrKeep(0), arrKeep(1))
         objBrowser.PostBack(F & "btnlnkmerge", "")
         Assert.Contains("Labour Merge Successful..", objBrowser.Body)
+        Assert.DoesNotContain(">" & HttpUtility.HtmlEncode(strDuplicate & " - Nos") & "<", objBrowser.Body)
         Assert.Equal(0, Query("SELECT Labour_No FROM Labour_Lib WHERE Labour_No = @n", "@n", intDuplicate).Rows.Count)
         Assert.Equal(intKeep, CInt(Row("SELECT Labour_No FROM Task_Lib_Labour WHERE Lib_Task_No = @t", "@t", -intDuplicate)(0)))
         Query("DELETE FROM Task_Lib_Labour WHERE Lib_Task_No = @t", "@t", -intDuplicate)

@@ -191,6 +191,10 @@ Public Class LibraryAdminTests
         Dim strName As String = "0ldl" & Stamp()
         Dim intLib As Integer = NewLibrary(strName)
         Query("INSERT INTO Unit_Lib (Unit_Name, Lib_No, Master_No) VALUES ('Nos', @Lib, 0)", "@Lib", intLib)
+        For Each strTable As String In {"Material_Library (Lib_No, Material_Name, Tree_Id", "Labour_Lib (Lib_No, Labour_Name, Tree_Id", "Equipment_Lib (Lib_No, Equip_Name, Tree_Id", "Task_Lib (Lib_No, Task_Name, Task_Type, Tree_Id"}
+            Query("INSERT INTO " & strTable & If(strTable.StartsWith("Task"), ") VALUES (@Lib, 'Item', 4, ", ") VALUES (@Lib, 'Item', ") & "CONCAT(@Lib, '.1.'))", "@Lib", intLib)
+        Next
+        Query("INSERT INTO Material_Brand (Mat_Tree_Id, Brand_Id) VALUES (CONCAT(@Lib, '.1.'), 1)", "@Lib", intLib)
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Master%20Library/LibraryManager.aspx")
         objBrowser.PostBack(RowControl(objBrowser, "gvLibraryManager", strName, "lnkDelete"), "")
@@ -198,6 +202,7 @@ Public Class LibraryAdminTests
         Assert.DoesNotMatch("lblName_\d+"">" & strName & "<", objBrowser.Body)
         Assert.Equal(0, Count("SELECT COUNT(*) FROM Library_Master WHERE Lib_No = @No", "@No", intLib))
         Assert.Equal(0, Count("SELECT COUNT(*) FROM Unit_Lib WHERE Lib_No = @No", "@No", intLib))
+        Assert.Equal(0, Count("SELECT (SELECT COUNT(*) FROM Material_Library WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Labour_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Equipment_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Task_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Material_Brand WHERE Mat_Tree_Id = CONCAT(@No, '.1.'))", "@No", intLib))
     End Sub
 
     <Fact>

@@ -246,6 +246,10 @@ Public Class MaterialLibraryTests
         Dim objImage As New Browser()
         objImage.Open("Temp/" & intNo & "_Material_door.png")
         Assert.Equal(200, objImage.Status)
+        objBrowser.PostFile(F & "FileUpload1", "notes.txt", {1, 2}, F & "btn_upload", "Upload")
+        Assert.Equal(1, Query("SELECT 1 FROM Document WHERE Doc_Type_Id = 20 AND Doc_Ref_Id = @No", "@No", intNo).Rows.Count)
+        Assert.True(File.Exists(strFile))
+        ClickNode(objBrowser, strMaterial & " - Kg")
 
         objBrowser.Post(F & "imgBtnRemoveImage", "Remove image")
         Assert.Equal(0, Query("SELECT 1 FROM Document WHERE Doc_Type_Id = 20 AND Doc_Ref_Id = @No", "@No", intNo).Rows.Count)
@@ -269,6 +273,9 @@ Public Class MaterialLibraryTests
         objBrowser = OpenLibrary("MaterialLibraryCopy.aspx")
         objBrowser.Post(P & "txtSearch", strMaterial, P & "hdSelectedValue", MaterialRow(strMaterial)("Material_No").ToString())
         Assert.Equal(strMaterial, Value(objBrowser, "txtMaterialName"))
+        ' A second search, typed after the pick, lists what it names (not every material).
+        objBrowser.Post(P & "txtSearch", strMaterial, P & "imgSearch.x", "1", P & "imgSearch.y", "1")
+        Assert.Equal({strMaterial}, Regex.Matches(objBrowser.Body, "btnGridName"" value=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Sub
 
     <Fact>
@@ -334,6 +341,25 @@ Public Class MaterialLibraryTests
         objBrowser.PostBack(Regex.Match(objBrowser.Body, "lblBrandname1(?:_\d+)?"">" & strPrefix & "A<.*?__doPostBack\(&#39;([^&]*lnkRemove)&#39;", RegexOptions.Singleline).Groups(1).Value, "")
         Assert.Equal("Record deleted successfully!", Text(objBrowser, "lblMessage"))
         Assert.Equal({strPrefix & "C"}, Query(strLinked, "@Tree", strTree).Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()))
+    End Sub
+
+    <Fact>
+    Public Sub BrandsAddWithNoneTickedAsksForOneAndSaveUnlinksAnUntickedBrand()
+        Dim strBrand As String = Unique("Brand D"), strMaterial As String = Unique("Board")
+        Query("INSERT INTO Brand_Master (Brand, GUID) VALUES (@Brand, 1)", "@Brand", strBrand)
+        AddNode(strMaterial, 0, 0)
+        Dim strTree As String = MaterialRow(strMaterial)("Tree_Id").ToString()
+        Dim objBrowser As Browser = OpenLibrary("MaterialBrands.aspx")
+        ClickNode(objBrowser, strMaterial & " - " & Query("SELECT Unit_Name FROM Unit_Master WHERE Unit_No = 1").Rows(0)(0).ToString())
+        objBrowser.Post(F & "txtSearchName", strBrand, F & "btnSearch.x", "1", F & "btnSearch.y", "1")
+        objBrowser.Post(F & "imgbtnAdd", "Add")
+        Assert.Equal(200, objBrowser.Status)
+        Assert.Equal("Select brand details", Text(objBrowser, "lblMessage"))
+        ' Linked meanwhile, the brand is shown unticked: Save unlinks it.
+        Query("INSERT INTO Material_Brand (Mat_Tree_Id, Brand_Id) SELECT @Tree, Brand_Id FROM Brand_Master WHERE Brand = @Brand", "@Tree", strTree, "@Brand", strBrand)
+        objBrowser.Post(F & "imgbtnSave", "Save")
+        Assert.Contains("text:'Record saved successfully!'", objBrowser.Body)
+        Assert.Equal(0, Query("SELECT 1 FROM Material_Brand WHERE Mat_Tree_Id = @Tree", "@Tree", strTree).Rows.Count)
     End Sub
 
     <Fact>
