@@ -108,9 +108,12 @@ Public Class LibraryAdminTests
     Public Sub UnitPageDeletesAFreeUnitAndRefusesOneInUse()
         Dim strName As String = "0del" & Stamp()
         Dim intUnit As Integer = NewUnit(strName)
+        Dim intUsed As Integer = NewUnit(strName & "m")
+        Query("INSERT INTO Material_Library (Lib_No, Material_Name, Unit_Technical) VALUES (1, @Name, @No)", "@Name", strName, "@No", intUsed)
         Try
             Dim objBrowser As Browser = EnterModule()
             objBrowser.Open("Master%20Library/UnitLibrary.aspx")
+            Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", strName & "m", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
             Dim strDelete As String = RowControl(objBrowser, "gvUnitLibrary", strName, "ibDelete")
             Assert.Matches("name=""" & Regex.Escape(strDelete) & """[^>]*onclick=""if \(!confirm\(", objBrowser.Body)
             Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", "Kg", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
@@ -118,7 +121,8 @@ Public Class LibraryAdminTests
             Assert.Equal("Record Deleted Successfully", Message(objBrowser))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM Unit_Master WHERE Unit_No = @No", "@No", intUnit))
         Finally
-            Query("DELETE FROM Unit_Master WHERE Unit_No = @No", "@No", intUnit)
+            Query("DELETE FROM Material_Library WHERE Material_Name = @Name", "@Name", strName)
+            Query("DELETE FROM Unit_Master WHERE Unit_No IN (@No, @Used)", "@No", intUnit, "@Used", intUsed)
         End Try
     End Sub
 

@@ -249,6 +249,8 @@ Public Class MaterialLibraryTests
         objBrowser.PostFile(F & "FileUpload1", "notes.txt", {1, 2}, F & "btn_upload", "Upload")
         Assert.Equal(1, Query("SELECT 1 FROM Document WHERE Doc_Type_Id = 20 AND Doc_Ref_Id = @No", "@No", intNo).Rows.Count)
         Assert.True(File.Exists(strFile))
+        objBrowser = OpenLibrary("MaterialLibraryCopy.aspx")
+        ClickNode(objBrowser, strGroup, "ec")
         ClickNode(objBrowser, strMaterial & " - Kg")
 
         objBrowser.Post(F & "imgBtnRemoveImage", "Remove image")
