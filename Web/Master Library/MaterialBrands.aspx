@@ -3,13 +3,13 @@
 <%@ Register Src="~/UserControls/searchpopup.ascx" TagPrefix="uc" TagName="SearchPopup" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">
   <h2>Material brands</h2>
-  <span id="lblMessage" runat="server" visible="false"></span>
   <asp:DropDownList ID="ddlLibrary" runat="server" AutoPostBack="true" />
   <uc:SearchPopup ID="SearchMaterialPopUp" runat="server" />
   <a id="imgbtnSearch" runat="server"></a>
   <uc:Tree ID="tvw" runat="server" />
   <asp:UpdatePanel ID="UpPnlMaterialBrand" runat="server">
     <ContentTemplate>
+      <span id="lblMessage" runat="server" visible="false"></span>
       <asp:Label ID="lblMaterialDetails" runat="server" />
       <asp:TextBox ID="txtSearchName" runat="server" />
       <asp:ImageButton ID="btnSearch" runat="server" AlternateText="Search" />
