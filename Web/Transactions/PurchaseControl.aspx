@@ -40,11 +40,11 @@
               <asp:BoundField DataField="Library_Rate" HeaderText="Library rate" />
               <asp:BoundField DataField="Name" />
               <asp:TemplateField HeaderText="Rate">
-                <ItemTemplate><asp:TextBox ID="txtRate" runat="server" Text='<%# Eval("Rate") %>' /></ItemTemplate>
+                <ItemTemplate><asp:TextBox ID="txtRate" runat="server" Text='<%# Eval("Rate") %>' onchange="calcTax(this)" /></ItemTemplate>
               </asp:TemplateField>
               <asp:TemplateField HeaderText="Tax scheme">
                 <ItemTemplate>
-                  <asp:DropDownList ID="ddlTaxScheme" runat="server" />
+                  <asp:DropDownList ID="ddlTaxScheme" runat="server" onchange="calcTax(this)" />
                   <asp:HiddenField ID="hdfTaxScheme" runat="server" Value='<%# Eval("Tax_Scheme_Id") %>' />
                 </ItemTemplate>
               </asp:TemplateField>
@@ -73,4 +73,21 @@
   <asp:HiddenField ID="hdNodeSelected" runat="server" />
   <asp:HiddenField ID="hdGroup" runat="server" />
   <asp:HiddenField ID="hdTreeId" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+    function calcTax(el) {
+      var row = el.parentNode.parentNode, f = function (id) { return row.querySelector('[id*="_' + id + '"]'); };
+      var amt = parseFloat(f('txtRate').value) || 0, scheme = f('ddlTaxScheme').value, x = new XMLHttpRequest();
+      var show = function (tax) {
+        f('lblTaxAmount').innerHTML = f('hdfTaxAmount').value = tax.toFixed(2);
+        f('lblPriceIncludingtax').innerHTML = f('hdfPriceIncludingtax').value = (amt + tax).toFixed(2);
+      };
+      if (scheme == '0') return show(0);
+      x.open('POST', '../TaxSchemeService.asmx/GetTaxSchemelist');
+      x.setRequestHeader('Content-Type', 'application/json');
+      x.onload = function () { show(JSON.parse(x.responseText).d); };
+      x.send(JSON.stringify({ TaxSchemeId: scheme, Amt: amt }));
+    }
+  </script>
 </asp:Content>
