@@ -108,9 +108,12 @@ Public Class LibraryAdminTests
     Public Sub UnitPageDeletesAFreeUnitAndRefusesOneInUse()
         Dim strName As String = "0del" & Stamp()
         Dim intUnit As Integer = NewUnit(strName)
+        Dim intUsed As Integer = NewUnit(strName & "m")
+        Query("INSERT INTO Material_Library (Lib_No, Material_Name, Unit_Technical) VALUES (1, @Name, @No)", "@Name", strName, "@No", intUsed)
         Try
             Dim objBrowser As Browser = EnterModule()
             objBrowser.Open("Master%20Library/UnitLibrary.aspx")
+            Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", strName & "m", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
             Dim strDelete As String = RowControl(objBrowser, "gvUnitLibrary", strName, "ibDelete")
             Assert.Matches("name=""" & Regex.Escape(strDelete) & """[^>]*onclick=""if \(!confirm\(", objBrowser.Body)
             Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", "Kg", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
@@ -118,7 +121,8 @@ Public Class LibraryAdminTests
             Assert.Equal("Record Deleted Successfully", Message(objBrowser))
             Assert.Equal(0, Count("SELECT COUNT(*) FROM Unit_Master WHERE Unit_No = @No", "@No", intUnit))
         Finally
-            Query("DELETE FROM Unit_Master WHERE Unit_No = @No", "@No", intUnit)
+            Query("DELETE FROM Material_Library WHERE Material_Name = @Name", "@Name", strName)
+            Query("DELETE FROM Unit_Master WHERE Unit_No IN (@No, @Used)", "@No", intUnit, "@Used", intUsed)
         End Try
     End Sub
 
@@ -191,6 +195,10 @@ Public Class LibraryAdminTests
         Dim strName As String = "0ldl" & Stamp()
         Dim intLib As Integer = NewLibrary(strName)
         Query("INSERT INTO Unit_Lib (Unit_Name, Lib_No, Master_No) VALUES ('Nos', @Lib, 0)", "@Lib", intLib)
+        For Each strTable As String In {"Material_Library (Lib_No, Material_Name, Tree_Id", "Labour_Lib (Lib_No, Labour_Name, Tree_Id", "Equipment_Lib (Lib_No, Equip_Name, Tree_Id", "Task_Lib (Lib_No, Task_Name, Task_Type, Tree_Id"}
+            Query("INSERT INTO " & strTable & If(strTable.StartsWith("Task"), ") VALUES (@Lib, 'Item', 4, ", ") VALUES (@Lib, 'Item', ") & "CONCAT(@Lib, '.1.'))", "@Lib", intLib)
+        Next
+        Query("INSERT INTO Material_Brand (Mat_Tree_Id, Brand_Id) VALUES (CONCAT(@Lib, '.1.'), 1)", "@Lib", intLib)
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Master%20Library/LibraryManager.aspx")
         objBrowser.PostBack(RowControl(objBrowser, "gvLibraryManager", strName, "lnkDelete"), "")
@@ -198,6 +206,7 @@ Public Class LibraryAdminTests
         Assert.DoesNotMatch("lblName_\d+"">" & strName & "<", objBrowser.Body)
         Assert.Equal(0, Count("SELECT COUNT(*) FROM Library_Master WHERE Lib_No = @No", "@No", intLib))
         Assert.Equal(0, Count("SELECT COUNT(*) FROM Unit_Lib WHERE Lib_No = @No", "@No", intLib))
+        Assert.Equal(0, Count("SELECT (SELECT COUNT(*) FROM Material_Library WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Labour_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Equipment_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Task_Lib WHERE Lib_No = @No) + (SELECT COUNT(*) FROM Material_Brand WHERE Mat_Tree_Id = CONCAT(@No, '.1.'))", "@No", intLib))
     End Sub
 
     <Fact>

@@ -383,12 +383,15 @@ Partial Class UserControls_SearchPopup
     End Sub
 
     Protected Sub txtSearch_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSearch.TextChanged
-        ' The selection comes from the hidden fields, not from the typed text. An empty or
+        ' The selection comes from the hidden fields, not from the typed text: text typed without a pick
+        ' (hdSelectedValue 0) selects nothing, and a pick is handed on once. An empty or
         ' non-numeric hdSelectedValue makes CInt throw here, and nothing catches it.
+        If hdSelectedValue.Value = "0" Then Exit Sub
         SelectedText = hdSelectedText.Value
         SelectedValue = CInt(hdSelectedValue.Value)
         Call SetOtherValues(SearchType, SelectedValue)
         RaiseEvent SearchText_SearchSelected()
+        hdSelectedValue.Value = "0"
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -397,9 +400,11 @@ Partial Class UserControls_SearchPopup
             pnlSearchPopup.BorderStyle = BorderStyle.None
             BtnClose.Visible = False
         End If
+    End Sub
 
-        ' This runs on every load because SearchType lives in view state and the extender is set
-        ' again each request. The host must set SearchType before this Load runs.
+    ' The extender is set again each request, at PreRender, after the host's handlers have set
+    ' SearchType and AutoExtenderContextKey (both live in view state).
+    Protected Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreRender
         Select Case SearchType
             Case SelectSearchType.PackageNo
                 AutoCompleteExtenderSearchList.ContextKey = AutoExtenderContextKey
