@@ -16,11 +16,6 @@ Public Class EstimateTests
         Return NewId("INSERT INTO Material_Library (Lib_No, Material_Name, Price, Tree_Id) VALUES (1, @n, @r, CONCAT('1.t', UUID_SHORT(), '.'))", "@n", strName, "@r", decPrice)
     End Function
 
-    Private Shared Function Scalar(ByVal strSql As String, ByVal ParamArray arrParameters() As Object) As Object
-        Dim dt As DataTable = Query(strSql, arrParameters)
-        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0))
-    End Function
-
     Private Shared Function Text(ByVal objBrowser As Browser, ByVal strId As String) As String
         Return HttpUtility.HtmlDecode(Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_" & strId & """[^>]*>([^<]*)<").Groups(1).Value)
     End Function

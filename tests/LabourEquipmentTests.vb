@@ -10,10 +10,6 @@ Imports Xunit
 Public Class LabourEquipmentTests
     Private Const F As String = "ctl00$contentMain$"
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
     ''' <summary>The __doPostBack target and argument of the tree link showing strText.</summary>
     Private Shared Function NodeLink(ByVal objBrowser As Browser, ByVal strText As String, Optional ByVal strTree As String = "") As String()
         Dim objMatch As Match = Regex.Match(objBrowser.Body, "href=""javascript:__doPostBack\(&#39;([^&]*" & strTree & ")&#39;,&#39;(s[^&]*)&#39;\)""[^>]*>" & Regex.Escape(HttpUtility.HtmlEncode(strText)) & "</a>")

@@ -31,13 +31,6 @@ Public Class LibraryAdminTests
         Return Regex.Match(objBrowser.Body, "id=""ctl00_contentMain_lblMessage"">([^<]*)<").Groups(1).Value
     End Function
 
-    Private Shared Function PostJson(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Return objClient.UploadString(Browser.Site & strUrl, strJson)
-    End Function
-
     Private Shared Function NewUnit(ByVal strName As String) As Integer
         Return CInt(Query("INSERT INTO Unit_Master (Unit_Name, GUID, Created_By) VALUES (@Name, 1, 'tester'); SELECT LAST_INSERT_ID()", "@Name", strName).Rows(0)(0))
     End Function

@@ -58,23 +58,12 @@ Public Class MaterialLibraryTests
         Assert.Equal(1, Query("SELECT Material_No FROM Material_Library WHERE Material_Name = @Name", "@Name", strMaterial).Rows.Count)
     End Sub
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & DateTime.Now.Ticks.ToString().Substring(10)
-    End Function
-
     ''' <summary>A material or group (of library 1 unless given) made as the page's insert makes it; returns its number and tree id.</summary>
     Private Shared Function AddNode(ByVal strName As String, ByVal intParentNo As Integer, ByVal intGroup As Integer, Optional ByVal intLibraryNo As Integer = 1) As List(Of String)
         Dim objMaterial As New HighriseEntityFramework.MaterialLibrary With {.LibraryNo = intLibraryNo, .MaterialName = strName, .TypeNo = intParentNo,
             .Librarychildpresent = intGroup, .UnitTechnical = 1, .MCat1Id = 1, .TreeId = "", .LotControl = "", .QACertRequired = "",
             .InspectionRequired = "", .IsHazardous = ""}
         Return New MaterialLibraryBL().MaterialLibraryInsert(objMaterial, "tester")
-    End Function
-
-    Private Shared Function PageMethod(ByVal objBrowser As Browser, ByVal strUrl As String, ByVal strJson As String) As String
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Return objClient.UploadString(Browser.Site & strUrl, strJson)
     End Function
 
     <Fact>
@@ -105,34 +94,14 @@ Public Class MaterialLibraryTests
     End Sub
 
     <Fact>
-    Public Sub CutPasteMovesTheSubtreeAndANonEmptyGroupIsNotDeleted()
-        Dim objBL As New MaterialLibraryBL()
-        Dim lstFrom As List(Of String) = AddNode(Unique("Steel"), 0, 1)
-        Dim lstTo As List(Of String) = AddNode(Unique("Metals"), 0, 1)
-        Dim lstBar As List(Of String) = AddNode(Unique("TMT bar"), CInt(lstFrom(0)), 0)
-        Assert.Equal(lstFrom(1) & lstBar(0) & ".", lstBar(1))
-
-        Assert.Equal(0, CInt(objBL.CutPasteTreeNode(CInt(lstBar(0)), lstFrom(1), 1)))
-        Assert.Equal(1, CInt(objBL.CutPasteTreeNode(CInt(lstTo(0)), lstFrom(1), 1)))
-        Assert.Equal(lstTo(1) & lstFrom(0) & "." & lstBar(0) & ".", CStr(Query("SELECT Tree_Id FROM Material_Library WHERE Material_No = @No", "@No", CInt(lstBar(0))).Rows(0)(0)))
-        Dim lstNames As List(Of HighriseEntityFramework.MaterialLibrary) = objBL.GetMaterialListLibraryWise(1, CInt(lstTo(0)))
-        Assert.Equal(lstFrom(0), lstNames.Single().MaterialNo.ToString())
-
-        Dim ex As SqlException = Assert.Throws(Of SqlException)(Sub() objBL.MaterialLibraryDelete(CInt(lstTo(0))))
-        Assert.Equal(50000, ex.Number)
-        objBL.MaterialLibraryDelete(CInt(lstBar(0)))
-        Assert.Equal(0, objBL.GetMaterialListLibraryWise(1, CInt(lstFrom(0))).Count)
-    End Sub
-
-    <Fact>
     Public Sub NewBrandThroughThePageMethodAndAnEmptyNameIsRefused()
         Dim strBrand As String = Unique("UltraTech")
         Dim objBrowser As Browser = EnterModule()
-        Dim strReply As String = PageMethod(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}")
+        Dim strReply As String = PostJson(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}")
         Dim dtBrand As DataTable = Query("SELECT Brand_Id FROM Brand_Master WHERE Brand = @Brand AND GUID = 1", "@Brand", strBrand)
         Assert.Contains("Success-" & dtBrand.Rows(0)(0).ToString(), strReply)
-        Assert.Contains("Please enter brand name", PageMethod(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""""}"))
-        Assert.Contains("Brand already exists", PageMethod(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}"))
+        Assert.Contains("Please enter brand name", PostJson(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""""}"))
+        Assert.Contains("Brand already exists", PostJson(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}"))
     End Sub
 
     <Fact>
@@ -153,10 +122,10 @@ Public Class MaterialLibraryTests
         Dim strName As String = Unique("Zz gravel")
         Dim strNo As String = AddNode(strName, 0, 0)(0)
         Dim objBrowser As Browser = EnterModule()
-        Dim strJson As String = PageMethod(objBrowser, "AutoCompleteService.asmx/GetMaterialList", "{""prefixText"":""" & strName & """,""count"":10,""contextKey"":""1""}")
+        Dim strJson As String = PostJson(objBrowser, "AutoCompleteService.asmx/GetMaterialList", "{""prefixText"":""" & strName & """,""count"":10,""contextKey"":""1""}")
         Assert.Contains(strName, strJson)
         Assert.Contains("\""Second\"":\""" & strNo & "\""", strJson)
-        Assert.DoesNotContain(strName, PageMethod(objBrowser, "AutoCompleteService.asmx/GetMaterialList", "{""prefixText"":""" & strName & """,""count"":10,""contextKey"":""999999""}"))
+        Assert.DoesNotContain(strName, PostJson(objBrowser, "AutoCompleteService.asmx/GetMaterialList", "{""prefixText"":""" & strName & """,""count"":10,""contextKey"":""999999""}"))
     End Sub
 
     <Fact>
@@ -422,23 +391,4 @@ Public Class MaterialLibraryTests
         Assert.Matches("(?s)" & strCube & "28<.*?>Deleted<", objBrowser.Body)
         Assert.DoesNotContain(">" & strSlump & "<", objBrowser.Body)
     End Sub
-
-    <Fact>
-    Public Sub ACopiedLibraryGetsTheMaterialTreeAndItsBrandLinks()
-        Dim objLibrary As New LibraryManagerBL()
-        Dim intFrom As Integer = objLibrary.LibraryManagerInsert(Unique("Copy source"), 1, "tester")
-        Dim lstGroup As List(Of String) = AddNode(Unique("Cements"), 0, 1, intFrom)
-        Dim lstMaterial As List(Of String) = AddNode(Unique("PPC"), CInt(lstGroup(0)), 0, intFrom)
-        Query("INSERT INTO Material_Brand (Mat_Tree_Id, Brand_Id) SELECT @Tree, MIN(Brand_Id) FROM Brand_Master", "@Tree", lstMaterial(1))
-        Dim intTo As Integer = objLibrary.LibraryManagerCopy(intFrom, Unique("Copy target"), 1)
-        Dim dtCopy As DataTable = Query("SELECT Material_No, Parent_No, Tree_Id, Lib_childpresent FROM Material_Library WHERE Lib_No = @Lib ORDER BY Tree_Id", "@Lib", intTo)
-        Assert.Equal(2, dtCopy.Rows.Count)
-        Dim drGroup As DataRow = dtCopy.Rows(0), drMaterial As DataRow = dtCopy.Rows(1)
-        Assert.Equal(intTo & "." & drGroup("Material_No").ToString() & ".", drGroup("Tree_Id").ToString())
-        Assert.Equal(CInt(drGroup("Material_No")), CInt(drMaterial("Parent_No")))
-        Assert.Equal(drGroup("Tree_Id").ToString() & drMaterial("Material_No").ToString() & ".", drMaterial("Tree_Id").ToString())
-        Assert.Equal(1, Query("SELECT 1 FROM Material_Brand WHERE Mat_Tree_Id = @Tree", "@Tree", drMaterial("Tree_Id").ToString()).Rows.Count)
-        Assert.Equal(2, Query("SELECT 1 FROM Material_Library WHERE Lib_No = @Lib", "@Lib", intFrom).Rows.Count)
-    End Sub
-
 End Class

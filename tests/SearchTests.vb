@@ -11,10 +11,6 @@ Public Class SearchTests
     Private Const F As String = "ctl00$contentMain$"
     Private Const OtherLib As Integer = 999999
 
-    Private Shared Function Unique(ByVal strName As String) As String
-        Return strName & " " & (DateTime.Now.Ticks Mod 100000000).ToString()
-    End Function
-
     Private Shared Function AddLabour(ByVal strName As String, ByVal intLibNo As Integer, Optional ByVal intParent As Integer = 0, Optional ByVal intGroup As Integer = 0) As Integer
         Dim intNo As Integer = CInt(Query("INSERT INTO Labour_Lib (Lib_No, Labour_Name, Parent, Lib_Child_No, Unit_No) VALUES (@l, @n, @p, @g, 1); SELECT LAST_INSERT_ID()",
                                           "@l", intLibNo, "@n", strName, "@p", intParent, "@g", intGroup).Rows(0)(0))

@@ -2199,7 +2199,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         // The whole response object is serialised into the script call. The client-side
         // ExportExcel function must accept IsSuccess, ClientMessage and ExportExcelFileList under
         // these property names.
-        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ")", true);
+        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ");", true);
     }
     //procedure to generate engineering excel report
     public void EngineeringVariance_ExcelReport(string fileName, string ProjectName, string TaskName, string SPName)
@@ -2349,7 +2349,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             Excelresponse.ClientMessage = ex.Message.ToString();
         }
 
-        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ")", true);
+        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ");", true);
     }
 
     //procedure to generate engineering excel report
@@ -2450,7 +2450,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             Excelresponse.ClientMessage = ex.Message.ToString();
         }
 
-        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ")", true);
+        ScriptManager.RegisterStartupScript(this, this.GetType(), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(Excelresponse) + ");", true);
     }
 
     //split string per number of chunks

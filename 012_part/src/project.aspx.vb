@@ -909,6 +909,6 @@ Partial Class Master_Library_Project
         End Try
         ' This runs after the Try block, so the client-side ExportExcel always receives a
         ' response, either success or failure, serialized as JSON.
-        ScriptManager.RegisterStartupScript(Me, [GetType](), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(excelResponse) + ")", True)
+        ScriptManager.RegisterStartupScript(Me, [GetType](), "ajax", "ExportExcel(" + JsonConvert.SerializeObject(excelResponse) + ");", True)
     End Sub
 End Class
