@@ -182,13 +182,9 @@ Public Class DocumentTests
     <Fact>
     Public Sub MeasurementBookServiceGivesRoadSidesAndSteelDataAsJson()
         Dim objBrowser As Browser = EnterModule()
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Dim strSides As String = objClient.UploadString(Browser.Site & "MeasurementBook.asmx/GetSideName", "{}")
+        Dim strSides As String = PostJson(objBrowser, "MeasurementBook.asmx/GetSideName", "{}")
         Assert.Contains("{\""road_side\"":\""LHS\""},{\""road_side\"":\""RHS\""}", strSides)
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json"
-        Assert.Equal("{""d"":""{\""SteelData\"":[]}""}", objClient.UploadString(Browser.Site & "MeasurementBook.asmx/GetMBSteelData", "{""MaterialId"":-1}"))
+        Assert.Equal("{""d"":""{\""SteelData\"":[]}""}", PostJson(objBrowser, "MeasurementBook.asmx/GetMBSteelData", "{""MaterialId"":-1}"))
     End Sub
 
     ' ------------------------------------------------------------------ 030 TaskAttachmentBrowse

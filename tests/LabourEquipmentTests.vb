@@ -250,16 +250,11 @@ Public Class LabourEquipmentTests
     <Fact>
     Public Sub LabourMandatoryFieldSettingsAreReadAndSavedByThePageMethods()
         Dim objBrowser As Browser = EnterModule()
-        Dim objClient As New Net.WebClient()
-        objClient.Headers(Net.HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(Net.HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Dim strUrl As String = Browser.Site & "Master%20Library/LabourLibrary.aspx/"
-        Assert.Contains("Labour Library", objClient.UploadString(strUrl & "GetPageList", "{}"))
+        Dim strUrl As String = "Master%20Library/LabourLibrary.aspx/"
+        Assert.Contains("Labour Library", PostJson(objBrowser, strUrl & "GetPageList", "{}"))
         Dim blnWas As Boolean = Query("SELECT CId FROM Page_Control_Setting WHERE CId = 6 AND GUID = 1 AND IsMandatory = 1").Rows.Count = 1
-        objClient.Headers(Net.HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        Assert.Contains("true", objClient.UploadString(strUrl & "SaveControls", "{""objControls"":{""PageControls"":[{""CId"":6,""IsMandatory"":" & (Not blnWas).ToString().ToLower() & "}]}}"))
-        objClient.Headers(Net.HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        Dim strList As String = objClient.UploadString(strUrl & "GetControlsList", "{""PageNo"":""4""}")
+        Assert.Contains("true", PostJson(objBrowser, strUrl & "SaveControls", "{""objControls"":{""PageControls"":[{""CId"":6,""IsMandatory"":" & (Not blnWas).ToString().ToLower() & "}]}}"))
+        Dim strList As String = PostJson(objBrowser, strUrl & "GetControlsList", "{""PageNo"":""4""}")
         Assert.Contains("txtEOQ", strList)
         Assert.Equal(Not blnWas, CBool(Query("SELECT IsMandatory FROM Page_Control_Setting WHERE CId = 6 AND GUID = 1").Rows(0)(0)))
     End Sub

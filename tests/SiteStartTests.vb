@@ -139,10 +139,7 @@ Public Class SiteStartTests
     Public Sub HomeMenuOpensEachPageTheRoleMayOpen()
         Dim objBrowser As Browser = EnterModule()
         Assert.Contains("PageMethods.LoadModuleWiseMenu", objBrowser.Body)
-        Dim objClient As New WebClient()
-        objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-        objClient.Headers(HttpRequestHeader.Cookie) = objBrowser.Cookies.GetCookieHeader(New Uri(Browser.Site))
-        Dim strJson As String = objClient.UploadString(Browser.Site & "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}")
+        Dim strJson As String = PostJson(objBrowser, "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}")
         Dim arrUrls As String() = Text.RegularExpressions.Regex.Matches(strJson, "Navigation_URL\\"":\\""~/([^\\]*)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray()
         Assert.Contains("Transactions/HsnSacCode.aspx", arrUrls)
         Assert.DoesNotContain("uploaddoc.aspx", arrUrls)
@@ -158,8 +155,7 @@ Public Class SiteStartTests
         Query("UPDATE Role_Menu_Right SET Has_Right = 0 WHERE Role_Id = @Role AND Menu_Id = 124", "@Role", RoleId)
         Try
             objBrowser.Open("Master%20Library/Home.aspx")
-            objClient.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
-            Assert.DoesNotContain("HsnSacCode", objClient.UploadString(Browser.Site & "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}"))
+            Assert.DoesNotContain("HsnSacCode", PostJson(objBrowser, "Master%20Library/Home.aspx/LoadModuleWiseMenu", "{}"))
         Finally
             Query("UPDATE Role_Menu_Right SET Has_Right = 1 WHERE Role_Id = @Role AND Menu_Id = 124", "@Role", RoleId)
         End Try

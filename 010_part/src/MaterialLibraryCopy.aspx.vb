@@ -1375,7 +1375,6 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             Dim filePath As String
 
-
             If FileUpload1.HasFile Then
 
                 If Not IsImageFileName(FileUpload1.FileName) Then
