@@ -1,5 +1,4 @@
 Imports System.Collections.Generic
-Imports System.Net
 Imports System.Text
 Imports Xunit
 
