@@ -89,7 +89,7 @@ Partial Public Class Transactions_TaskEstimateApproval
             ReturnMsg = "Success-" & ds
         Catch ex As SqlClient.SqlException
 
-            ReturnMsg = ex.Message()
+            ReturnMsg = ex.Errors(0).Message
         End Try
         Return ReturnMsg
     End Function

@@ -579,7 +579,7 @@ outer:
             outstring = "Success-" & RetID
 
         Catch ex As SqlException
-            outstring = ex.Message
+            outstring = ex.Errors(0).Message
         End Try
         Return outstring
     End Function

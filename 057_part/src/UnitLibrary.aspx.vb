@@ -334,11 +334,11 @@ Partial Public Class Master_Library_UnitLibrary
                             If ds.Tables(0).Rows.Count = 0 And ds.Tables(1).Rows.Count = 0 And ds.Tables(2).Rows.Count = 0 Then
                                 ' If the user confirms, the script falls through to the button's
                                 ' own postback and RowDeleting runs.
-                                ibDelete.OnClientClick = "if (!confirm('Are you sure you want to delete this record?')) return;"
+                                ibDelete.OnClientClick = "if (!confirm('Are you sure you want to delete this record?')) return false;"
                             Else
                                 ' The return runs before the button's postback script, so clicking
                                 ' never posts back and RowDeleting is not raised from this button.
-                                ibDelete.OnClientClick = "alert('Record is Already in Used,Cannot Delete!');return;"
+                                ibDelete.OnClientClick = "alert('Record is Already in Used,Cannot Delete!');return false;"
                             End If
                         End If
                     Next

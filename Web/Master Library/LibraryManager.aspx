@@ -55,4 +55,5 @@
       </ContentTemplate>
     </ajaxToolkit:TabPanel>
   </ajaxToolkit:TabContainer>
+  <script type="text/javascript">function swal(o) { alert(o.text); }</script>
 </asp:Content>

@@ -53,7 +53,7 @@
 <asp:HiddenField ID="ismbsuccess" runat="server" />
 <asp:HiddenField ID="ismbsteelsuccess" runat="server" />
 <script type="text/javascript">
-  // A measurement row's quantity is number x length x breadth x depth, summed into the total; a steel row takes its rod
+  // A measurement row's quantity is number x length x breadth x depth (three decimals, as stored), summed into the total; a steel row takes its rod
   // diameter and unit weight from the chosen material (MeasurementBook.asmx), its quantity being length x breadth x depth x unit weight.
   function mbField(row, strName) { return row.querySelector('[id*="_' + strName + '"]'); }
   function mbValue(row, strName) { return parseFloat(mbField(row, strName).value) || 0; }
@@ -62,13 +62,13 @@
     var decTotal = 0;
     mbRows('<%= gvDocument.ClientID %>').forEach(function (row) {
       var decQty = mbValue(row, 'textNumber') * mbValue(row, 'textLength') * mbValue(row, 'textBreadth') * mbValue(row, 'textDepth');
-      mbField(row, 'textQty').value = mbField(row, 'hdQty').value = decQty;
+      mbField(row, 'textQty').value = mbField(row, 'hdQty').value = decQty.toFixed(3);
       decTotal += decQty;
     });
-    document.getElementById('<%= textTotalQty.ClientID %>').value = document.getElementById('<%= hdTotalQty.ClientID %>').value = decTotal;
+    document.getElementById('<%= textTotalQty.ClientID %>').value = document.getElementById('<%= hdTotalQty.ClientID %>').value = decTotal.toFixed(3);
   }
   function weighSteel(row) {
-    mbField(row, 'textQty').value = mbField(row, 'hdQty').value = mbValue(row, 'textLength') * mbValue(row, 'textBreadth') * mbValue(row, 'textDepth') * (row.unitWeight || 0);
+    mbField(row, 'textQty').value = mbField(row, 'hdQty').value = (mbValue(row, 'textLength') * mbValue(row, 'textBreadth') * mbValue(row, 'textDepth') * (row.unitWeight || 0)).toFixed(3);
   }
   function loadSteel(row) {
     var request = new XMLHttpRequest();

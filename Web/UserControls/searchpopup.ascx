@@ -1,8 +1,8 @@
 <%@ Control Language="VB" AutoEventWireup="false" Inherits="UserControls_SearchPopup" %>
 <asp:Panel ID="pnlSearchPopup" runat="server">
-  <span data-url="<%: ResolveUrl(AutoCompleteExtenderSearchList.ServicePath) & "/" & AutoCompleteExtenderSearchList.ServiceMethod %>" data-key="<%: AutoCompleteExtenderSearchList.ContextKey %>">
+  <span data-url="<%: ResolveUrl(AutoCompleteExtenderSearchList.ServicePath) & "/" & AutoCompleteExtenderSearchList.ServiceMethod %>" data-key="<%: AutoCompleteExtenderSearchList.ContextKey %>" style="position:relative">
     <asp:TextBox ID="txtSearch" runat="server" AutoPostBack="true" autocomplete="off" />
-    <span></span>
+    <span style="position:absolute;left:0;top:100%;z-index:1000;background:#fff"></span>
   </span>
   <ajaxToolkit:AutoCompleteExtender ID="AutoCompleteExtenderSearchList" runat="server" TargetControlID="txtSearch" ServicePath="~/AutoCompleteService.asmx" MinimumPrefixLength="1" />
   <ajaxToolkit:TextBoxWatermarkExtender ID="wtProject" runat="server" TargetControlID="txtSearch" WatermarkText="Search" />
@@ -28,16 +28,18 @@
 <asp:HiddenField ID="hdProjNo" runat="server" />
 <asp:HiddenField ID="hdTaskType" runat="server" />
 <script type="text/javascript">
-  // The auto-complete list: the configured service offers items for the typed text; a pick fills the hidden value and posts the text.
+  // The auto-complete list, over the panel: the configured service offers items for the typed text (a reply for text the box
+  // no longer holds is dropped); a pick fills the hidden value and posts the text.
   if (!window.searchPopupList) {
     window.searchPopupList = true;
     document.addEventListener('input', function (e) {
-      var box = e.target, url = box.parentNode.getAttribute && box.parentNode.getAttribute('data-url'), x = new XMLHttpRequest();
-      if (!url || box.value.length < 1) return;
+      var box = e.target, url = box.parentNode.getAttribute && box.parentNode.getAttribute('data-url'), x = new XMLHttpRequest(), prefix = box.value;
+      if (!url || prefix.length < 1) return;
       x.open('POST', url);
       x.setRequestHeader('Content-Type', 'application/json');
       x.onload = function () {
         var list = box.nextElementSibling, d = JSON.parse(x.responseText).d;
+        if (box.value !== prefix) return;
         list.innerHTML = '';
         for (var i = 0; d && d.map && i < d.length; i++) {
           var item = JSON.parse(d[i]), a = document.createElement('a');
@@ -55,7 +57,7 @@
           list.appendChild(document.createElement('br'));
         }
       };
-      x.send(JSON.stringify({ prefixText: box.value, count: 10, contextKey: box.parentNode.getAttribute('data-key') }));
+      x.send(JSON.stringify({ prefixText: prefix, count: 10, contextKey: box.parentNode.getAttribute('data-key') }));
     });
   }
 </script>
