@@ -223,7 +223,7 @@ Public Class EstimateTests
         Assert.Matches("Estimated_Cost\W+80(\.0+)?[,}]", strList)
 
         Dim strCall As String = "{""AllTaskno"":""{0}"",""Projno"":" & intProj & ",""UserId"":7,""FileName"":""sign.pdf"",""Tokenid"":""5"",""TransactionId"":9,""EstimateLockStatus"":{1},""EstimateAppId"":3}"
-        Assert.Contains("Please select at least one task", PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", "").Replace("{1}", "1")))
+        Assert.Equal("Please select at least one task", PageMethod(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", "").Replace("{1}", "1")))
         Assert.Contains("Success-1", PostJson(objBrowser, "Transactions/TaskEstimateApproval.aspx/ApproveUnapprove", strCall.Replace("{0}", intTask.ToString()).Replace("{1}", "1")))
         Assert.Equal(1, CInt(Scalar("SELECT Approve_Status FROM Task_Estimate_Approval WHERE Task_No = @t", "@t", intTask)))
         Assert.Equal("7,sign.pdf,5,9,3", Scalar("SELECT CONCAT_WS(',', Approved_By, File_Name, Token_Id, Transaction_Id, Estimate_App_Id) FROM Task_Estimate_Approval WHERE Task_No = @t", "@t", intTask))

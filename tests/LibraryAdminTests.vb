@@ -106,9 +106,9 @@ Public Class LibraryAdminTests
         Try
             Dim objBrowser As Browser = EnterModule()
             objBrowser.Open("Master%20Library/UnitLibrary.aspx")
-            Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", strName & "m", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
+            Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", strName & "m", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used[^""]*;return false;""", objBrowser.Body)
             Dim strDelete As String = RowControl(objBrowser, "gvUnitLibrary", strName, "ibDelete")
-            Assert.Matches("name=""" & Regex.Escape(strDelete) & """[^>]*onclick=""if \(!confirm\(", objBrowser.Body)
+            Assert.Matches("name=""" & Regex.Escape(strDelete) & """[^>]*onclick=""if \(!confirm\([^""]*\) return false;""", objBrowser.Body)
             Assert.Matches("name=""" & Regex.Escape(RowControl(objBrowser, "gvUnitLibrary", "Kg", "ibDelete")) & """[^>]*onclick=""alert\(&#39;Record is Already in Used", objBrowser.Body)
             objBrowser.Post(strDelete & ".x", "4", strDelete & ".y", "4")
             Assert.Equal("Record Deleted Successfully", Message(objBrowser))
@@ -135,6 +135,7 @@ Public Class LibraryAdminTests
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Master%20Library/LibraryManager.aspx")
         Assert.Contains(">Standard Library<", objBrowser.Body)
+        Assert.Contains("function swal(", objBrowser.Body)
         objBrowser.PostBack(FooterControl(objBrowser, "lnkSave"), "", FooterControl(objBrowser, "txtNewName"), "")
         Assert.Equal("Please enter some data", Message(objBrowser))
         Try

@@ -101,7 +101,7 @@ Public Class MaterialLibraryTests
         Dim dtBrand As DataTable = Query("SELECT Brand_Id FROM Brand_Master WHERE Brand = @Brand AND GUID = 1", "@Brand", strBrand)
         Assert.Contains("Success-" & dtBrand.Rows(0)(0).ToString(), strReply)
         Assert.Contains("Please enter brand name", PostJson(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""""}"))
-        Assert.Contains("Brand already exists", PostJson(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}"))
+        Assert.Equal("Brand already exists", PageMethod(objBrowser, "Master%20Library/MaterialBrands.aspx/SaveBrand", "{""Id"":0,""Brand"":""" & strBrand & """}"))
     End Sub
 
     <Fact>
