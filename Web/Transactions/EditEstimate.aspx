@@ -59,8 +59,16 @@
       <asp:HiddenField ID="hdHelp" runat="server" />
       <asp:HiddenField ID="hdName" runat="server" />
     </ContentTemplate>
+    <Triggers>
+      <asp:PostBackTrigger ControlID="tvw" />
+    </Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProEditEsti" runat="server" AssociatedUpdatePanelID="UpPnlEditEstimate">
     <ProgressTemplate>Please wait...</ProgressTemplate>
   </asp:UpdateProgress>
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function pageLoadSearchLibraryTree() { }
+    function swal(o) { alert(o.text); }
+  </script>
 </asp:Content>

@@ -40,8 +40,14 @@
       <asp:HiddenField ID="hdnAllowReEstimateCompletedAndStartedTasks" runat="server" />
       <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
     </ContentTemplate>
+    <Triggers>
+      <asp:PostBackTrigger ControlID="ddlProject" />
+    </Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProReestimate" runat="server" AssociatedUpdatePanelID="UpPnlReestimate">
     <ProgressTemplate>Please wait...</ProgressTemplate>
   </asp:UpdateProgress>
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+  </script>
 </asp:Content>
