@@ -58,6 +58,33 @@ Public Class Browser
         Return Post(lstFields.ToArray())
     End Function
 
+    ''' <summary>Posts as a control inside an UpdatePanel does (a partial postback through the master's ScriptManager1): as the
+    ''' browser's script does, the answer's panels and hidden fields replace theirs in the page, and the rest of the page stays.</summary>
+    Public Function PostAsync(ByVal strPanel As String, ByVal strSource As String, ByVal ParamArray arrFields() As String) As String
+        Dim strPage As String = Body, strUrl As String = Url
+        Dim lstFields As New List(Of String)(arrFields)
+        lstFields.AddRange({"ctl00$ScriptManager1", strPanel & "|" & strSource, "__ASYNCPOST", "true"})
+        Dim strDelta As String = Post(lstFields.ToArray()), intAt As Integer = 0
+        While intAt < strDelta.Length
+            Dim arrHead() As String = strDelta.Substring(intAt).Split(New Char() {"|"c}, 4) ' length|type|id|content|
+            Dim intStart As Integer = intAt + arrHead(0).Length + arrHead(1).Length + arrHead(2).Length + 3
+            Dim strContent As String = strDelta.Substring(intStart, CInt(arrHead(0)))
+            intAt = intStart + strContent.Length + 1
+            If arrHead(1) = "hiddenField" Then
+                strPage = Regex.Replace(strPage, "(<input[^>]*id=""" & arrHead(2) & """[^>]*value="")[^""]*", Function(m) m.Groups(1).Value & HttpUtility.HtmlAttributeEncode(strContent))
+            ElseIf arrHead(1) = "updatePanel" Then
+                Dim intOpen As Integer = strPage.IndexOf(">", strPage.IndexOf("<div id=""" & arrHead(2) & """")) + 1, intDepth As Integer = 1
+                For Each objTag As Match In New Regex("<div\b|</div>").Matches(strPage, intOpen)
+                    intDepth += If(objTag.Value = "</div>", -1, 1)
+                    If intDepth = 0 Then strPage = strPage.Substring(0, intOpen) & strContent & strPage.Substring(objTag.Index) : Exit For
+                Next
+            End If
+        End While
+        Body = strPage
+        Url = strUrl
+        Return Body
+    End Function
+
     Private Function FormAction() As String
         Dim strAction As String = HttpUtility.HtmlDecode(Regex.Match(Body, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
         Return New Uri(New Uri(Url), strAction).ToString()

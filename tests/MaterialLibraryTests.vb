@@ -356,6 +356,11 @@ Public Class MaterialLibraryTests
         Assert.Equal(0, Query(strLinks, "@Brand", strBrand).Rows.Count)
     End Sub
 
+    ''' <summary>A click on the quality-check page's control strSource, posted as the browser posts it from the update panel.</summary>
+    Private Shared Sub Panel(ByVal objBrowser As Browser, ByVal strSource As String, ByVal ParamArray arrFields() As String)
+        objBrowser.PostAsync(F & "UpPnlMatQuaChk", F & strSource, arrFields)
+    End Sub
+
     <Fact>
     Public Sub QualityChecksOfAMaterialAreAddedEditedAndRemoved()
         Dim strMaterial As String = Unique("Ready mix"), strSlump As String = Unique("Slump"), strCube As String = Unique("Cube")
@@ -363,23 +368,23 @@ Public Class MaterialLibraryTests
         Dim intNo As Integer = CInt(MaterialRow(strMaterial)("Material_No"))
         Dim strNode As String = strMaterial & " - " & Query("SELECT Unit_Name FROM Unit_Master WHERE Unit_No = 1").Rows(0)(0).ToString()
         Dim objBrowser As Browser = OpenLibrary("Master_Library_MaterialQualityCheck.aspx")
-        objBrowser.Post(F & "btnAdd", "Add")
+        Panel(objBrowser, "btnAdd", F & "btnAdd", "Add")
         Assert.Equal("Please Select Material", Text(objBrowser, "lblGroupMessage"))
         ClickNode(objBrowser, strNode)
-        objBrowser.Post(F & "btnAdd", "Add")
-        objBrowser.Post(F & "txtTestName", "", F & "imgbtnSaveMaterial", "Save")
+        Panel(objBrowser, "btnAdd", F & "btnAdd", "Add")
+        Panel(objBrowser, "imgbtnSaveMaterial", F & "txtTestName", "", F & "imgbtnSaveMaterial", "Save")
         Assert.Equal("Please enter Test name", Text(objBrowser, "lblGroupMessage"))
-        objBrowser.Post(F & "txtTestName", strSlump, F & "txtTestDes", "Slump cone", F & "txtGoodMin", "75", F & "txtGoodMax", "100", F & "imgbtnSaveMaterial", "Save")
-        objBrowser.Post(F & "btnAdd", "Add")
-        objBrowser.Post(F & "txtTestName", strCube, F & "txtTestDes", "Cube strength", F & "imgbtnSaveMaterial", "Save")
+        Panel(objBrowser, "imgbtnSaveMaterial", F & "txtTestName", strSlump, F & "txtTestDes", "Slump cone", F & "txtGoodMin", "75", F & "txtGoodMax", "100", F & "imgbtnSaveMaterial", "Save")
+        Panel(objBrowser, "btnAdd", F & "btnAdd", "Add")
+        Panel(objBrowser, "imgbtnSaveMaterial", F & "txtTestName", strCube, F & "txtTestDes", "Cube strength", F & "imgbtnSaveMaterial", "Save")
         Assert.Equal("Record saved successfully!", Text(objBrowser, "lblGroupMessage"))
         Assert.Contains(">" & strSlump & "<", objBrowser.Body)
 
-        objBrowser.PostBack(F & "gvMaterialQuality$ctl02$lnkEdit", "")
+        Panel(objBrowser, "gvMaterialQuality$ctl02$lnkEdit", "__EVENTTARGET", F & "gvMaterialQuality$ctl02$lnkEdit")
         Assert.Equal(strCube, Value(objBrowser, "txtTestName"))
-        objBrowser.Post(F & "txtTestName", strCube & "28", F & "imgbtnSaveMaterial", "Save")
+        Panel(objBrowser, "imgbtnSaveMaterial", F & "txtTestName", strCube & "28", F & "imgbtnSaveMaterial", "Save")
         Assert.Equal("Record modified successfully!", Text(objBrowser, "lblGroupMessage"))
-        objBrowser.PostBack(F & "gvMaterialQuality$ctl02$lnkDelete", "")
+        Panel(objBrowser, "gvMaterialQuality$ctl02$lnkDelete", "__EVENTTARGET", F & "gvMaterialQuality$ctl02$lnkDelete")
         Assert.Equal("Record deleted successfully!", Text(objBrowser, "lblGroupMessage"))
         Dim strTests As String = "SELECT Test_Name, Status, Good_Min FROM Material_Quality_Check WHERE Lib_No = 1 AND Material_No = @No ORDER BY Test_Name"
         Dim dtTests As DataTable = Query(strTests, "@No", intNo)
@@ -387,7 +392,7 @@ Public Class MaterialLibraryTests
 
         objBrowser = OpenLibrary("Master_Library_MaterialQualityCheck.aspx")
         ClickNode(objBrowser, strNode)
-        objBrowser.PostBack(F & "chkDeleted", "", F & "chkDeleted", "on")
+        Panel(objBrowser, "chkDeleted", "__EVENTTARGET", F & "chkDeleted", F & "chkDeleted", "on")
         Assert.Matches("(?s)" & strCube & "28<.*?>Deleted<", objBrowser.Body)
         Assert.DoesNotContain(">" & strSlump & "<", objBrowser.Body)
     End Sub

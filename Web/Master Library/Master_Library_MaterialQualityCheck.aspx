@@ -4,7 +4,6 @@
 <%@ Register Src="~/UserControls/Pager.ascx" TagPrefix="uc" TagName="Pager" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">
   <h2>Material quality checks</h2>
-  <span id="lblMessage" runat="server" visible="false"></span>
   <asp:DropDownList ID="ddlLibrary" runat="server" AutoPostBack="true" />
   <a id="Image1" runat="server"></a>
   <uc:SearchPopup ID="SearchMaterialPopUp" runat="server" />
@@ -12,6 +11,7 @@
   <uc:Tree ID="tvw" runat="server" />
   <asp:UpdatePanel ID="UpPnlMatQuaChk" runat="server">
     <ContentTemplate>
+      <span id="lblMessage" runat="server" visible="false"></span>
       <span id="icobtnAdd" runat="server"></span>
       <asp:Button ID="btnAdd" runat="server" Text="Add" />
       <asp:CheckBox ID="chkDeleted" runat="server" AutoPostBack="true" Text="Show deleted" />
@@ -53,28 +53,28 @@
           </Columns>
         </asp:GridView>
       </div>
+      <asp:HiddenField ID="hdTestId" runat="server" />
+      <asp:HiddenField ID="hdLibId" runat="server" />
+      <asp:HiddenField ID="hdMaterialNo" runat="server" />
+      <asp:HiddenField ID="hdChildCount" runat="server" />
+      <asp:HiddenField ID="hdNodeType" runat="server" />
+      <asp:HiddenField ID="hdNodePath" runat="server" />
+      <asp:HiddenField ID="hdSelectedNode" runat="server" />
+      <asp:HiddenField ID="hdDocTypeID" runat="server" />
+      <asp:HiddenField ID="hDDocType" runat="server" />
+      <asp:HiddenField ID="hdFilePath" runat="server" />
+      <asp:HiddenField ID="hdnNodeTypeToBeAddedOrUpdated" runat="server" />
+      <asp:HiddenField ID="hdnAddNewOrUpdateMode" runat="server" />
+      <asp:HiddenField ID="hdnTreeviewId" runat="server" />
+      <asp:HiddenField ID="hdGroupMaterialNo" runat="server" />
+      <asp:HiddenField ID="hdSearchPageType" runat="server" />
+      <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
+      <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
     </ContentTemplate>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProMatQuaChk" runat="server" AssociatedUpdatePanelID="UpPnlMatQuaChk"><ProgressTemplate>...</ProgressTemplate></asp:UpdateProgress>
-  <asp:HiddenField ID="hdTestId" runat="server" />
-  <asp:HiddenField ID="hdLibId" runat="server" />
-  <asp:HiddenField ID="hdMaterialNo" runat="server" />
-  <asp:HiddenField ID="hdChildCount" runat="server" />
-  <asp:HiddenField ID="hdNodeType" runat="server" />
-  <asp:HiddenField ID="hdNodePath" runat="server" />
-  <asp:HiddenField ID="hdSelectedNode" runat="server" />
-  <asp:HiddenField ID="hdDocTypeID" runat="server" />
-  <asp:HiddenField ID="hDDocType" runat="server" />
-  <asp:HiddenField ID="hdFilePath" runat="server" />
-  <asp:HiddenField ID="hdnNodeTypeToBeAddedOrUpdated" runat="server" />
-  <asp:HiddenField ID="hdnAddNewOrUpdateMode" runat="server" />
-  <asp:HiddenField ID="hdnTreeviewId" runat="server" />
-  <asp:HiddenField ID="hdGroupMaterialNo" runat="server" />
-  <asp:HiddenField ID="hdSearchPageType" runat="server" />
-  <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
-  <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
   <script type="text/javascript">
-    function pageLoadSearchLibraryTree() { }
-    function MaintainScrollPosition() { }
+    function pageLoadSearchLibraryTree() { MaintainScrollPosition(); }
+    function MaintainScrollPosition() { var n = document.querySelector('a.SelectedNode'); if (n) n.scrollIntoView(); }
   </script>
 </asp:Content>
