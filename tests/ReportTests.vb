@@ -45,6 +45,11 @@ Public Class ReportTests
         Return HttpUtility.HtmlDecode(objBrowser.Body)
     End Function
 
+    ''' <summary>View sits in an UpdatePanel: the page's script manager must post it whole, or its window.open never reaches the browser.</summary>
+    Private Shared Sub AssertViewPostsWholePage(ByVal objBrowser As Browser)
+        Assert.Contains("'" & F & "imgbtnPrint'", Regex.Match(objBrowser.Body, "_updateControls\(\[[^\]]*\], \[[^\]]*\], \[([^\]]*)\]").Groups(1).Value)
+    End Sub
+
     Private Shared Sub ClickNode(ByVal objBrowser As Browser, ByVal strText As String, Optional ByVal strTree As String = F & "tvw")
         Dim objMatch As Match = Regex.Match(objBrowser.Body, "id=""" & strTree.Replace("$", "_") & "_tvHighriseEngineering_([\d_]+)_txt""[^>]*>(?:(?!</a>|_txt"").)*?" & Regex.Escape(HttpUtility.HtmlEncode(strText)))
         Assert.True(objMatch.Success, "no tree node " & strText)
@@ -68,6 +73,7 @@ Public Class ReportTests
         Dim intTask As Integer
         Dim intProj As Integer = NewProject(Unique("Rpt Rate"), intTask)
         Dim objBrowser As Browser = Open("ReportPages/EngineeringReports.aspx")
+        AssertViewPostsWholePage(objBrowser)
         objBrowser.PostBack(F & "imgbtnPrint", "")
         Assert.Contains("Please select the project", objBrowser.Body)
 
@@ -266,6 +272,7 @@ Public Class ReportTests
         Dim intTask As Integer
         Dim intProj As Integer = NewProject(Unique("Rpt Bal"), intTask)
         Dim objBrowser As Browser = Open("ReportPages/BalanceCostReport.aspx")
+        AssertViewPostsWholePage(objBrowser)
         objBrowser.PostBack(F & "lnk_btnSelectprojects", "", F & "ProjectCheckList", intProj.ToString())
         objBrowser.Post(F & "imgbtnPrint", "View", F & "ProjectCheckList", "")
         Assert.Contains("Select project", objBrowser.Body)

@@ -10,6 +10,7 @@
         <asp:Button ID="imgbtnPrint" runat="server" Text="View" Visible="false" />
       </asp:Panel>
     </ContentTemplate>
+    <Triggers><asp:PostBackTrigger ControlID="imgbtnPrint" /></Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProgressBalCostReport" runat="server" AssociatedUpdatePanelID="uppnlBalCostReport"><ProgressTemplate>Please wait...</ProgressTemplate></asp:UpdateProgress>
 </asp:Content>

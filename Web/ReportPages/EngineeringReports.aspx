@@ -87,6 +87,7 @@
       <asp:HiddenField ID="hdreporttitle" runat="server" />
       <asp:HiddenField ID="hdnselectedtaskgroup" runat="server" />
     </ContentTemplate>
+    <Triggers><asp:PostBackTrigger ControlID="imgbtnPrint" /></Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProgressTaskReport" runat="server" AssociatedUpdatePanelID="uppnlTaskReport"><ProgressTemplate>Please wait...</ProgressTemplate></asp:UpdateProgress>
   <script type="text/javascript">
