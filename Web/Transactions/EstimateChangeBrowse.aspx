@@ -80,4 +80,8 @@
   <asp:UpdateProgress ID="UpdateProEstimateChange" runat="server" AssociatedUpdatePanelID="UpPnlEstimateChange">
     <ProgressTemplate>Please wait...</ProgressTemplate>
   </asp:UpdateProgress>
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+  </script>
 </asp:Content>

@@ -33,5 +33,5 @@
   <asp:HiddenField ID="hdNodePath" runat="server" />
   <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
   <asp:HiddenField ID="hdMSPXMLServerPath" runat="server" />
-  <script type="text/javascript">function pageLoadSearch() { } function swal(o) { alert(o.text); }</script>
+  <script type="text/javascript">function pageLoadSearch() { } function MaintainScrollPosition() { } function swal(o) { alert(o.text); }</script>
 </asp:Content>

@@ -77,4 +77,8 @@
   <asp:HiddenField ID="hdTreeId" runat="server" />
   <asp:HiddenField ID="hdHelp" runat="server" />
   <asp:HiddenField ID="hdfFileexist" runat="server" />
+  <script type="text/javascript">
+    function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
+  </script>
 </asp:Content>
