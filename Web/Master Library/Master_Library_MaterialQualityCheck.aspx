@@ -74,7 +74,7 @@
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProMatQuaChk" runat="server" AssociatedUpdatePanelID="UpPnlMatQuaChk"><ProgressTemplate>...</ProgressTemplate></asp:UpdateProgress>
   <script type="text/javascript">
-    function pageLoadSearchLibraryTree() { MaintainScrollPosition(); }
-    function MaintainScrollPosition() { var n = document.querySelector('a.SelectedNode'); if (n) n.scrollIntoView(); }
+    function pageLoadSearchLibraryTree() { }
+    function MaintainScrollPosition() { }
   </script>
 </asp:Content>

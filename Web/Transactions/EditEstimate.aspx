@@ -68,6 +68,7 @@
   </asp:UpdateProgress>
   <script type="text/javascript">
     function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
     function pageLoadSearchLibraryTree() { }
     function swal(o) { alert(o.text); }
   </script>

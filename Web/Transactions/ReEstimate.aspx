@@ -49,5 +49,6 @@
   </asp:UpdateProgress>
   <script type="text/javascript">
     function pageLoadSearch() { }
+    function MaintainScrollPosition() { }
   </script>
 </asp:Content>
