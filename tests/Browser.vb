@@ -17,6 +17,7 @@ Public Class Browser
     Public Property Url As String
     Public Property Body As String
     Public Property Status As Integer
+    Private blnAsync As Boolean
 
     Public Function Open(ByVal strUrl As String) As String
         Return Send("GET", New Uri(New Uri(Site), strUrl).ToString(), Nothing, Nothing)
@@ -56,6 +57,53 @@ Public Class Browser
         Dim lstFields As New List(Of String)(arrFields)
         lstFields.AddRange({"__EVENTTARGET", strTarget, "__EVENTARGUMENT", strArgument})
         Return Post(lstFields.ToArray())
+    End Function
+
+    ''' <summary>
+    ''' Posts back as a control inside an UpdatePanel does in a browser (a partial postback): the answer's panels and
+    ''' hidden fields replace those of the current page, as the page's script does; the rest of the page stays as it was.
+    ''' </summary>
+    Public Function AsyncPostBack(ByVal strPanel As String, ByVal strTarget As String, ByVal strArgument As String, ByVal ParamArray arrFields() As String) As String
+        Dim strPage As String = Body
+        Dim lstFields As New List(Of String)(arrFields)
+        lstFields.AddRange({"ctl00$ScriptManager1", strPanel & "|" & strTarget, "__ASYNCPOST", "true"})
+        blnAsync = True
+        Try
+            PostBack(strTarget, strArgument, lstFields.ToArray())
+        Finally
+            blnAsync = False
+        End Try
+        Dim strDelta As String = Body, intAt As Integer = 0
+        Body = strPage
+        While intAt < strDelta.Length
+            ' Each entry is "length|type|id|content|".
+            Dim arrEntry() As String = strDelta.Substring(intAt).Split({"|"c}, 4)
+            Dim strContent As String = arrEntry(3).Substring(0, CInt(arrEntry(0)))
+            intAt += arrEntry(0).Length + arrEntry(1).Length + arrEntry(2).Length + strContent.Length + 4
+            If arrEntry(1) = "updatePanel" Then
+                ' The panel's div ends at the first </div> with nothing left open; a </div> with no <div> open in its table
+                ' cell (the tree's nodes end in one) is dropped, as browsers do.
+                Dim intStart As Integer = Body.IndexOf(">", Body.IndexOf("<div id=""" & arrEntry(2) & """")) + 1, stkOpen As New Stack(Of String)
+                For Each objTag As Match In New Regex("<(/?)(div|td)\b").Matches(Body, intStart)
+                    Dim strTag As String = objTag.Groups(2).Value
+                    If objTag.Groups(1).Value = "" Then
+                        stkOpen.Push(strTag)
+                    ElseIf stkOpen.Count = 0 Then
+                        Body = Body.Substring(0, intStart) & strContent & Body.Substring(objTag.Index)
+                        Exit For
+                    ElseIf stkOpen.Peek() = strTag Then
+                        stkOpen.Pop()
+                    ElseIf strTag = "td" Then
+                        Do While stkOpen.Pop() <> "td" : Loop
+                    End If
+                Next
+            ElseIf arrEntry(1) = "hiddenField" Then
+                Dim strInput As String = "<input type=""hidden"" name=""" & arrEntry(2) & """ id=""" & arrEntry(2) & """ value=""" & HttpUtility.HtmlAttributeEncode(strContent) & """>"
+                Dim objOld As Match = Regex.Match(Body, "<input[^>]*id=""" & Regex.Escape(arrEntry(2)) & """[^>]*>")
+                Body = If(objOld.Success, Body.Remove(objOld.Index, objOld.Length).Insert(objOld.Index, strInput), Body.Replace("</form>", strInput & "</form>"))
+            End If
+        End While
+        Return Body
     End Function
 
     Private Function FormAction() As String
@@ -99,6 +147,7 @@ Public Class Browser
             objRequest.AllowAutoRedirect = False
             objRequest.Timeout = 300000
             objRequest.UserAgent = "Mozilla/5.0 (X11; Linux x86_64) Tests"
+            If blnAsync Then objRequest.Headers("X-MicrosoftAjax") = "Delta=true"
             If arrData IsNot Nothing Then
                 objRequest.ContentType = strContentType
                 objRequest.ContentLength = arrData.Length

@@ -174,6 +174,7 @@ Public Class TaskQcLibraryTests
         Dim intMaterial As Integer = CInt(Query("INSERT INTO Material_Library (Lib_No, Material_Name, Lib_childpresent) VALUES (1, @n, 0); SELECT LAST_INSERT_ID()", "@n", strMaterial).Rows(0)(0))
         Dim intLabour As Integer = CInt(Query("INSERT INTO Labour_Lib (Lib_No, Labour_Name) VALUES (1, @n); SELECT LAST_INSERT_ID()", "@n", "Mason " & strTag).Rows(0)(0))
         Dim intQC As Integer = CInt(Query("INSERT INTO QC_Lib (GUID, QC_Name) VALUES (1, @n); SELECT LAST_INSERT_ID()", "@n", "Plumb check " & strTag).Rows(0)(0))
+        Dim intEquipment As Integer = CInt(Query("INSERT INTO Equipment_Lib (Lib_No, Equip_Name) VALUES (1, @n); SELECT LAST_INSERT_ID()", "@n", "Mixer " & strTag).Rows(0)(0))
         Dim objBrowser As Browser = TaskLibraryWithGroup(strGroup)
         AddTask(objBrowser, strGroup, strTask)
         Dim intTask As Integer = CInt(TaskRow(strTask)("Lib_Task_No"))
@@ -206,12 +207,17 @@ Public Class TaskQcLibraryTests
         objBrowser.PostBack(P & "imgbtnRemoveAll", "")
         Assert.Equal(0, Query("SELECT 1 FROM Task_Lib_Material WHERE Lib_Task_No = @t", "@t", intTask).Rows.Count)
 
-        ' Labour and a quality check the same way.
+        ' Labour, equipment and a quality check the same way.
         ExpandNode(objBrowser, Tvw, strGroup)
         SelectNode(objBrowser, Tvw, "Labours")
         SelectNode(objBrowser, LibTree, "Mason " & strTag)
         objBrowser.Post(P & "txtQtyRed", "0.8", P & "ImageAddTask", "Add")
         Assert.Equal(0.8D, CDec(Query("SELECT Qty_For_Unit_Volume FROM Task_Lib_Labour WHERE Lib_Task_No = @t AND Labour_No = @l", "@t", intTask, "@l", intLabour).Rows(0)(0)))
+        ExpandNode(objBrowser, Tvw, strGroup)
+        SelectNode(objBrowser, Tvw, "Equipments")
+        SelectNode(objBrowser, LibTree, "Mixer " & strTag)
+        objBrowser.Post(P & "txtQtyRed", "0.3", P & "ImageAddTask", "Add")
+        Assert.Equal(0.3D, CDec(Query("SELECT Qty_For_Unit_Volume FROM Task_Lib_Equipment WHERE Lib_Task_No = @t AND Equip_No = @e", "@t", intTask, "@e", intEquipment).Rows(0)(0)))
         ExpandNode(objBrowser, Tvw, strGroup)
         SelectNode(objBrowser, Tvw, "Quality Checks")
         SelectNode(objBrowser, LibTree, "Plumb check " & strTag)
@@ -220,6 +226,26 @@ Public Class TaskQcLibraryTests
         ExpandNode(objBrowser, Tvw, strGroup)
         ExpandNode(objBrowser, Tvw, "Quality Checks")
         Assert.Contains("Plumb check " & strTag, objBrowser.Body)
+    End Sub
+
+    <Fact>
+    Public Sub TheSameLabourTwiceIsRefused()
+        ' The library tree and Add post back partially (UpdatePanel1), as in a browser: Add takes the labour picked there.
+        Dim strGroup As String = "Columns " & strTag, strTask As String = "Column " & strTag, strLabour As String = "Bar bender " & strTag
+        Dim intLabour As Integer = CInt(Query("INSERT INTO Labour_Lib (Lib_No, Labour_Name) VALUES (1, @n); SELECT LAST_INSERT_ID()", "@n", strLabour).Rows(0)(0))
+        Dim objBrowser As Browser = TaskLibraryWithGroup(strGroup)
+        AddTask(objBrowser, strGroup, strTask)
+        ExpandNode(objBrowser, Tvw, strGroup)
+        SelectNode(objBrowser, Tvw, "Labours")
+        objBrowser.AsyncPostBack(P & "UpdatePanel1", LibTree, "sel|" & NodePath(objBrowser, LibTree, strLabour))
+        objBrowser.AsyncPostBack(P & "UpdatePanel1", P & "ImageAddTask", "", P & "txtQtyRed", "1.5")
+        Assert.Equal("Record saved successfully!", Message(objBrowser, "lblSuccessMessage"))
+        objBrowser.AsyncPostBack(P & "UpdatePanel1", LibTree, "sel|" & NodePath(objBrowser, LibTree, strLabour))
+        objBrowser.AsyncPostBack(P & "UpdatePanel1", P & "ImageAddTask", "", P & "txtQtyRed", "2")
+        Assert.Equal("The Labour Already Exists", Message(objBrowser, "lblErrorMessage"))
+        Dim dtLinks As DataTable = Query("SELECT Qty_For_Unit_Volume FROM Task_Lib_Labour WHERE Lib_Task_No = @t AND Labour_No = @l", "@t", TaskRow(strTask)("Lib_Task_No"), "@l", intLabour)
+        Assert.Equal(1, dtLinks.Rows.Count)
+        Assert.Equal(1.5D, CDec(dtLinks.Rows(0)(0)))
     End Sub
 
     <Fact>

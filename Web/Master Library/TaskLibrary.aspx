@@ -3,6 +3,11 @@
 <%@ Register Src="~/UserControls/searchpopup.ascx" TagPrefix="uc" TagName="SearchPopup" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="contentMain" runat="server">
   <h2>Task library</h2>
+  <%-- The task tree and Print post the whole page: the library tree the task tree shows, and Print's window, come through
+       Page.ClientScript (Mono's TreeView registers its client data there), which a partial update does not carry. --%>
+  <asp:UpdatePanel ID="UpdatePanel1" runat="server">
+    <Triggers><asp:PostBackTrigger ControlID="tvw" /><asp:PostBackTrigger ControlID="imgbtnPrint" /></Triggers>
+    <ContentTemplate>
   <span id="lblErrorMessage" runat="server"></span>
   <span id="lblSuccessMessage" runat="server"></span>
   <span id="lblSelectTaskError" runat="server"></span>
@@ -25,8 +30,6 @@
   <div id="OUTER" runat="server">
     <uc:Tree ID="tvw" runat="server" />
   </div>
-  <asp:UpdatePanel ID="UpdatePanel1" runat="server">
-    <ContentTemplate>
       <div id="divAddGroup" runat="server">
         <asp:Label ID="lblGroupHead" runat="server" Text="Add Group" />
         <asp:TextBox ID="txtGroupName" runat="server" />
@@ -84,8 +87,6 @@
           <asp:LinkButton ID="imgbtnSave" runat="server" Text="Save" />
         </div>
       </div>
-    </ContentTemplate>
-  </asp:UpdatePanel>
   <asp:HiddenField ID="hdNodeSelected" runat="server" />
   <asp:HiddenField ID="hdNodePath" runat="server" />
   <asp:HiddenField ID="hdChildCount" runat="server" Value="0" />
@@ -118,9 +119,13 @@
   <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
   <asp:HiddenField ID="hdnSearchNodeTreeIDMaterial" runat="server" Value="-1" />
   <asp:HiddenField ID="hdfCutCopyMode" runat="server" />
+    </ContentTemplate>
+  </asp:UpdatePanel>
   <script type="text/javascript">
-    function pageLoadSearch() { }
-    function pageLoadSearchInnerTree() { }
+    // After a tree is rebuilt or searched, its selected node is scrolled into view.
+    function showSelected(id) { var n = document.querySelector('#' + id + ' a.SelectedNode'); if (n) n.scrollIntoView({ block: 'nearest' }); }
+    function pageLoadSearch() { showSelected('ctl00_contentMain_tvw_tvHighriseEngineering'); }
+    function pageLoadSearchInnerTree() { showSelected('ctl00_contentMain_tvwTaskLibrary_tvHighriseEngineering'); }
     function MaintainScrollPosition() { }
     function ExportExcel(r) {
       if (r.IsSuccess) { for (var i = 0; i < r.ExportExcelFileList.length; i++) window.open('../' + r.ExportExcelFileList[i].FileNmae); }
