@@ -17,6 +17,7 @@ Public Class Browser
     Public Property Url As String
     Public Property Body As String
     Public Property Status As Integer
+    Private blnAsync As Boolean
 
     Public Function Open(ByVal strUrl As String) As String
         Return Send("GET", New Uri(New Uri(Site), strUrl).ToString(), Nothing, Nothing)
@@ -58,30 +59,51 @@ Public Class Browser
         Return Post(lstFields.ToArray())
     End Function
 
-    ''' <summary>Posts as a control inside an UpdatePanel does (a partial postback through the master's ScriptManager1): as the
-    ''' browser's script does, the answer's panels and hidden fields replace theirs in the page, and the rest of the page stays.</summary>
-    Public Function PostAsync(ByVal strPanel As String, ByVal strSource As String, ByVal ParamArray arrFields() As String) As String
-        Dim strPage As String = Body, strUrl As String = Url
+    ''' <summary>
+    ''' Posts back as a control inside an UpdatePanel does in a browser (a partial postback): the answer's panels and
+    ''' hidden fields replace those of the current page, as the page's script does; the rest of the page stays as it was.
+    ''' With strArgument Nothing, strTarget is a button whose name and value are among arrFields.
+    ''' </summary>
+    Public Function AsyncPostBack(ByVal strPanel As String, ByVal strTarget As String, ByVal strArgument As String, ByVal ParamArray arrFields() As String) As String
+        Dim strPage As String = Body
         Dim lstFields As New List(Of String)(arrFields)
-        lstFields.AddRange({"ctl00$ScriptManager1", strPanel & "|" & strSource, "__ASYNCPOST", "true"})
-        Dim strDelta As String = Post(lstFields.ToArray()), intAt As Integer = 0
+        lstFields.AddRange({"ctl00$ScriptManager1", strPanel & "|" & strTarget, "__ASYNCPOST", "true"})
+        blnAsync = True
+        Try
+            If strArgument Is Nothing Then Post(lstFields.ToArray()) Else PostBack(strTarget, strArgument, lstFields.ToArray())
+        Finally
+            blnAsync = False
+        End Try
+        Dim strDelta As String = Body, intAt As Integer = 0
+        Body = strPage
         While intAt < strDelta.Length
-            Dim arrHead() As String = strDelta.Substring(intAt).Split(New Char() {"|"c}, 4) ' length|type|id|content|
-            Dim intStart As Integer = intAt + arrHead(0).Length + arrHead(1).Length + arrHead(2).Length + 3
-            Dim strContent As String = strDelta.Substring(intStart, CInt(arrHead(0)))
-            intAt = intStart + strContent.Length + 1
-            If arrHead(1) = "hiddenField" Then
-                strPage = Regex.Replace(strPage, "(<input[^>]*id=""" & arrHead(2) & """[^>]*value="")[^""]*", Function(m) m.Groups(1).Value & HttpUtility.HtmlAttributeEncode(strContent))
-            ElseIf arrHead(1) = "updatePanel" Then
-                Dim intOpen As Integer = strPage.IndexOf(">", strPage.IndexOf("<div id=""" & arrHead(2) & """")) + 1, intDepth As Integer = 1
-                For Each objTag As Match In New Regex("<div\b|</div>").Matches(strPage, intOpen)
-                    intDepth += If(objTag.Value = "</div>", -1, 1)
-                    If intDepth = 0 Then strPage = strPage.Substring(0, intOpen) & strContent & strPage.Substring(objTag.Index) : Exit For
+            ' Each entry is "length|type|id|content|".
+            Dim arrEntry() As String = strDelta.Substring(intAt).Split({"|"c}, 4)
+            Dim strContent As String = arrEntry(3).Substring(0, CInt(arrEntry(0)))
+            intAt += arrEntry(0).Length + arrEntry(1).Length + arrEntry(2).Length + strContent.Length + 4
+            If arrEntry(1) = "updatePanel" Then
+                ' The panel's div ends at the first </div> with nothing left open; a </div> with no <div> open in its table
+                ' cell (the tree's nodes end in one) is dropped, as browsers do.
+                Dim intStart As Integer = Body.IndexOf(">", Body.IndexOf("<div id=""" & arrEntry(2) & """")) + 1, stkOpen As New Stack(Of String)
+                For Each objTag As Match In New Regex("<(/?)(div|td)\b").Matches(Body, intStart)
+                    Dim strTag As String = objTag.Groups(2).Value
+                    If objTag.Groups(1).Value = "" Then
+                        stkOpen.Push(strTag)
+                    ElseIf stkOpen.Count = 0 Then
+                        Body = Body.Substring(0, intStart) & strContent & Body.Substring(objTag.Index)
+                        Exit For
+                    ElseIf stkOpen.Peek() = strTag Then
+                        stkOpen.Pop()
+                    ElseIf strTag = "td" Then
+                        Do While stkOpen.Pop() <> "td" : Loop
+                    End If
                 Next
+            ElseIf arrEntry(1) = "hiddenField" Then
+                Dim strInput As String = "<input type=""hidden"" name=""" & arrEntry(2) & """ id=""" & arrEntry(2) & """ value=""" & HttpUtility.HtmlAttributeEncode(strContent) & """>"
+                Dim objOld As Match = Regex.Match(Body, "<input[^>]*id=""" & Regex.Escape(arrEntry(2)) & """[^>]*>")
+                Body = If(objOld.Success, Body.Remove(objOld.Index, objOld.Length).Insert(objOld.Index, strInput), Body.Replace("</form>", strInput & "</form>"))
             End If
         End While
-        Body = strPage
-        Url = strUrl
         Return Body
     End Function
 
@@ -126,6 +148,7 @@ Public Class Browser
             objRequest.AllowAutoRedirect = False
             objRequest.Timeout = 300000
             objRequest.UserAgent = "Mozilla/5.0 (X11; Linux x86_64) Tests"
+            If blnAsync Then objRequest.Headers("X-MicrosoftAjax") = "Delta=true"
             If arrData IsNot Nothing Then
                 objRequest.ContentType = strContentType
                 objRequest.ContentLength = arrData.Length

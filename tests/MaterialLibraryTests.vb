@@ -358,7 +358,7 @@ Public Class MaterialLibraryTests
 
     ''' <summary>A click on the quality-check page's control strSource, posted as the browser posts it from the update panel.</summary>
     Private Shared Sub Panel(ByVal objBrowser As Browser, ByVal strSource As String, ByVal ParamArray arrFields() As String)
-        objBrowser.PostAsync(F & "UpPnlMatQuaChk", F & strSource, arrFields)
+        objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & strSource, Nothing, arrFields)
     End Sub
 
     <Fact>
