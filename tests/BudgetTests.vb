@@ -43,13 +43,14 @@ Public Class BudgetTests
     <Fact>
     Public Sub BudgetEntrySavesApprovesAndBalancesABudgetOfATask()
         Dim arrIds As Integer() = NewBudgetProject(Unique("Budget"))
-        Dim intOther As Integer = NewBudgetProject(Unique("No budget"), 0)(0)
+        Dim strOther As String = Unique("No budget")
+        NewBudgetProject(strOther, 0)
         Const P As String = "Transactions/budgetentry.aspx/"
 
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open("Transactions/budgetentry.aspx")
         Assert.Contains("value=""" & arrIds(0) & """", objBrowser.Body)
-        Assert.DoesNotContain("value=""" & intOther & """", objBrowser.Body)
+        Assert.DoesNotContain(">" & strOther & "<", objBrowser.Body)
         Assert.Contains("""Task_Name"":""Structure""", (PageMethod(objBrowser, P & "GetAllData", "{""ProjNo"":" & arrIds(0) & ",""Parent"":0,""identification"":0}")))
         Assert.Contains("""Est_Amount"":""80.00""", (PageMethod(objBrowser, P & "GetAllData", "{""ProjNo"":" & arrIds(0) & ",""Parent"":" & arrIds(1) & ",""identification"":0}")))
 
