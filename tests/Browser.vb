@@ -95,7 +95,8 @@ Public Class Browser
                     ElseIf stkOpen.Peek() = strTag Then
                         stkOpen.Pop()
                     ElseIf strTag = "td" Then
-                        Do While stkOpen.Pop() <> "td" : Loop
+                        Do While stkOpen.Pop() <> "td"
+                        Loop
                     End If
                 Next
             ElseIf arrEntry(1) = "hiddenField" Then

@@ -356,7 +356,7 @@ Public Class MaterialLibraryTests
         Assert.Equal(0, Query(strLinks, "@Brand", strBrand).Rows.Count)
     End Sub
 
-    ''' <summary>A click on the quality-check page's control strSource, posted as the browser posts it from the update panel.</summary>
+    ''' <summary>A click on the quality-check page's button strSource, posted as the browser posts it from the update panel.</summary>
     Private Shared Sub Panel(ByVal objBrowser As Browser, ByVal strSource As String, ByVal ParamArray arrFields() As String)
         objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & strSource, Nothing, arrFields)
     End Sub
@@ -380,11 +380,11 @@ Public Class MaterialLibraryTests
         Assert.Equal("Record saved successfully!", Text(objBrowser, "lblGroupMessage"))
         Assert.Contains(">" & strSlump & "<", objBrowser.Body)
 
-        Panel(objBrowser, "gvMaterialQuality$ctl02$lnkEdit", "__EVENTTARGET", F & "gvMaterialQuality$ctl02$lnkEdit")
+        objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & "gvMaterialQuality$ctl02$lnkEdit", "")
         Assert.Equal(strCube, Value(objBrowser, "txtTestName"))
         Panel(objBrowser, "imgbtnSaveMaterial", F & "txtTestName", strCube & "28", F & "imgbtnSaveMaterial", "Save")
         Assert.Equal("Record modified successfully!", Text(objBrowser, "lblGroupMessage"))
-        Panel(objBrowser, "gvMaterialQuality$ctl02$lnkDelete", "__EVENTTARGET", F & "gvMaterialQuality$ctl02$lnkDelete")
+        objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & "gvMaterialQuality$ctl02$lnkDelete", "")
         Assert.Equal("Record deleted successfully!", Text(objBrowser, "lblGroupMessage"))
         Dim strTests As String = "SELECT Test_Name, Status, Good_Min FROM Material_Quality_Check WHERE Lib_No = 1 AND Material_No = @No ORDER BY Test_Name"
         Dim dtTests As DataTable = Query(strTests, "@No", intNo)
@@ -392,7 +392,7 @@ Public Class MaterialLibraryTests
 
         objBrowser = OpenLibrary("Master_Library_MaterialQualityCheck.aspx")
         ClickNode(objBrowser, strNode)
-        Panel(objBrowser, "chkDeleted", "__EVENTTARGET", F & "chkDeleted", F & "chkDeleted", "on")
+        objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & "chkDeleted", "", F & "chkDeleted", "on")
         Assert.Matches("(?s)" & strCube & "28<.*?>Deleted<", objBrowser.Body)
         Assert.DoesNotContain(">" & strSlump & "<", objBrowser.Body)
     End Sub

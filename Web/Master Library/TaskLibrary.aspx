@@ -8,28 +8,28 @@
   <asp:UpdatePanel ID="UpdatePanel1" runat="server">
     <Triggers><asp:PostBackTrigger ControlID="tvw" /><asp:PostBackTrigger ControlID="imgbtnPrint" /></Triggers>
     <ContentTemplate>
-  <span id="lblErrorMessage" runat="server"></span>
-  <span id="lblSuccessMessage" runat="server"></span>
-  <span id="lblSelectTaskError" runat="server"></span>
-  <asp:DropDownList ID="ddlLibrary" runat="server" AutoPostBack="true" />
-  <a id="Image1" runat="server" href="#">Help</a>
-  <uc:SearchPopup ID="SearchTaskPopUp" runat="server" />
-  <a id="imgbtnSearch" runat="server" href="#">Search</a>
-  <div id="divButtonGroup" runat="server">
-    <asp:Button ID="imgbtnAddNewGroup" runat="server" Text="New Group" />
-    <asp:Button ID="imgbtnAddNew" runat="server" Text="New Task" />
-  </div>
-  <asp:Button ID="imgbtnPrint" runat="server" Text="Print" />
-  <asp:LinkButton ID="btnexcel" runat="server" Text="Excel" OnClick="btnexcel_Click" />
-  <div id="divButtonGroup_CutPaste" runat="server">
-    <asp:ImageButton ID="imgbtnRebuildTreeId" runat="server" ImageUrl="~/Images/refresh.png" AlternateText="Rebuild tree" />
-    <asp:ImageButton ID="imgbtnCopyTreeNode" runat="server" ImageUrl="~/Images/copy.png" AlternateText="Copy" />
-    <asp:ImageButton ID="imgbtnCutTreeNode" runat="server" ImageUrl="~/Images/cut.png" AlternateText="Cut" />
-    <asp:ImageButton ID="imgbtnPasteTreeNode" runat="server" ImageUrl="~/Images/paste.png" AlternateText="Paste" />
-  </div>
-  <div id="OUTER" runat="server">
-    <uc:Tree ID="tvw" runat="server" />
-  </div>
+      <span id="lblErrorMessage" runat="server"></span>
+      <span id="lblSuccessMessage" runat="server"></span>
+      <span id="lblSelectTaskError" runat="server"></span>
+      <asp:DropDownList ID="ddlLibrary" runat="server" AutoPostBack="true" />
+      <a id="Image1" runat="server" href="#">Help</a>
+      <uc:SearchPopup ID="SearchTaskPopUp" runat="server" />
+      <a id="imgbtnSearch" runat="server" href="#">Search</a>
+      <div id="divButtonGroup" runat="server">
+        <asp:Button ID="imgbtnAddNewGroup" runat="server" Text="New Group" />
+        <asp:Button ID="imgbtnAddNew" runat="server" Text="New Task" />
+      </div>
+      <asp:Button ID="imgbtnPrint" runat="server" Text="Print" />
+      <asp:LinkButton ID="btnexcel" runat="server" Text="Excel" OnClick="btnexcel_Click" />
+      <div id="divButtonGroup_CutPaste" runat="server">
+        <asp:ImageButton ID="imgbtnRebuildTreeId" runat="server" ImageUrl="~/Images/refresh.png" AlternateText="Rebuild tree" />
+        <asp:ImageButton ID="imgbtnCopyTreeNode" runat="server" ImageUrl="~/Images/copy.png" AlternateText="Copy" />
+        <asp:ImageButton ID="imgbtnCutTreeNode" runat="server" ImageUrl="~/Images/cut.png" AlternateText="Cut" />
+        <asp:ImageButton ID="imgbtnPasteTreeNode" runat="server" ImageUrl="~/Images/paste.png" AlternateText="Paste" />
+      </div>
+      <div id="OUTER" runat="server">
+        <uc:Tree ID="tvw" runat="server" />
+      </div>
       <div id="divAddGroup" runat="server">
         <asp:Label ID="lblGroupHead" runat="server" Text="Add Group" />
         <asp:TextBox ID="txtGroupName" runat="server" />
@@ -87,38 +87,38 @@
           <asp:LinkButton ID="imgbtnSave" runat="server" Text="Save" />
         </div>
       </div>
-  <asp:HiddenField ID="hdNodeSelected" runat="server" />
-  <asp:HiddenField ID="hdNodePath" runat="server" />
-  <asp:HiddenField ID="hdChildCount" runat="server" Value="0" />
-  <asp:HiddenField ID="hdNodeType" runat="server" />
-  <asp:HiddenField ID="hdSelectedDummyNo" runat="server" />
-  <asp:HiddenField ID="hdTaskNo" runat="server" />
-  <asp:HiddenField ID="hdnNodeTypeToBeAddedOrUpdated" runat="server" />
-  <asp:HiddenField ID="hdnAddNewOrUpdateMode" runat="server" />
-  <asp:HiddenField ID="hdTreeId" runat="server" />
-  <asp:HiddenField ID="hdTaskLibrary" runat="server" />
-  <asp:HiddenField ID="hdnTaskLibrarySearchNodeTreeID" runat="server" Value="-1" />
-  <asp:HiddenField ID="hdnSelectedNodeNo" runat="server" />
-  <asp:HiddenField ID="hdParentNo" runat="server" />
-  <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
-  <asp:HiddenField ID="hdTaskTreeScrollPosition" runat="server" />
-  <asp:HiddenField ID="hdTaskId" runat="server" />
-  <asp:HiddenField ID="hdnNodeValuePath" runat="server" />
-  <asp:HiddenField ID="hdnChildCount" runat="server" />
-  <asp:HiddenField ID="hdnNodeType" runat="server" />
-  <asp:HiddenField ID="hdNodeValuePath" runat="server" />
-  <asp:HiddenField ID="hdnSelectedNodeNo_1" runat="server" />
-  <input type="hidden" id="hdnSelectedNodeTreeID" runat="server" />
-  <asp:HiddenField ID="hdnCopyNodeTreeID" runat="server" />
-  <asp:HiddenField ID="hdnCutNodeTreeID" runat="server" />
-  <asp:HiddenField ID="hdnPasteNodeTreeID" runat="server" />
-  <asp:HiddenField ID="hdnLibraryNoForCutNode" runat="server" />
-  <asp:HiddenField ID="hdnLibraryNoForCopyNode" runat="server" />
-  <asp:HiddenField ID="hdnSelectedNodeType" runat="server" />
-  <asp:HiddenField ID="HiddenField1" runat="server" />
-  <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
-  <asp:HiddenField ID="hdnSearchNodeTreeIDMaterial" runat="server" Value="-1" />
-  <asp:HiddenField ID="hdfCutCopyMode" runat="server" />
+      <asp:HiddenField ID="hdNodeSelected" runat="server" />
+      <asp:HiddenField ID="hdNodePath" runat="server" />
+      <asp:HiddenField ID="hdChildCount" runat="server" Value="0" />
+      <asp:HiddenField ID="hdNodeType" runat="server" />
+      <asp:HiddenField ID="hdSelectedDummyNo" runat="server" />
+      <asp:HiddenField ID="hdTaskNo" runat="server" />
+      <asp:HiddenField ID="hdnNodeTypeToBeAddedOrUpdated" runat="server" />
+      <asp:HiddenField ID="hdnAddNewOrUpdateMode" runat="server" />
+      <asp:HiddenField ID="hdTreeId" runat="server" />
+      <asp:HiddenField ID="hdTaskLibrary" runat="server" />
+      <asp:HiddenField ID="hdnTaskLibrarySearchNodeTreeID" runat="server" Value="-1" />
+      <asp:HiddenField ID="hdnSelectedNodeNo" runat="server" />
+      <asp:HiddenField ID="hdParentNo" runat="server" />
+      <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
+      <asp:HiddenField ID="hdTaskTreeScrollPosition" runat="server" />
+      <asp:HiddenField ID="hdTaskId" runat="server" />
+      <asp:HiddenField ID="hdnNodeValuePath" runat="server" />
+      <asp:HiddenField ID="hdnChildCount" runat="server" />
+      <asp:HiddenField ID="hdnNodeType" runat="server" />
+      <asp:HiddenField ID="hdNodeValuePath" runat="server" />
+      <asp:HiddenField ID="hdnSelectedNodeNo_1" runat="server" />
+      <input type="hidden" id="hdnSelectedNodeTreeID" runat="server" />
+      <asp:HiddenField ID="hdnCopyNodeTreeID" runat="server" />
+      <asp:HiddenField ID="hdnCutNodeTreeID" runat="server" />
+      <asp:HiddenField ID="hdnPasteNodeTreeID" runat="server" />
+      <asp:HiddenField ID="hdnLibraryNoForCutNode" runat="server" />
+      <asp:HiddenField ID="hdnLibraryNoForCopyNode" runat="server" />
+      <asp:HiddenField ID="hdnSelectedNodeType" runat="server" />
+      <asp:HiddenField ID="HiddenField1" runat="server" />
+      <asp:HiddenField ID="hdnSearchNodeTreeID" runat="server" Value="-1" />
+      <asp:HiddenField ID="hdnSearchNodeTreeIDMaterial" runat="server" Value="-1" />
+      <asp:HiddenField ID="hdfCutCopyMode" runat="server" />
     </ContentTemplate>
   </asp:UpdatePanel>
   <script type="text/javascript">

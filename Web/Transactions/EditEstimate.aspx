@@ -59,9 +59,7 @@
       <asp:HiddenField ID="hdHelp" runat="server" />
       <asp:HiddenField ID="hdName" runat="server" />
     </ContentTemplate>
-    <Triggers>
-      <asp:PostBackTrigger ControlID="tvw" />
-    </Triggers>
+    <Triggers><asp:PostBackTrigger ControlID="tvw" /></Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProEditEsti" runat="server" AssociatedUpdatePanelID="UpPnlEditEstimate">
     <ProgressTemplate>Please wait...</ProgressTemplate>

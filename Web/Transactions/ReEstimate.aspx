@@ -40,9 +40,7 @@
       <asp:HiddenField ID="hdnAllowReEstimateCompletedAndStartedTasks" runat="server" />
       <asp:HiddenField ID="hdLibraryTreeScrollPosition" runat="server" />
     </ContentTemplate>
-    <Triggers>
-      <asp:PostBackTrigger ControlID="ddlProject" />
-    </Triggers>
+    <Triggers><asp:PostBackTrigger ControlID="ddlProject" /></Triggers>
   </asp:UpdatePanel>
   <asp:UpdateProgress ID="UpdateProReestimate" runat="server" AssociatedUpdatePanelID="UpPnlReestimate">
     <ProgressTemplate>Please wait...</ProgressTemplate>
