@@ -79,6 +79,8 @@ Public Class ReportTests
 
         objBrowser.PostBack(F & "ddlProjectList", "", F & "ddlProjectList", intProj.ToString())
         Assert.Contains("Walls Rpt Rate", objBrowser.Body)
+        objBrowser.Post(F & "btnexcel", "Excel")
+        Assert.Contains("Please select the report", objBrowser.Body)
         objBrowser.PostBack(F & "rbtnReportList$6", "", F & "rbtnReportList", "7")
         objBrowser.PostBack(F & "imgbtnPrint", "")
         Assert.Equal(1100D, CDec(Query("SELECT Est_Amount FROM Project_Task WHERE Task_No = @t", "@t", intTask).Rows(0)(0)))
@@ -154,6 +156,8 @@ Public Class ReportTests
         objBrowser.PostBack(F & "ddlProjectList", "", F & "ddlProjectList", intProj.ToString())
         objBrowser.PostBack(F & "rbtnReportList$11", "", F & "rbtnReportList", "12")
         objBrowser.Post(F & "btnexcel", "Excel", F & "txtBuiltUpArea", "100")
+        DownloadExport(objBrowser)
+        objBrowser.Post(F & "btnexcel", "Excel", F & "txtBuiltUpArea", "")
         DownloadExport(objBrowser)
     End Sub
 

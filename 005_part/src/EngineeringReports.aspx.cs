@@ -1930,10 +1930,18 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         BusinessLogicLayer.ReportBL objrep1;
         string z, CDateTime, toDateTime;
         int sel;
-        // Cost breakup reports (9–12) need the built-up area as a decimal. An empty box throws
-        // here, because no "0" default is applied as in the print handler.
+        if (rbtnReportList.SelectedItem == null)
+        {
+            lblMessage.Visible = true;
+            lblMessage.InnerText = "Please select the report";
+            return;
+        }
+        // Cost breakup reports (9–12) need the built-up area as a decimal. An empty box is
+        // treated as "0", as in the print handler.
         if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 9 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 10 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 11 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 12)
         {
+            if (txtBuiltUpArea.Text.Trim() == "")
+                txtBuiltUpArea.Text = Conversions.ToString(0);
             string reportname = rbtnReportList.SelectedItem.Text;
             if ((Operators.CompareString(reportname, "Labour Cost Breakup", false) == 0))
             {
