@@ -34,19 +34,22 @@ namespace RalmeMex
             // entry share the same time text, for example 09:15 for both 9:15 and 21:15.
             string fileData = string.Format("{0:yyyy-MM-dd hh:mm:ss} __ {1}", DateTime.Now, (logType.ToString() + " : " + strContent));
 
-            if (!File.Exists(filePath))
+            lock (padlock)
             {
-                // Create a file to write to.
-                using (StreamWriter sw = File.CreateText(filePath))
+                if (!File.Exists(filePath))
                 {
-                    sw.WriteLine(fileData);
+                    // Create a file to write to.
+                    using (StreamWriter sw = File.CreateText(filePath))
+                    {
+                        sw.WriteLine(fileData);
+                    }
                 }
-            }
-            else
-            {
-                using (StreamWriter sw = File.AppendText(filePath))
+                else
                 {
-                    sw.WriteLine(fileData);
+                    using (StreamWriter sw = File.AppendText(filePath))
+                    {
+                        sw.WriteLine(fileData);
+                    }
                 }
             }
         }
