@@ -14,24 +14,24 @@ Public Class TaskLibraryBL
     Public Function GetTaskListFromTaskLibrary(intLibNo As Integer, intParentTaskNo As Integer) As List(Of ProjectTask)
         ' The list starts empty, so callers get an empty list, never Nothing, when the data
         ' layer returns Nothing or no rows.
-        Dim lstAttributeList As New List(Of ProjectTask)
+        Dim lstTasks As New List(Of ProjectTask)
         Dim dt As DataTable = objTaskLibraryDL.GetTaskListFromTaskLibrary(intLibNo, intParentTaskNo)
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows
-                Dim objAttributelib As New ProjectTask
+                Dim objTask As New ProjectTask
                 ' Convert.ToInt32 throws on DBNull, so a null Lib_Task_No or Task_Type in any
                 ' row fails the whole call.
-                objAttributelib.TaskNo = Convert.ToInt32(dr("Lib_Task_No"))
-                objAttributelib.tasknm = dr("Task_Name").ToString().Trim()
-                objAttributelib.Task_Type = Convert.ToInt32(dr("Task_Type"))
+                objTask.TaskNo = Convert.ToInt32(dr("Lib_Task_No"))
+                objTask.tasknm = dr("Task_Name").ToString().Trim()
+                objTask.Task_Type = Convert.ToInt32(dr("Task_Type"))
                 ' Parent comes from the argument, not from the row, so every task in the
                 ' result carries the requested parent number.
-                objAttributelib.Parent = Convert.ToInt32(intParentTaskNo)
-                objAttributelib.Tree_Id = dr("Tree_id").ToString().Trim()
-                lstAttributeList.Add(objAttributelib)
+                objTask.Parent = Convert.ToInt32(intParentTaskNo)
+                objTask.Tree_Id = dr("Tree_id").ToString().Trim()
+                lstTasks.Add(objTask)
             Next
         End If
-        Return lstAttributeList
+        Return lstTasks
     End Function
 
 
