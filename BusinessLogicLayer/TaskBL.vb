@@ -95,47 +95,47 @@ Public Class TaskBL
     End Function
 
     Public Function GetLabourRequirementForTaskAndLibrary(ByVal intTaskNo As Integer, ByVal intLibraryNo As Integer) As List(Of Labour)
-        Dim Trees As New List(Of Labour)
+        Dim lstLabours As New List(Of Labour)
         Dim dt As DataTable = mobjTaskDL.GetLabourRequirementForTaskAndLibrary(intTaskNo, intLibraryNo)
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New Labour
-                Tree.LabourNo = Convert.ToInt32(dr("Labour_no"))
+                Dim objLabour As New Labour
+                objLabour.LabourNo = Convert.ToInt32(dr("Labour_no"))
                 ' LabourName is a display label with quantity and unit appended. The bare unit and
                 ' quantity are also kept in UnitName and QuantityRequired.
-                Tree.LabourName = dr("Labour_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
-                Tree.UnitName = dr("unit_name").ToString.Trim()
-                Tree.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
-                Tree.TaskNo = intTaskNo
+                objLabour.LabourName = dr("Labour_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
+                objLabour.UnitName = dr("unit_name").ToString.Trim()
+                objLabour.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
+                objLabour.TaskNo = intTaskNo
                 ' TreeID has the form task_L_labour, for example "15_L_7". Work orders under this
                 ' node extend it with _WO_, so the prefix letters must stay stable.
-                Tree.TreeID = intTaskNo.ToString.Trim() & "_L_" & dr("Labour_no").ToString.Trim()
-                Trees.Add(Tree)
+                objLabour.TreeID = intTaskNo.ToString.Trim() & "_L_" & dr("Labour_no").ToString.Trim()
+                lstLabours.Add(objLabour)
             Next
         End If
-        Return Trees
+        Return lstLabours
     End Function
 
     Public Function GetMaterialRequirementForTaskAndLibrary(ByVal intTaskNo As Integer, ByVal intLibraryNo As Integer) As List(Of MaterialLibrary)
-        Dim Trees As New List(Of MaterialLibrary)
+        Dim lstMaterials As New List(Of MaterialLibrary)
         Dim dt As DataTable = mobjTaskDL.GetMaterialRequirementForTaskAndLibrary(intTaskNo, intLibraryNo)
 
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New MaterialLibrary
-                Tree.MaterialNo = Convert.ToInt32(dr("material_no"))
+                Dim objMaterial As New MaterialLibrary
+                objMaterial.MaterialNo = Convert.ToInt32(dr("material_no"))
                 ' Same label layout as labour: name, then quantity and unit.
-                Tree.MaterialName = dr("Material_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
-                Tree.UnitName = dr("unit_name").ToString.Trim()
-                Tree.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
-                Tree.TaskNo = intTaskNo
+                objMaterial.MaterialName = dr("Material_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
+                objMaterial.UnitName = dr("unit_name").ToString.Trim()
+                objMaterial.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
+                objMaterial.TaskNo = intTaskNo
                 ' The _M_ prefix marks material nodes, for example "15_M_3". Requisition IDs add
                 ' _REQ_ to this same form.
-                Tree.TreeId = intTaskNo.ToString.Trim() & "_M_" & dr("material_no").ToString.Trim()
-                Trees.Add(Tree)
+                objMaterial.TreeId = intTaskNo.ToString.Trim() & "_M_" & dr("material_no").ToString.Trim()
+                lstMaterials.Add(objMaterial)
             Next
         End If
-        Return Trees
+        Return lstMaterials
     End Function
     Public Function GetDependencies(ByVal intTaskNo As Integer) As List(Of ProjectTask)
         Dim Dependencies As New List(Of ProjectTask)
@@ -156,115 +156,115 @@ Public Class TaskBL
     End Function
 
     Public Function GetEquipmentRequirementForTaskAndLibrary(ByVal intTaskNo As Integer, ByVal intLibraryNo As Integer) As List(Of EquipmentLibrary)
-        Dim Trees As New List(Of EquipmentLibrary)
+        Dim lstEquipments As New List(Of EquipmentLibrary)
         Dim dt As DataTable = mobjTaskDL.GetEquipmentRequirementForTaskAndLibrary(intTaskNo, intLibraryNo)
 
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New EquipmentLibrary
-                Tree.EquipNo = Convert.ToInt32(dr("Equip_no"))
-                Tree.EquipName = dr("Equip_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
-                Tree.UnitName = dr("unit_name").ToString.Trim()
-                Tree.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
-                Tree.TaskNo = intTaskNo
+                Dim objEquipment As New EquipmentLibrary
+                objEquipment.EquipNo = Convert.ToInt32(dr("Equip_no"))
+                objEquipment.EquipName = dr("Equip_name").ToString.Trim() & "   -- " & dr("qty_required").ToString.Trim() & "  " & dr("unit_name").ToString.Trim()
+                objEquipment.UnitName = dr("unit_name").ToString.Trim()
+                objEquipment.QuantityRequired = Convert.ToDouble(dr("qty_Required"))
+                objEquipment.TaskNo = intTaskNo
                 ' The _E_ prefix marks equipment nodes, for example "15_E_9".
-                Tree.TreeId = intTaskNo.ToString.Trim() & "_E_" & dr("Equip_no").ToString.Trim()
-                Trees.Add(Tree)
+                objEquipment.TreeId = intTaskNo.ToString.Trim() & "_E_" & dr("Equip_no").ToString.Trim()
+                lstEquipments.Add(objEquipment)
             Next
         End If
-        Return Trees
+        Return lstEquipments
     End Function
 
 
     Public Function GetQCRequirementForTask(ByVal intTaskNo As Integer) As List(Of QualityCheck)
-        Dim Trees As New List(Of QualityCheck)
+        Dim lstQualityChecks As New List(Of QualityCheck)
         Dim dt As DataTable = mobjTaskDL.GetQCRequirementForTask(intTaskNo)
 
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New QualityCheck
-                Tree.QCName = dr("QC_name").ToString.Trim()
+                Dim objQualityCheck As New QualityCheck
+                objQualityCheck.QCName = dr("QC_name").ToString.Trim()
                 ' QCLibId is kept as the trimmed text of the column, not converted to a number.
-                Tree.QCLibId = dr("QC_Lib_Id").ToString.Trim()
-                Tree.TaskNo = intTaskNo
+                objQualityCheck.QCLibId = dr("QC_Lib_Id").ToString.Trim()
+                objQualityCheck.TaskNo = intTaskNo
                 ' The _QC_ prefix marks quality-check nodes, for example "15_QC_4".
-                Tree.TreeId = intTaskNo.ToString.Trim() & "_QC_" & dr("QC_Lib_Id").ToString.Trim()
-                Trees.Add(Tree)
+                objQualityCheck.TreeId = intTaskNo.ToString.Trim() & "_QC_" & dr("QC_Lib_Id").ToString.Trim()
+                lstQualityChecks.Add(objQualityCheck)
             Next
         End If
-        Return Trees
+        Return lstQualityChecks
     End Function
 
 
     Public Function GetRequisitionsForTaskAndMaterial(ByVal intTaskNo As Integer, ByVal intMaterialNo As Integer) As List(Of Requisition)
-        Dim Trees As New List(Of Requisition)
+        Dim lstRequisitions As New List(Of Requisition)
         Dim dt As DataTable = mobjTaskDL.GetRequisitionsForTaskAndMaterial(intTaskNo, intMaterialNo)
 
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New Requisition
+                Dim objRequisition As New Requisition
                 ' The label drops the date when Requisition_Date is null. It drops the PO,
                 ' supplier and status part when po_no is null.
                 If Not IsDBNull(dr("Requisition_Date")) Then
-                    Tree.RequisitionName = Convert.ToInt32(dr("Requisition_id")) & "   -- " & Format(dr("Requisition_Date"), "dd/MM/yyyy") & "  " & dr("Qty") & IIf(IsDBNull(dr("po_no")), "", "  -  PO NO: " & dr("po_no") & "  " & dr("SuppNm").ToString.Trim() & "" & " - " & dr("PO_Status").ToString.Trim() & "")
+                    objRequisition.RequisitionName = Convert.ToInt32(dr("Requisition_id")) & "   -- " & Format(dr("Requisition_Date"), "dd/MM/yyyy") & "  " & dr("Qty") & IIf(IsDBNull(dr("po_no")), "", "  -  PO NO: " & dr("po_no") & "  " & dr("SuppNm").ToString.Trim() & "" & " - " & dr("PO_Status").ToString.Trim() & "")
                 Else
-                    Tree.RequisitionName = Convert.ToInt32(dr("Requisition_id")) & "   -- " & dr("Qty") & IIf(IsDBNull(dr("po_no")), "", "  -  PO NO: " & dr("po_no") & "  " & dr("SuppNm").ToString.Trim() & "" & " - " & dr("PO_Status").ToString.Trim() & "")
+                    objRequisition.RequisitionName = Convert.ToInt32(dr("Requisition_id")) & "   -- " & dr("Qty") & IIf(IsDBNull(dr("po_no")), "", "  -  PO NO: " & dr("po_no") & "  " & dr("SuppNm").ToString.Trim() & "" & " - " & dr("PO_Status").ToString.Trim() & "")
                 End If
-                Tree.RequisitionID = Convert.ToInt32(dr("Requisition_id"))
+                objRequisition.RequisitionID = Convert.ToInt32(dr("Requisition_id"))
                 ' Nullable columns are assigned only when present. Otherwise RequisitionDate, PONo
                 ' and PODetailID keep their default values.
-                If Not IsDBNull(dr("Requisition_Date")) Then Tree.RequisitionDate = dr("Requisition_Date")
-                Tree.Quantity = Convert.ToDouble(dr("Qty"))
-                If Not IsDBNull(dr("PO_No")) Then Tree.PONo = Convert.ToInt32(dr("PO_No"))
-                Tree.SupplierName = dr("Suppnm").ToString.Trim()
-                If Not IsDBNull(dr("Podetail_Id")) Then Tree.PODetailID = Convert.ToInt32(dr("Podetail_Id"))
-                Tree.POStatus = dr("PO_Status").ToString.Trim()
-                Tree.TaskNo = intTaskNo
-                Tree.MaterialNo = intMaterialNo
+                If Not IsDBNull(dr("Requisition_Date")) Then objRequisition.RequisitionDate = dr("Requisition_Date")
+                objRequisition.Quantity = Convert.ToDouble(dr("Qty"))
+                If Not IsDBNull(dr("PO_No")) Then objRequisition.PONo = Convert.ToInt32(dr("PO_No"))
+                objRequisition.SupplierName = dr("Suppnm").ToString.Trim()
+                If Not IsDBNull(dr("Podetail_Id")) Then objRequisition.PODetailID = Convert.ToInt32(dr("Podetail_Id"))
+                objRequisition.POStatus = dr("PO_Status").ToString.Trim()
+                objRequisition.TaskNo = intTaskNo
+                objRequisition.MaterialNo = intMaterialNo
                 ' The ID has the form task_M_material_REQ_requisition, for example
                 ' "15_M_3_REQ_42". This nests it under the material node built above.
-                Tree.TreeID = intTaskNo.ToString.Trim() & "_M_" & intMaterialNo & "_REQ_" & dr("Requisition_id").ToString.Trim()
-                Trees.Add(Tree)
+                objRequisition.TreeID = intTaskNo.ToString.Trim() & "_M_" & intMaterialNo & "_REQ_" & dr("Requisition_id").ToString.Trim()
+                lstRequisitions.Add(objRequisition)
             Next
         End If
-        Return Trees
+        Return lstRequisitions
     End Function
 
     Public Function GetWorkOrdersForTaskAndLabour(ByVal intTaskNo As Integer, ByVal intLabourNo As Integer) As List(Of WorkOrder)
-        Dim Trees As New List(Of WorkOrder)
+        Dim lstWorkOrders As New List(Of WorkOrder)
         Dim dt As DataTable = mobjTaskDL.GetWorkOrdersForTaskAndLabour(intTaskNo, intLabourNo)
 
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows()
-                Dim Tree As New WorkOrder
+                Dim objWorkOrder As New WorkOrder
 
                 ' When the conversion factor is neither 0 nor 1, the label shows Qty divided by
                 ' the factor, rounded to four places. For example, Qty 10 with factor 3 shows
                 ' 3.3333. Zero is excluded so there is no division by zero.
                 If Convert.ToDouble(dr("Conversion_Factor")) <> 0 And Convert.ToDouble(dr("Conversion_Factor")) <> 1 Then
                     ' The label shows WO_SrNo, while TreeID below uses WO_NO.
-                    Tree.WorkOrderName = "WO NO : " & dr("WO_SrNo").ToString.Trim() & "   -- " & dr("ContNm").ToString.Trim() & " " & Format(dr("WODetail_Date"), "dd/MM/yyyy") & "  " & Math.Round(Val((dr("Qty")) & "") / dr("Conversion_Factor"), 4) & " " & dr("Status").ToString.Trim()
+                    objWorkOrder.WorkOrderName = "WO NO : " & dr("WO_SrNo").ToString.Trim() & "   -- " & dr("ContNm").ToString.Trim() & " " & Format(dr("WODetail_Date"), "dd/MM/yyyy") & "  " & Math.Round(Val((dr("Qty")) & "") / dr("Conversion_Factor"), 4) & " " & dr("Status").ToString.Trim()
                 Else
-                    Tree.WorkOrderName = "WO NO : " & dr("WO_SrNo").ToString.Trim() & "   -- " & dr("ContNm").ToString.Trim() & " " & Format(dr("WODetail_Date"), "dd/MM/yyyy") & "  " & Val((dr("Qty")) & "") & " " & dr("Status").ToString.Trim()
+                    objWorkOrder.WorkOrderName = "WO NO : " & dr("WO_SrNo").ToString.Trim() & "   -- " & dr("ContNm").ToString.Trim() & " " & Format(dr("WODetail_Date"), "dd/MM/yyyy") & "  " & Val((dr("Qty")) & "") & " " & dr("Status").ToString.Trim()
                 End If
 
-                Tree.WONo = Convert.ToInt32(dr("WO_NO"))
-                Tree.WODetailDate = dr("WODetail_Date")
+                objWorkOrder.WONo = Convert.ToInt32(dr("WO_NO"))
+                objWorkOrder.WODetailDate = dr("WODetail_Date")
                 ' Quantity keeps the raw Qty; only the label is divided by the factor.
-                Tree.Quantity = Convert.ToDouble(dr("QTY"))
-                Tree.WOSRNo = Convert.ToInt32(dr("WO_SRNo"))
-                Tree.ContractorName = dr("ContNm").ToString.Trim()
-                Tree.ConversionFactor = Convert.ToDouble(dr("Conversion_Factor"))
-                Tree.WOStatus = dr("Status").ToString.Trim()
-                Tree.TaskNo = intTaskNo
-                Tree.LabourNo = intLabourNo
+                objWorkOrder.Quantity = Convert.ToDouble(dr("QTY"))
+                objWorkOrder.WOSRNo = Convert.ToInt32(dr("WO_SRNo"))
+                objWorkOrder.ContractorName = dr("ContNm").ToString.Trim()
+                objWorkOrder.ConversionFactor = Convert.ToDouble(dr("Conversion_Factor"))
+                objWorkOrder.WOStatus = dr("Status").ToString.Trim()
+                objWorkOrder.TaskNo = intTaskNo
+                objWorkOrder.LabourNo = intLabourNo
                 ' The ID has the form task_L_labour_WO_wono, for example "15_L_7_WO_88". This
                 ' nests it under the labour node.
-                Tree.TreeID = intTaskNo.ToString.Trim() & "_L_" & intLabourNo & "_WO_" & dr("WO_NO").ToString.Trim()
-                Trees.Add(Tree)
+                objWorkOrder.TreeID = intTaskNo.ToString.Trim() & "_L_" & intLabourNo & "_WO_" & dr("WO_NO").ToString.Trim()
+                lstWorkOrders.Add(objWorkOrder)
             Next
         End If
-        Return Trees
+        Return lstWorkOrders
     End Function
     ''' <summary>
     ''' Returns 0 when no row comes back. Otherwise it returns the first column of the first row,
