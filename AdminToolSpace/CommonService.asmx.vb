@@ -125,11 +125,11 @@ Public Class CommonService
         Dim _objProBL As New ProjectBL
         Dim _Dts As New DataTable
         Dim Planlist As List(Of ProjectDetailsDto) = New List(Of ProjectDetailsDto)
-        Dim DtsNTP As New DataTable
+        Dim dtProjects As New DataTable
         Dim Planlist1 As List(Of ProjectDetailsDto) = New List(Of ProjectDetailsDto)
         ' The project list is fetched for the current session's GUID and the RoleId held in
         ' session state.
-        DtsNTP = _objProBL.GetProjectList("", SessionManager.GUID, CStr(Session("RoleId")))
+        dtProjects = _objProBL.GetProjectList("", SessionManager.GUID, CStr(Session("RoleId")))
         Dim js As JavaScriptSerializer = New JavaScriptSerializer()
         Dim jsonString = js.Serialize(Planlist1.ToArray())
         Return jsonString
