@@ -173,19 +173,19 @@ Public Class CustomSpreadsheetService
         Dim Number As Double = 0.0
         ' Numbers are written with the en-US culture, so the decimal separator is "." whatever the
         ' server's culture.
-        Dim Dtteuro As New System.Globalization.CultureInfo("en-US")
-        Dim Dttedate As DateTime
+        Dim objEnUsCulture As New System.Globalization.CultureInfo("en-US")
+        Dim dtmCellDate As DateTime
         worksheet.Cells(ExcelCellRange).Value = _DataRow.ItemArray(ColName)
         CellValue = _DataRow.ItemArray(ColName)
         If _DataRow.Item(ColName).FullName.StartsWith("System.Int") = True Or _DataRow.Item(ColName).DataType.FullName = "System.Decimal" Or _DataRow.Item(ColName).DataType.FullName = "System.Double" Or _DataRow.Item(ColName).DataType.FullName = "System.Single" Then
             If Double.TryParse(CellValue, Number) Then
-                worksheet.Cells(ExcelCellRange).Value = Number.ToString(Dtteuro)
+                worksheet.Cells(ExcelCellRange).Value = Number.ToString(objEnUsCulture)
                 Call ApplyDataCellFormat(worksheet, False, "", True, , _NumberFormatId)
             End If
             worksheet.Cells(ExcelCellRange).Style.HorizontalAlignment = ExcelHorizontalAlignment.Right
         ElseIf _DataRow.Item(ColName).FullName.DataType.FullName = "System.DateTime" Then
-            If DateTime.TryParse(CellValue, Dttedate) Then
-                worksheet.Cells(ExcelCellRange).Value = Dttedate
+            If DateTime.TryParse(CellValue, dtmCellDate) Then
+                worksheet.Cells(ExcelCellRange).Value = dtmCellDate
                 Call ApplyDataCellFormat(worksheet, ExcelCellRange, True, _DateFormatCode)
                 worksheet.Cells(ExcelCellRange).Style.HorizontalAlignment = ExcelHorizontalAlignment.Right
             End If
@@ -401,13 +401,13 @@ Public Class CustomSpreadsheetService
             ' This runs before LoadFromDataTable, so only the header rows already written are
             ' measured.
             worksheet.Cells.AutoFitColumns()
-            Dim IntColIndex = 8
+            Dim IntCaptionRow = 8
             ' With the header flag set, the captions fill row 8 and data row r (0-based) lands on
             ' row 9 + r.
-            worksheet.Cells("A" & IntColIndex).LoadFromDataTable(DataTable, True)
+            worksheet.Cells("A" & IntCaptionRow).LoadFromDataTable(DataTable, True)
             ' The caption row runs from A to the column count. For example, 5 columns give
             ' "A8:E8".
-            ExcelDataRangeCollection = "A" & IntColIndex & ":" & CustomSpreadsheetService.ExcelColumnFromNumber(ds.Tables(3).Rows.Count) & IntColIndex
+            ExcelDataRangeCollection = "A" & IntCaptionRow & ":" & CustomSpreadsheetService.ExcelColumnFromNumber(ds.Tables(3).Rows.Count) & IntCaptionRow
             Call ApplyStyleSheetBorder(worksheet, ExcelDataRangeCollection, True, BorderStyleIndex.ThinBorderStyle, False, "", False, 0, 0, False, ExcelHorizontalAlignment.Left, ExcelVerticalAlignment.Center, False, 0, 0, False, , 10)
             Call ApplyStyleSheetFontS(worksheet, ExcelDataRangeCollection, False, 0, False, "", True, FontWeightIndex.BoldFontWeight)
             For KeyIndex = 0 To ds.Tables(3).Rows.Count - 1
@@ -419,8 +419,8 @@ Public Class CustomSpreadsheetService
                 ' The data starts one row below the caption row and ends at row count + 8. For
                 ' example, 3 data rows with SeqNo 2 give "B9:B11" here and "B8:B11" for the
                 ' control range, which includes the caption.
-                Dim ExcelDataRang As String = ExcelColRange & IntColIndex + 1 & ":" & ExcelColRange & ds.Tables(2).Rows.Count + IntColIndex
-                Dim ExcelControlRang As String = ExcelColRange & IntColIndex & ":" & ExcelColRange & ds.Tables(2).Rows.Count + IntColIndex
+                Dim ExcelDataRang As String = ExcelColRange & IntCaptionRow + 1 & ":" & ExcelColRange & ds.Tables(2).Rows.Count + IntCaptionRow
+                Dim ExcelControlRang As String = ExcelColRange & IntCaptionRow & ":" & ExcelColRange & ds.Tables(2).Rows.Count + IntCaptionRow
                 ' Only "Text", "DateTime", "Money" and "Integer" are matched, and the match is
                 ' case-sensitive. Any other value leaves the column unstyled.
                 Select Case ds.Tables(3).Rows(KeyIndex).Item("Datatype").ToString
