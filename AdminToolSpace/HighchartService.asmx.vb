@@ -46,12 +46,12 @@ Public Class HighchartService
             If ds.Tables.Count > 0 Then
                 If ds.Tables(0).Rows.Count > 0 Then
                     For Each row As DataRow In ds.Tables(0).Rows
-                        Dim value As New TASK
-                        value.TASKNM = row("Task Name").ToString()
-                        value.Material = Convert.ToDecimal(row("Material Cost"))
-                        value.Labour = Convert.ToDecimal(row("Labour Cost"))
-                        value.Equipment = Convert.ToDecimal(row("Equipment Cost"))
-                        Result.Add(value)
+                        Dim objTaskCost As New TASK
+                        objTaskCost.TASKNM = row("Task Name").ToString()
+                        objTaskCost.Material = Convert.ToDecimal(row("Material Cost"))
+                        objTaskCost.Labour = Convert.ToDecimal(row("Labour Cost"))
+                        objTaskCost.Equipment = Convert.ToDecimal(row("Equipment Cost"))
+                        Result.Add(objTaskCost)
                     Next
                 End If
             End If
@@ -83,12 +83,12 @@ Public Class HighchartService
             If ds.Tables.Count > 0 Then
                 If ds.Tables(0).Rows.Count > 0 Then
                     For Each row As DataRow In ds.Tables(0).Rows
-                        Dim value As New TASK
-                        value.TASKNM = row("Task Name").ToString()
-                        value.Material = Convert.ToDecimal(row("Material Cost"))
-                        value.Labour = Convert.ToDecimal(row("Labour Cost"))
-                        value.Equipment = Convert.ToDecimal(row("Equipment Cost"))
-                        Result.Add(value)
+                        Dim objTaskCost As New TASK
+                        objTaskCost.TASKNM = row("Task Name").ToString()
+                        objTaskCost.Material = Convert.ToDecimal(row("Material Cost"))
+                        objTaskCost.Labour = Convert.ToDecimal(row("Labour Cost"))
+                        objTaskCost.Equipment = Convert.ToDecimal(row("Equipment Cost"))
+                        Result.Add(objTaskCost)
                     Next
                 End If
             End If
