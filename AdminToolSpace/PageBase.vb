@@ -72,7 +72,7 @@ Public Class PageBase
                 strUserId = Session("UserId")
 
                 Dim dtSecurity As DataTable
-                Dim intMenu_ID As Integer = 103
+                Dim intMenu_ID As Integer = Constants.MODULE_ID
                 Dim objProjectDL As New DataAccessLayer.ProjectDL
                 Dim pageName1 As String = System.Web.HttpContext.Current.Request.ServerVariables("SCRIPT_NAME").ToString()
                 pageName = pageName1.Substring(pageName1.LastIndexOf("/") + 1)
