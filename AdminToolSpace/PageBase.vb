@@ -72,13 +72,13 @@ Public Class PageBase
                 strUserId = Session("UserId")
 
                 Dim dtSecurity As DataTable
-                Dim intMenu_ID As Integer = Constants.MODULE_ID
+                Dim intModuleId As Integer = Constants.MODULE_ID
                 Dim objProjectDL As New DataAccessLayer.ProjectDL
                 Dim pageName1 As String = System.Web.HttpContext.Current.Request.ServerVariables("SCRIPT_NAME").ToString()
                 pageName = pageName1.Substring(pageName1.LastIndexOf("/") + 1)
 
                 If Not String.IsNullOrEmpty(strUserId) Then
-                    dtSecurity = Services.GetPageSecurityByUserId(strUserId, intMenu_ID, pageName)
+                    dtSecurity = Services.GetPageSecurityByUserId(strUserId, intModuleId, pageName)
                     dtSecurity = dtSecurity.DefaultView.ToTable()
                     If (dtSecurity.Rows.Count > 0) Then
                         If (dtSecurity.Rows(0).Item("Right") = 0) Then
