@@ -290,8 +290,8 @@ Public Class ResourceFactory
 
     Public Sub New(ByVal ResourceURLS As List(Of ResourceURL))
         Dim obj As New AdminConfigServiceProxy.AdminConfigService
-        obj.GetModuleVirtualDirectory(101)
-        Dim VirtualDirectory = obj.GetModuleVirtualDirectory(101)
+        obj.GetModuleVirtualDirectory(Constants.MODULE_LIST.AdminTool)
+        Dim VirtualDirectory = obj.GetModuleVirtualDirectory(Constants.MODULE_LIST.AdminTool)
 
         ' Each URL is base + "/" + trimmed directory + path. For a directory " Web " this gives
         ' "<base>/Web/Resources/Scripts/Theme.js". The trim keeps stray spaces out of the URL.

@@ -175,7 +175,7 @@ Public Class Services
             HttpContext.Current.Session.Abandon()
 
             Dim adminService As New AdminConfigServiceProxy.AdminConfigService
-            Dim strModuleVirtualDir As String = adminService.GetModuleVirtualDirectory(101)
+            Dim strModuleVirtualDir As String = adminService.GetModuleVirtualDirectory(Constants.MODULE_LIST.AdminTool)
             If Not LogKillSession Then
                 strURL = GetBaseURL() + "/" + strModuleVirtualDir.Trim() + "/" & "SessionTimeout.aspx?"
             Else
@@ -188,7 +188,7 @@ Public Class Services
             HttpContext.Current.Session.Abandon()
 
             Dim adminService As New AdminConfigServiceProxy.AdminConfigService
-            Dim strModuleVirtualDir As String = adminService.GetModuleVirtualDirectory(101)
+            Dim strModuleVirtualDir As String = adminService.GetModuleVirtualDirectory(Constants.MODULE_LIST.AdminTool)
             strURL = GetBaseURL() + "/" + strModuleVirtualDir.Trim() + "/" & "Login.aspx?"
         End If
         objLogger.WriteToFile("Services.Logout - Redirecting to " + strURL)
