@@ -11,34 +11,34 @@ Public Class TaskLockBL
     ''' checked here.
     ''' </summary>
     Public Function TaskLock(strTID As String, intLock As Integer, intType As Integer) As Integer
-        Dim Lock As New TaskLockDL
-        Return Lock.TaskLock(strTID, intLock, intType)
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.TaskLock(strTID, intLock, intType)
     End Function
     ''' <summary>
     ''' The task, project and version numbers pass straight through. The data layer's integer
     ''' result is returned as is.
     ''' </summary>
     Public Function UpdateBaseLineVersion(taskno As Integer, projectno As Integer, versionno As Integer) As Integer
-        Dim Lock As New TaskLockDL
-        Return Lock.UpdateBaseLineVersion(taskno, projectno, versionno)
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.UpdateBaseLineVersion(taskno, projectno, versionno)
     End Function
     Public Function ResetTaskLock(strTID As String, intType As Integer) As Integer
-        Dim Lock As New TaskLockDL
-        Return Lock.ResetTaskLock(strTID, intType)
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.ResetTaskLock(strTID, intType)
     End Function
 
     Public Function GetAllProject() As DataTable
-        Dim Lock As New TaskLockDL
-        Return Lock.GetAllProject()
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.GetAllProject()
     End Function
     Public Function GetTaskLock(intTaskNo As Integer) As DataTable
-        Dim Lock As New TaskLockDL
-        Return Lock.GetTaskLock(intTaskNo)
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.GetTaskLock(intTaskNo)
     End Function
 
 
     Public Function GetTreeId(intTaskNo As Integer) As DataTable
-        Dim Lock As New TaskLockDL
-        Return Lock.GetTreeId(intTaskNo)
+        Dim objTaskLockDL As New TaskLockDL
+        Return objTaskLockDL.GetTreeId(intTaskNo)
     End Function
 End Class
