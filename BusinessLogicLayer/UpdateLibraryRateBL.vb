@@ -26,42 +26,42 @@ Public Class UpdateLibraryRateBL
 
 
         Dim objUpdateLibraryRateDL As New UpdateLibraryRateDL()
-        Dim dtMaterialLibraryRate = New DataSet()
-        dtMaterialLibraryRate = objUpdateLibraryRateDL.GetMaterialLibraryRate(strTreeId, intpageindex, intpagesize)
+        Dim dsMaterialLibraryRate = New DataSet()
+        dsMaterialLibraryRate = objUpdateLibraryRateDL.GetMaterialLibraryRate(strTreeId, intpageindex, intpagesize)
 
         ' Copy is a deep copy, so added and renamed columns leave the DataSet returned by the data
         ' layer untouched.
-        Dim dtMyNew = dtMaterialLibraryRate.Copy()
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("LatestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("LowestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("HighestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("SelectedRate", Type.GetType("System.Decimal")))
+        Dim dsRates = dsMaterialLibraryRate.Copy()
+        dsRates.Tables(0).Columns.Add(New DataColumn("LatestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("LowestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("HighestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("SelectedRate", Type.GetType("System.Decimal")))
 
         ' Added empty so material and labour tables share one column set. The labour version adds
         ' Material_No the same way.
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("Labour_No", Type.GetType("System.Int32")))
-        dtMyNew.AcceptChanges()
+        dsRates.Tables(0).Columns.Add(New DataColumn("Labour_No", Type.GetType("System.Int32")))
+        dsRates.AcceptChanges()
 
         ' Throws if the data layer result lacks material_name or price.
-        dtMyNew.Tables(0).Columns("material_name").ColumnName = "MaterialLabourName"
-        dtMyNew.Tables(0).Columns("price").ColumnName = "LibraryRate"
+        dsRates.Tables(0).Columns("material_name").ColumnName = "MaterialLabourName"
+        dsRates.Tables(0).Columns("price").ColumnName = "LibraryRate"
 
         ' Up to two data layer calls per rate (details, then tax), three rates per row. A page of
         ' 20 rows can make 120 calls.
-        For Each row In dtMyNew.Tables(0).Rows
+        For Each row In dsRates.Tables(0).Rows
             ' intType codes here are 1 latest, 2 lowest, 3 highest. They differ from the intddlVal
             ' codes below.
             row("LatestRate") = GetMaterialRate(row("Material_No"), 1, dtFromDate, dtToDate, intRMId)
             row("LowestRate") = GetMaterialRate(row("Material_No"), 2, dtFromDate, dtToDate, intRMId)
             row("HighestRate") = GetMaterialRate(row("Material_No"), 3, dtFromDate, dtToDate, intRMId)
         Next
-        dtMyNew.AcceptChanges()
+        dsRates.AcceptChanges()
 
         ''''''''''''''''' get selected rate '''''''
 
         If (intddlVal <> 0) Then
 
-            For Each sdr As DataRow In dtMyNew.Tables(0).Rows
+            For Each sdr As DataRow In dsRates.Tables(0).Rows
                 Select Case intddlVal
                     Case 1
                         sdr("SelectedRate") = 0
@@ -78,13 +78,13 @@ Public Class UpdateLibraryRateBL
             Next
 
         End If
-        dtMyNew.AcceptChanges()
-        Return dtMyNew
+        dsRates.AcceptChanges()
+        Return dsRates
     End Function
 
     Public Function GetLabourLibraryRate(ByVal strTreeId As String) As DataTable
-        Dim dtMaterialLibraryRate As New DataTable()
-        Return dtMaterialLibraryRate
+        Dim dtLabourLibraryRate As New DataTable()
+        Return dtLabourLibraryRate
     End Function
 
     ''' <summary>
@@ -127,35 +127,35 @@ Public Class UpdateLibraryRateBL
     Public Function GetLabourLibraryRate(ByVal strTreeId As String, ByVal dtFromDate As Date, ByVal dtToDate As Date, ByVal intRMId As Integer, ByVal intddlVal As Integer, ByVal intpageindex As Integer, ByVal intpagesize As Integer) As DataSet
 
         Dim objUpdateLibraryRateDL As New UpdateLibraryRateDL()
-        Dim dtMaterialLibraryRate As DataSet
-        dtMaterialLibraryRate = objUpdateLibraryRateDL.GetLabourLibraryRate(strTreeId, intpageindex, intpagesize)
+        Dim dsLabourLibraryRate As DataSet
+        dsLabourLibraryRate = objUpdateLibraryRateDL.GetLabourLibraryRate(strTreeId, intpageindex, intpagesize)
 
-        Dim dtMyNew = dtMaterialLibraryRate.Copy()
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("LatestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("LowestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("HighestRate", Type.GetType("System.Decimal")))
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("SelectedRate", Type.GetType("System.Decimal")))
+        Dim dsRates = dsLabourLibraryRate.Copy()
+        dsRates.Tables(0).Columns.Add(New DataColumn("LatestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("LowestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("HighestRate", Type.GetType("System.Decimal")))
+        dsRates.Tables(0).Columns.Add(New DataColumn("SelectedRate", Type.GetType("System.Decimal")))
 
-        dtMyNew.Tables(0).Columns.Add(New DataColumn("Material_No", Type.GetType("System.Int32")))
-        dtMyNew.Tables(0).AcceptChanges()
+        dsRates.Tables(0).Columns.Add(New DataColumn("Material_No", Type.GetType("System.Int32")))
+        dsRates.Tables(0).AcceptChanges()
 
-        dtMyNew.Tables(0).Columns("Labour_name").ColumnName = "MaterialLabourName"
-        dtMyNew.Tables(0).Columns("Labour_Rate").ColumnName = "LibraryRate"
+        dsRates.Tables(0).Columns("Labour_name").ColumnName = "MaterialLabourName"
+        dsRates.Tables(0).Columns("Labour_Rate").ColumnName = "LibraryRate"
 
-        For Each row In dtMyNew.Tables(0).Rows
+        For Each row In dsRates.Tables(0).Rows
             ' Labour rates are the stored Net_Rate as is. No discount, tax or conversion is
             ' applied, unlike material rates.
             row("LatestRate") = GetLabourLatestRate(row("Labour_No"), dtFromDate, dtToDate, intRMId)
             row("LowestRate") = GetLabourLowestRate(row("Labour_No"), dtFromDate, dtToDate, intRMId)
             row("HighestRate") = GetLabourHighestRate(row("Labour_No"), dtFromDate, dtToDate, intRMId)
         Next
-        dtMyNew.Tables(0).AcceptChanges()
+        dsRates.Tables(0).AcceptChanges()
 
         ''''''''''''''''' get selected rate '''''''
 
         If (intddlVal <> 0) Then
 
-            For Each sdr As DataRow In dtMyNew.Tables(0).Rows
+            For Each sdr As DataRow In dsRates.Tables(0).Rows
                 Select Case intddlVal
                     Case 1
                         sdr("SelectedRate") = 0
@@ -172,8 +172,8 @@ Public Class UpdateLibraryRateBL
             Next
 
         End If
-        dtMyNew.AcceptChanges()
-        Return dtMyNew
+        dsRates.AcceptChanges()
+        Return dsRates
 
     End Function
 
