@@ -52,21 +52,21 @@ Public Class EstimateChangeBrowseBL
     ''' only Date, Quantity and Cost. History rows fill every column except Task.
     ''' </summary>
     Function CreateTable() As DataTable
-        Dim control As DataTable
-        control = New DataTable
+        Dim dtReport As DataTable
+        dtReport = New DataTable
 
-        control.Columns.Add(New DataColumn("Task_No", Type.GetType("System.Int32")))
-        control.Columns.Add(New DataColumn("Task", Type.GetType("System.String")))
-        control.Columns.Add(New DataColumn("Head", Type.GetType("System.String")))
-        control.Columns.Add(New DataColumn("Date", Type.GetType("System.DateTime")))
-        control.Columns.Add(New DataColumn("Quantity", Type.GetType("System.Decimal")))
-        control.Columns.Add(New DataColumn("Cost", Type.GetType("System.Decimal")))
-        control.Columns.Add(New DataColumn("EditReason", Type.GetType("System.String")))
-        control.Columns.Add(New DataColumn("EditRemark", Type.GetType("System.String")))
-        control.Columns.Add(New DataColumn("UserName", Type.GetType("System.String")))
-        control.Columns.Add(New DataColumn("CompName", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("Task_No", Type.GetType("System.Int32")))
+        dtReport.Columns.Add(New DataColumn("Task", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("Head", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("Date", Type.GetType("System.DateTime")))
+        dtReport.Columns.Add(New DataColumn("Quantity", Type.GetType("System.Decimal")))
+        dtReport.Columns.Add(New DataColumn("Cost", Type.GetType("System.Decimal")))
+        dtReport.Columns.Add(New DataColumn("EditReason", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("EditRemark", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("UserName", Type.GetType("System.String")))
+        dtReport.Columns.Add(New DataColumn("CompName", Type.GetType("System.String")))
 
-        Return control
+        Return dtReport
     End Function
 
     ''' <summary>
