@@ -28,22 +28,22 @@ Public Class TaxSchemeService
         Dim lst As List(Of TaxSchemelist) = New List(Of TaxSchemelist)()
         Dim objTaxBL As New TaxSchemeBL()
 
-        Dim TaxRs As List(Of String) = New List(Of String)()
+        Dim lstTaxAmounts As List(Of String) = New List(Of String)()
         Dim Tbtax As Decimal
         Tbtax = Amt
-        TaxRs = objTaxBL.CalculatePOTax(TaxSchemeId, Tbtax, 0D, 0D, 0D, 0D, 0D, 0D, 0D, 0D)
+        lstTaxAmounts = objTaxBL.CalculatePOTax(TaxSchemeId, Tbtax, 0D, 0D, 0D, 0D, 0D, 0D, 0D, 0D)
         ' If CalculatePOTax returns Nothing, lst stays empty and lst(0) below throws
         ' ArgumentOutOfRangeException. A result with fewer than eight entries throws here.
-        If TaxRs IsNot Nothing Then
+        If lstTaxAmounts IsNot Nothing Then
             lst.Add(New TaxSchemelist() With {
-                 .Tax1 = TaxRs(0),
-                 .Tax2 = TaxRs(1),
-                 .Tax3 = TaxRs(2),
-                 .Tax4 = TaxRs(3),
-                 .Tax5 = TaxRs(4),
-                 .Tax6 = TaxRs(5),
-                 .Tax7 = TaxRs(6),
-                 .Tax8 = TaxRs(7)
+                 .Tax1 = lstTaxAmounts(0),
+                 .Tax2 = lstTaxAmounts(1),
+                 .Tax3 = lstTaxAmounts(2),
+                 .Tax4 = lstTaxAmounts(3),
+                 .Tax5 = lstTaxAmounts(4),
+                 .Tax6 = lstTaxAmounts(5),
+                 .Tax7 = lstTaxAmounts(6),
+                 .Tax8 = lstTaxAmounts(7)
             })
         End If
 
