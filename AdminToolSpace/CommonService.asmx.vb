@@ -19,15 +19,10 @@ Public Class CommonService
     Public Function HelloWorld() As String
 
         '************************System Task******************
-        Dim TaskBL As New TaskBL
-        Dim TaskLibraryBL As New TaskLibraryBL
-        Dim objchildNode As TreeNode = Nothing
 
         Dim taskid As Integer
         Dim Depth As Integer = 0
-        Dim Json As String
 
-        Dim aaa As String = "-1"
         Dim cList As List(Of ProjectTask)
 
         Dim objTaskBL As New TaskBL
@@ -123,8 +118,6 @@ Public Class CommonService
     Public Function BindDatatoDropdown() As String
 
         Dim _objProBL As New ProjectBL
-        Dim _Dts As New DataTable
-        Dim Planlist As List(Of ProjectDetailsDto) = New List(Of ProjectDetailsDto)
         Dim dtProjects As New DataTable
         Dim Planlist1 As List(Of ProjectDetailsDto) = New List(Of ProjectDetailsDto)
         ' The project list is fetched for the current session's GUID and the RoleId held in
