@@ -266,7 +266,6 @@ Public Class CustomSpreadsheetService
     ''' leaves the current format unchanged.
     ''' </summary>
     Public Shared Sub ApplyDataCellFormat(ByVal worksheet As ExcelWorksheet, ByVal ExcelRang As String, Optional ApplyDateFormat As Boolean = False, Optional _DateFormatCode As String = "dd/MMM/yyyy", Optional ApplyNumberFormat As Boolean = False, Optional _NumberFormatId As Integer = 0, Optional ApplyTextFormat As Boolean = False, Optional _TextFormatId As Integer = 0)
-        Dim TextNumFmtId As UInteger = 164
         If ApplyDateFormat Then
             worksheet.Cells(ExcelRang).Style.Numberformat.Format = _DateFormatCode
         ElseIf ApplyNumberFormat Then
@@ -390,7 +389,6 @@ Public Class CustomSpreadsheetService
                     Call ApplyHeaderTextCell(worksheet, ds.Tables(1).Rows(KeyIndex).ItemArray(IKeyIndex).ToString, 2, KeyIndex + 1, ds.Tables(3).Rows.Count, KeyIndex + 1, True, ExcelHorizontalAlignment.Center, ExcelVerticalAlignment.Center, True, 9.5, False, "", True, FontWeightIndex.BoldFontWeight)
                 Next
             Next
-            Dim DataColumn = ""
             ' The column names keep the order of Tables(3). ToTable then keeps only those columns,
             ' in that order. A name missing from Tables(2) throws and ends in the failure list.
             Dim DataSheet(ds.Tables(3).Rows.Count - 1) As String
