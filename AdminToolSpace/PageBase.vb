@@ -73,7 +73,6 @@ Public Class PageBase
 
                 Dim dtSecurity As DataTable
                 Dim intModuleId As Integer = Constants.MODULE_ID
-                Dim objProjectDL As New DataAccessLayer.ProjectDL
                 Dim pageName1 As String = System.Web.HttpContext.Current.Request.ServerVariables("SCRIPT_NAME").ToString()
                 pageName = pageName1.Substring(pageName1.LastIndexOf("/") + 1)
 
