@@ -29,9 +29,7 @@ Public Class TaxSchemeService
         Dim objTaxBL As New TaxSchemeBL()
 
         Dim lstTaxAmounts As List(Of String) = New List(Of String)()
-        Dim Tbtax As Decimal
-        Tbtax = Amt
-        lstTaxAmounts = objTaxBL.CalculatePOTax(TaxSchemeId, Tbtax, 0D, 0D, 0D, 0D, 0D, 0D, 0D, 0D)
+        lstTaxAmounts = objTaxBL.CalculatePOTax(TaxSchemeId, Amt, 0D, 0D, 0D, 0D, 0D, 0D, 0D, 0D)
         ' If CalculatePOTax returns Nothing, lst stays empty and lst(0) below throws
         ' ArgumentOutOfRangeException. A result with fewer than eight entries throws here.
         If lstTaxAmounts IsNot Nothing Then
