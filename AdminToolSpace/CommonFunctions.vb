@@ -504,8 +504,6 @@ Public Class CommonFunctions
 
         Dim documentParameter As List(Of String) = New List(Of String)
 
-        Dim objDS As DataSet = New DataSet()
-        Dim objDT As DataTable = New DataTable()
         documentParameter = New List(Of String)
         documentParameter.Add(0)
         documentParameter.Add(CStr(intDocTypeId))
