@@ -32,7 +32,7 @@ Partial Public Class DordezoSupportDesk
     Private Sub RedirectToModules(ByVal intModuleNo As Integer)
         Dim foundModule() As DataRow
         Dim strModuleName As String
-        Dim dm As String = ""
+        Dim strRedirectUrl As String = ""
         Dim objCloud = New AdminConfigServiceProxy.AdminConfigService
         Dim dcAdminconfig As New DataAccessLayer.DataAccess
         Dim dtModules As New DataTable()
@@ -44,12 +44,12 @@ Partial Public Class DordezoSupportDesk
         If intModuleNo = 103 Then  'Dordezo Modules
             ' Landing pages for module 103 sit under the "Master Library" folder; %20 is the
             ' encoded space in that folder name.
-            dm = HttpContext.Current.Request.Url.Scheme & "://" & HttpContext.Current.Request.Url.Authority & "/" & strModuleName.Trim & "/Master%20Library/" & strLandingPageUrl & GetModuleURLQueryString()
+            strRedirectUrl = HttpContext.Current.Request.Url.Scheme & "://" & HttpContext.Current.Request.Url.Authority & "/" & strModuleName.Trim & "/Master%20Library/" & strLandingPageUrl & GetModuleURLQueryString()
         Else
-            dm = HttpContext.Current.Request.Url.Scheme & "://" & HttpContext.Current.Request.Url.Authority & "/" & strModuleName.Trim & "/" & strLandingPageUrl & GetModuleURLQueryString()
+            strRedirectUrl = HttpContext.Current.Request.Url.Scheme & "://" & HttpContext.Current.Request.Url.Authority & "/" & strModuleName.Trim & "/" & strLandingPageUrl & GetModuleURLQueryString()
         End If
         ' False lets the page lifecycle continue instead of ending the response at this call.
-        Response.Redirect(dm, False)
+        Response.Redirect(strRedirectUrl, False)
 
 
     End Sub
@@ -91,19 +91,19 @@ Partial Public Class DordezoSupportDesk
         ' Header controls are added during Init, before rendering; Page.Header exists only when
         ' the head tag runs at the server.
         Try
-            Dim ABC As New List(Of ResourceURL)
-            ' ABC is filled only through the ResourceFactory constructor; if it adds nothing, the
+            Dim lstResourceURL As New List(Of ResourceURL)
+            ' lstResourceURL is filled only through the ResourceFactory constructor; if it adds nothing, the
             ' header gets no entries.
-            Dim RF As New ResourceFactory(ABC)
-            For Each RU As ResourceURL In ABC
+            Dim objResourceFactory As New ResourceFactory(lstResourceURL)
+            For Each RU As ResourceURL In lstResourceURL
                 ' Only "text/css" and "text/javascript" entries are emitted; other resource types
                 ' are skipped.
                 If (RU.ResourceType = "text/css") Then
-                    Dim HS As New HtmlLink
-                    HS.Href = RU.ResourceHref
-                    HS.Attributes.Add("rel", RU.ResourceRel)
-                    HS.Attributes.Add("type", RU.ResourceType)
-                    Page.Header.Controls.Add(HS)
+                    Dim objHtmlLink As New HtmlLink
+                    objHtmlLink.Href = RU.ResourceHref
+                    objHtmlLink.Attributes.Add("rel", RU.ResourceRel)
+                    objHtmlLink.Attributes.Add("type", RU.ResourceType)
+                    Page.Header.Controls.Add(objHtmlLink)
                 End If
 
                 If (RU.ResourceType = "text/javascript") Then

@@ -66,7 +66,7 @@ Public Class EngineeringReportViewer
     End Function
 
     Private Sub DisplayReport()
-        Dim trace As New URLMessage
+        Dim objUrlMessage As New URLMessage
         Dim FromDate, ToDate, report_todate As Date
         Dim strFromDate, strTodate, FName, strselectionformula As String
         Dim ReportId, Projectno, Lib_No, Taskno As Integer
@@ -76,7 +76,7 @@ Public Class EngineeringReportViewer
         Dim dictionary As Dictionary(Of String, Object)
         Dim strReportName As String
         Dim hostname As String
-        Dim dsngRptDoc As ReportDocument = New ReportDocument
+        Dim objRptDocument As ReportDocument = New ReportDocument
         Dim login_name As String
         Dim RdstartEnd As String
         Dim SelectedCategory As String
@@ -96,17 +96,17 @@ Public Class EngineeringReportViewer
         strTodate = ""
         RdstartEnd = ""
 
-        If trace.GetParam("ReportId", "") IsNot Nothing And trace.GetParam("ReportId", "") <> Nothing Then
-            ReportId = Convert.ToInt32(trace.GetParam("ReportId", ""))
+        If objUrlMessage.GetParam("ReportId", "") IsNot Nothing And objUrlMessage.GetParam("ReportId", "") <> Nothing Then
+            ReportId = Convert.ToInt32(objUrlMessage.GetParam("ReportId", ""))
         End If
 
-        If trace.GetParam("ProjectNo", "") IsNot Nothing And trace.GetParam("ProjectNo", "") <> Nothing Then
-            Projectno = trace.GetParam("ProjectNo", "")
+        If objUrlMessage.GetParam("ProjectNo", "") IsNot Nothing And objUrlMessage.GetParam("ProjectNo", "") <> Nothing Then
+            Projectno = objUrlMessage.GetParam("ProjectNo", "")
         End If
 
 
-        If trace.GetParam("FileName", "") IsNot Nothing And trace.GetParam("FileName", "") <> Nothing Then
-            FName = trace.GetParam("FileName", "")
+        If objUrlMessage.GetParam("FileName", "") IsNot Nothing And objUrlMessage.GetParam("FileName", "") <> Nothing Then
+            FName = objUrlMessage.GetParam("FileName", "")
         End If
 
         Dim Pattern As String
@@ -115,47 +115,47 @@ Public Class EngineeringReportViewer
 
         If FName.Trim <> "" Then
             sb_query = New StringBuilder
-            If trace.GetParam("Lib_No", "") IsNot Nothing And trace.GetParam("Lib_No", "") <> Nothing Then
-                Lib_No = trace.GetParam("Lib_No", "")
+            If objUrlMessage.GetParam("Lib_No", "") IsNot Nothing And objUrlMessage.GetParam("Lib_No", "") <> Nothing Then
+                Lib_No = objUrlMessage.GetParam("Lib_No", "")
             End If
-            If trace.GetParam("Tree_Id", "") IsNot Nothing And trace.GetParam("Tree_Id", "") <> Nothing Then
-                Tree_Id = trace.GetParam("Tree_Id", "")
+            If objUrlMessage.GetParam("Tree_Id", "") IsNot Nothing And objUrlMessage.GetParam("Tree_Id", "") <> Nothing Then
+                Tree_Id = objUrlMessage.GetParam("Tree_Id", "")
             End If
             Select Case FName.Trim
                 Case "CategoryBudget"
                     strReportName = "CatBudget.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                     sb_query.Append("{Project.Projno}=" & CStr(BudgetProjectno) & " and {CatBudget.Proj_no}=" & CStr(BudgetProjectno) & " and {CatBudget.TaskNo}=" & CStr(BudgetTaskno) & "")
 
                 ' report based on material library
                 Case "MaterialLibrary"
                     strReportName = "material.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                     sb_query.Append("{material_lib1.Lib_No}= " & CStr(Lib_No) & " and {material_lib1.Tree_Id} like '" & FormulaEscape(Tree_Id, "'") & "'+'*'")
 
                 ' report based on labour library
                 Case "LabourLibrary"
                     strReportName = "Labour.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                     sb_query.Append("{labour_lib.Lib_child_no}=0 and {labour_lib.Lib_No} = " & CStr(Lib_No) & " and {labour_lib.Tree_Id} like '" & FormulaEscape(Tree_Id, "'") & "'+'*'")
 
                 ' Report based on euipment library
                 Case "EquipmentLibrary"
                     strReportName = "equipment.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                     sb_query.Append("{Equip_lib1.Lib_No} = " & CStr(Lib_No) & " and {Equip_lib1.Tree_Id} like '" & FormulaEscape(Tree_Id, "'") & "'+'*'")
 
                 Case "EngineeringReports"
-                    If trace.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(trace.GetParam("ReportId", ""))
-                    If trace.GetParam("ProjectNo", "") IsNot Nothing Then Projectno = CInt(trace.GetParam("ProjectNo", ""))
-                    If trace.GetParam("Pattern", "") IsNot Nothing Then Pattern = trace.GetParam("Pattern", "")
-                    If trace.GetParam("FromDate", "") IsNot Nothing Then strFromDate = trace.GetParam("FromDate", "")
-                    If trace.GetParam("ToDate", "") IsNot Nothing Then strTodate = trace.GetParam("ToDate", "")
-                    If trace.GetParam("RdstartEnd", "") IsNot Nothing Then RdstartEnd = trace.GetParam("RdstartEnd", "")
+                    If objUrlMessage.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(objUrlMessage.GetParam("ReportId", ""))
+                    If objUrlMessage.GetParam("ProjectNo", "") IsNot Nothing Then Projectno = CInt(objUrlMessage.GetParam("ProjectNo", ""))
+                    If objUrlMessage.GetParam("Pattern", "") IsNot Nothing Then Pattern = objUrlMessage.GetParam("Pattern", "")
+                    If objUrlMessage.GetParam("FromDate", "") IsNot Nothing Then strFromDate = objUrlMessage.GetParam("FromDate", "")
+                    If objUrlMessage.GetParam("ToDate", "") IsNot Nothing Then strTodate = objUrlMessage.GetParam("ToDate", "")
+                    If objUrlMessage.GetParam("RdstartEnd", "") IsNot Nothing Then RdstartEnd = objUrlMessage.GetParam("RdstartEnd", "")
                     strReportName = ""
                     Select Case ReportId
                         Case 1
@@ -176,7 +176,7 @@ Public Class EngineeringReportViewer
                             strReportName = "task_depp.rpt"
                     End Select
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
 
                     'Selection formulas for parent report 
 
@@ -193,13 +193,13 @@ Public Class EngineeringReportViewer
                     End If
 
                     strselectionformula = sb_query.ToString()
-                    dsngRptDoc.RecordSelectionFormula = strselectionformula
+                    objRptDocument.RecordSelectionFormula = strselectionformula
                 Case "MIS"
-                    If trace.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(trace.GetParam("ReportId", ""))
-                    If trace.GetParam("Projectno", "") IsNot Nothing Then Projectno = CInt(trace.GetParam("Projectno", ""))
-                    If trace.GetParam("Report_FromDate", "") IsNot Nothing Then report_fromdate = CDate(trace.GetParam("Report_FromDate", ""))
-                    If trace.GetParam("Report_ToDate", "") IsNot Nothing Then report_todate = CDate(trace.GetParam("Report_ToDate", ""))
-                    If trace.GetParam("Pattern", "") IsNot Nothing Then Pattern = trace.GetParam("Pattern", "")
+                    If objUrlMessage.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(objUrlMessage.GetParam("ReportId", ""))
+                    If objUrlMessage.GetParam("Projectno", "") IsNot Nothing Then Projectno = CInt(objUrlMessage.GetParam("Projectno", ""))
+                    If objUrlMessage.GetParam("Report_FromDate", "") IsNot Nothing Then report_fromdate = CDate(objUrlMessage.GetParam("Report_FromDate", ""))
+                    If objUrlMessage.GetParam("Report_ToDate", "") IsNot Nothing Then report_todate = CDate(objUrlMessage.GetParam("Report_ToDate", ""))
+                    If objUrlMessage.GetParam("Pattern", "") IsNot Nothing Then Pattern = objUrlMessage.GetParam("Pattern", "")
                     strFromDate = report_fromdate
                     strTodate = report_todate
 
@@ -210,87 +210,87 @@ Public Class EngineeringReportViewer
                         Case 1
                             strReportName = "MatReqProjectwise.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
+                            objRptDocument.Load(strpath)
                             sb_query.Append("{TASK.Tree_Id} like " & x & FormulaEscape(Pattern, x) & "*" & x & "")
                             FromDate = Convert.ToDateTime(strFromDate)
                             ToDate = Convert.ToDateTime(strTodate)
                             'Date initialization
-                            dsngRptDoc.DataDefinition.FormulaFields("FromDate").Text = "'" & Format(FromDate, "dd/MM/yyyy") & "'"
-                            dsngRptDoc.DataDefinition.FormulaFields("ToDate").Text = "'" & Format(ToDate, "dd/MM/yyyy") & "'"
+                            objRptDocument.DataDefinition.FormulaFields("FromDate").Text = "'" & Format(FromDate, "dd/MM/yyyy") & "'"
+                            objRptDocument.DataDefinition.FormulaFields("ToDate").Text = "'" & Format(ToDate, "dd/MM/yyyy") & "'"
 
                             sb_query.Append(" And {TASK.Start_Date} in Date(" & FromDate.Year & "," & FromDate.Month & "," & FromDate.Day & ") To Date(" & ToDate.Year & "," & ToDate.Month & "," & ToDate.Day & ") and {TASK.PROJNO}=" & CStr(Projectno) & "")
                         Case 2
 
                             strReportName = "LabAmtReqProjectwise.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
+                            objRptDocument.Load(strpath)
                             FromDate = Convert.ToDateTime(strFromDate)
                             ToDate = Convert.ToDateTime(strTodate)
                             ' Date initialization
-                            dsngRptDoc.DataDefinition.FormulaFields("FromDate").Text = "'" & Format(FromDate, "dd/MM/yyyy") & "'"
-                            dsngRptDoc.DataDefinition.FormulaFields("ToDate").Text = "'" & Format(ToDate, "dd/MM/yyyy") & "'"
+                            objRptDocument.DataDefinition.FormulaFields("FromDate").Text = "'" & Format(FromDate, "dd/MM/yyyy") & "'"
+                            objRptDocument.DataDefinition.FormulaFields("ToDate").Text = "'" & Format(ToDate, "dd/MM/yyyy") & "'"
 
                             sb_query.Append("{TASK.Finish_Date} in date(" & FromDate.Year & "," & FromDate.Month & " ," & FromDate.Day & ") to date(" & ToDate.Year & "," & ToDate.Month & " ," & ToDate.Day & ") and {TASK.PROJNO}=" & CStr(Projectno) & "")
                     End Select
 
 
                 Case "BuiltUpReports"
-                    If trace.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(trace.GetParam("ReportId", ""))
-                    If trace.GetParam("ProjectNo", "") IsNot Nothing Then Projectno = CInt(trace.GetParam("ProjectNo", ""))
-                    If trace.GetParam("BuiltUpArea", "") IsNot Nothing Then BuiltUpArea = CDbl(trace.GetParam("BuiltUpArea", ""))
-                    If trace.GetParam("TreeID", "") IsNot Nothing Then TreeID = trace.GetParam("TreeID", "")
-                    If trace.GetParam("TaskName", "") IsNot Nothing Then TaskName = trace.GetParam("TaskName", "")
+                    If objUrlMessage.GetParam("ReportId", "") IsNot Nothing Then ReportId = CInt(objUrlMessage.GetParam("ReportId", ""))
+                    If objUrlMessage.GetParam("ProjectNo", "") IsNot Nothing Then Projectno = CInt(objUrlMessage.GetParam("ProjectNo", ""))
+                    If objUrlMessage.GetParam("BuiltUpArea", "") IsNot Nothing Then BuiltUpArea = CDbl(objUrlMessage.GetParam("BuiltUpArea", ""))
+                    If objUrlMessage.GetParam("TreeID", "") IsNot Nothing Then TreeID = objUrlMessage.GetParam("TreeID", "")
+                    If objUrlMessage.GetParam("TaskName", "") IsNot Nothing Then TaskName = objUrlMessage.GetParam("TaskName", "")
 
                     Select Case ReportId
                         Case 9
                             strReportName = "MatConsumptionBuiltUpAreawise.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
-                            dsngRptDoc.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
+                            objRptDocument.Load(strpath)
+                            objRptDocument.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
                             sb_query.Append("{V_MatReqCategoryWise.Tree_Id} like " & x & FormulaEscape(TreeID, x) & "*" & x & "")
                             strselectionformula = sb_query.ToString()
-                            dsngRptDoc.RecordSelectionFormula = strselectionformula
+                            objRptDocument.RecordSelectionFormula = strselectionformula
                         Case 10
                             strReportName = "MatCostBreakUp1.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
-                            dsngRptDoc.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
+                            objRptDocument.Load(strpath)
+                            objRptDocument.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
                             sb_query.Append("{TASK.Tree_Id} like " & x & FormulaEscape(TreeID, x) & "*" & x & "")
                             strselectionformula = sb_query.ToString()
-                            dsngRptDoc.RecordSelectionFormula = strselectionformula
+                            objRptDocument.RecordSelectionFormula = strselectionformula
 
                         Case 11
                             strReportName = "TaskCostBreakUp.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
-                            dsngRptDoc.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
+                            objRptDocument.Load(strpath)
+                            objRptDocument.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
                             sb_query.Append("{TASK.Tree_Id} like " & x & FormulaEscape(TreeID, x) & "*" & x & "")
                             strselectionformula = sb_query.ToString()
-                            dsngRptDoc.RecordSelectionFormula = strselectionformula
+                            objRptDocument.RecordSelectionFormula = strselectionformula
 
                         Case 12
                             strReportName = "LabCostBreakUp.rpt"
                             strpath = ReportCall(strReportName)
-                            dsngRptDoc.Load(strpath)
-                            dsngRptDoc.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
-                            dsngRptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & FormulaEscape(TaskName.ToString.Trim, "'") & "'"
+                            objRptDocument.Load(strpath)
+                            objRptDocument.DataDefinition.FormulaFields("Builtup").Text = BuiltUpArea.ToString.Trim
+                            objRptDocument.DataDefinition.FormulaFields("Task_Name").Text = "'" & FormulaEscape(TaskName.ToString.Trim, "'") & "'"
                             sb_query.Append("{TASK.Tree_Id} like " & x & FormulaEscape(TreeID, x) & "*" & x & "")
                             strselectionformula = sb_query.ToString()
-                            dsngRptDoc.RecordSelectionFormula = strselectionformula
+                            objRptDocument.RecordSelectionFormula = strselectionformula
                     End Select
 
 
                 Case "VarianceReport"
-                    If trace.GetParam("FileName", "") IsNot Nothing Then strReportName = trace.GetParam("FileName", "")
-                    If trace.GetParam("hostname", "") IsNot Nothing Then hostname = trace.GetParam("hostname", "")
-                    If trace.GetParam("login_name", "") IsNot Nothing Then login_name = trace.GetParam("login_name", "")
+                    If objUrlMessage.GetParam("FileName", "") IsNot Nothing Then strReportName = objUrlMessage.GetParam("FileName", "")
+                    If objUrlMessage.GetParam("hostname", "") IsNot Nothing Then hostname = objUrlMessage.GetParam("hostname", "")
+                    If objUrlMessage.GetParam("login_name", "") IsNot Nothing Then login_name = objUrlMessage.GetParam("login_name", "")
 
-                    If trace.GetParam("Taskno", "") IsNot Nothing Then Taskno = CInt(trace.GetParam("Taskno", ""))
-                    If trace.GetParam("Projectno", "") IsNot Nothing Then Projectno = CInt(trace.GetParam("Projectno", ""))
-                    If trace.GetParam("ProjectName", "") IsNot Nothing Then Projectname = trace.GetParam("ProjectName", "")
-                    If trace.GetParam("SelectedCategory", "") IsNot Nothing Then SelectedCategory = trace.GetParam("SelectedCategory", "")
-                    If trace.GetParam("strSelectedItem", "") IsNot Nothing Then strSelectedItem = trace.GetParam("strSelectedItem", "")
-                    If trace.GetParam("strTaskName", "") IsNot Nothing Then strTaskName = trace.GetParam("strTaskName", "")
+                    If objUrlMessage.GetParam("Taskno", "") IsNot Nothing Then Taskno = CInt(objUrlMessage.GetParam("Taskno", ""))
+                    If objUrlMessage.GetParam("Projectno", "") IsNot Nothing Then Projectno = CInt(objUrlMessage.GetParam("Projectno", ""))
+                    If objUrlMessage.GetParam("ProjectName", "") IsNot Nothing Then Projectname = objUrlMessage.GetParam("ProjectName", "")
+                    If objUrlMessage.GetParam("SelectedCategory", "") IsNot Nothing Then SelectedCategory = objUrlMessage.GetParam("SelectedCategory", "")
+                    If objUrlMessage.GetParam("strSelectedItem", "") IsNot Nothing Then strSelectedItem = objUrlMessage.GetParam("strSelectedItem", "")
+                    If objUrlMessage.GetParam("strTaskName", "") IsNot Nothing Then strTaskName = objUrlMessage.GetParam("strTaskName", "")
 
 
                     strReportName = ""
@@ -311,28 +311,28 @@ Public Class EngineeringReportViewer
                         sb_query.Append(" and {Rpt_taskvariance.Taskno} = " & CStr(CDbl(SelectedCategory)) & " ")
                     End If
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
-                    dsngRptDoc.DataDefinition.FormulaFields("Heading").Text = "'" & Taskno & "'"
-                    If Taskno = 0 Then dsngRptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - ALL TASK'" Else dsngRptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - " & FormulaEscape(Projectname, "'") & "'"
+                    objRptDocument.Load(strpath)
+                    objRptDocument.DataDefinition.FormulaFields("Heading").Text = "'" & Taskno & "'"
+                    If Taskno = 0 Then objRptDocument.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - ALL TASK'" Else objRptDocument.DataDefinition.FormulaFields("Tasknm").Text = "'" & FormulaEscape(strTaskName, "'") & " - " & FormulaEscape(Projectname, "'") & "'"
 
                     If ReportId = 1 Or ReportId = 13 Then
-                        dsngRptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'0'"
+                        objRptDocument.DataDefinition.FormulaFields("Summary_Val").Text = "'0'"
                     ElseIf ReportId = 2 Or ReportId = 14 Then
-                        dsngRptDoc.DataDefinition.FormulaFields("Summary_Val").Text = "'1'"
+                        objRptDocument.DataDefinition.FormulaFields("Summary_Val").Text = "'1'"
                     End If
 
 
                     strselectionformula = sb_query.ToString()
-                    dsngRptDoc.RecordSelectionFormula = strselectionformula
+                    objRptDocument.RecordSelectionFormula = strselectionformula
 
                 Case "UserRights"
                     strReportName = "UserRights.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                 Case "LoginRights"
                     strReportName = "LoginRights.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
                 Case "Rpt_Estimateversion"
                     Dim al As New ArrayList
                     Dim objEstimateChangeBrowseBL As New EstimateChangeBrowseBL
@@ -360,28 +360,28 @@ Public Class EngineeringReportViewer
 
                     strReportName = "Rpt_Estimateversion.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
 
                     sb_query.Append(" {TempTask_Version.username} = '" & FormulaEscape(CStr(Session("username")), "'") & "' ")
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("aName").Text = "'" & FormulaEscape(TaskName1, "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("aName").Text = "'" & FormulaEscape(TaskName1, "'") & "'"
                     For i = 0 To al.Count - 1
-                        dsngRptDoc.DataDefinition.FormulaFields.Item("AVNAME" & (i + 1)).Text = "'" & FormulaEscape(CStr(al(i)), "'") & "'"
+                        objRptDocument.DataDefinition.FormulaFields.Item("AVNAME" & (i + 1)).Text = "'" & FormulaEscape(CStr(al(i)), "'") & "'"
 
                     Next
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("bName").Text = "'" & FormulaEscape(ProjectName1, "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("bName").Text = "'" & FormulaEscape(ProjectName1, "'") & "'"
                 Case "material_Rate"
 
                     report_fromdate = CDate(Request.QueryString("Report_FromDate"))
                     report_todate = CDate(Request.QueryString("Report_ToDate"))
                     strReportName = "material_Rate.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
 
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("Lib_Name").Text = "'" & FormulaEscape(Request.QueryString("Lib_Name"), "'") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("Material_Group").Text = "'" & FormulaEscape(Request.QueryString("MatLab_Name"), "'") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("From_Date").Text = "'" & Format(report_fromdate, "dd/MM/yyyy") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("To_Date").Text = "'" & Format(report_todate, "dd/MM/yyyy") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("RateList_Name").Text = "'" & FormulaEscape(Request.QueryString("RateList_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("Lib_Name").Text = "'" & FormulaEscape(Request.QueryString("Lib_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("Material_Group").Text = "'" & FormulaEscape(Request.QueryString("MatLab_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("From_Date").Text = "'" & Format(report_fromdate, "dd/MM/yyyy") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("To_Date").Text = "'" & Format(report_todate, "dd/MM/yyyy") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("RateList_Name").Text = "'" & FormulaEscape(Request.QueryString("RateList_Name"), "'") & "'"
                     sb_query.Append("{Rpt_MatLabLibRate.user_Name} = '" & FormulaEscape(CStr(Session("username")), "'") & "'")
                     sb_query.Append(" and {Rpt_MatLabLibRate.comp_Name} = '" & FormulaEscape(Session("CompName").ToString, "'") & "'")
 
@@ -390,14 +390,14 @@ Public Class EngineeringReportViewer
                     report_todate = CDate(Request.QueryString("Report_ToDate"))
                     strReportName = "Labour_Rate.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
 
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("Lib_Name").Text = "'" & FormulaEscape(Request.QueryString("Lib_Name"), "'") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("Labour_Group").Text = "'" & FormulaEscape(Request.QueryString("MatLab_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("Lib_Name").Text = "'" & FormulaEscape(Request.QueryString("Lib_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("Labour_Group").Text = "'" & FormulaEscape(Request.QueryString("MatLab_Name"), "'") & "'"
 
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("From_Date").Text = "'" & Format(report_fromdate, "dd/MM/yyyy") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("To_Date").Text = "'" & Format(report_todate, "dd/MM/yyyy") & "'"
-                    dsngRptDoc.DataDefinition.FormulaFields.Item("RateList_Name").Text = "'" & FormulaEscape(Request.QueryString("RateList_Name"), "'") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("From_Date").Text = "'" & Format(report_fromdate, "dd/MM/yyyy") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("To_Date").Text = "'" & Format(report_todate, "dd/MM/yyyy") & "'"
+                    objRptDocument.DataDefinition.FormulaFields.Item("RateList_Name").Text = "'" & FormulaEscape(Request.QueryString("RateList_Name"), "'") & "'"
 
 
                     sb_query.Append("{Rpt_MatLabLibRate.user_Name} = '" & FormulaEscape(CStr(Session("username")), "'") & "'")
@@ -405,19 +405,19 @@ Public Class EngineeringReportViewer
 
 
                 Case "BalanceCost"
-                    If trace.GetParam("hostname", "") IsNot Nothing Then hostname = trace.GetParam("hostname", "")
-                    If trace.GetParam("login_name", "") IsNot Nothing Then login_name = trace.GetParam("login_name", "")
-                    If trace.GetParam("Projectno", "") IsNot Nothing Then strProjectno = trace.GetParam("Projectno", "")
+                    If objUrlMessage.GetParam("hostname", "") IsNot Nothing Then hostname = objUrlMessage.GetParam("hostname", "")
+                    If objUrlMessage.GetParam("login_name", "") IsNot Nothing Then login_name = objUrlMessage.GetParam("login_name", "")
+                    If objUrlMessage.GetParam("Projectno", "") IsNot Nothing Then strProjectno = objUrlMessage.GetParam("Projectno", "")
 
                     strReportName = "BalanceCost.rpt"
                     strpath = ReportCall(strReportName)
-                    dsngRptDoc.Load(strpath)
+                    objRptDocument.Load(strpath)
 
 
             End Select
         End If
-        dsngRptDoc.RecordSelectionFormula = sb_query.ToString
-        ShowReport(dsngRptDoc)
+        objRptDocument.RecordSelectionFormula = sb_query.ToString
+        ShowReport(objRptDocument)
     End Sub
     Protected Sub ReportViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try

@@ -60,12 +60,12 @@ Partial Class ReportViewer
         Dim builder As New System.Text.StringBuilder()
         Dim Login_Name As String
         Login_Name = Session("username")
-        Dim sqt As String
+        Dim strQuote As String
         Dim strFromDate As String
         Dim strTodate As String
         Dim FromDate As Date
         Dim ToDate As Date
-        sqt = """"
+        strQuote = """"
         Dim FileName As String = ""
 
         strFromDate = ""
@@ -148,7 +148,7 @@ Partial Class ReportViewer
 
                     ReportPath = Services.ReportCall(ReportName)
                     rptDoc.Load(ReportPath)
-                    builder.Append("{TASK.Tree_Id} like " & sqt & Replace(Request.QueryString("Pattern").ToString().Trim, sqt, sqt & sqt) & "*" & sqt & "")
+                    builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(Request.QueryString("Pattern").ToString().Trim, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                     If Not Request.QueryString("FromDate") Is Nothing Then
                         strFromDate = Request.QueryString("FromDate").ToString()
                     End If
@@ -187,7 +187,7 @@ Partial Class ReportViewer
                             ReportName = "MatReqProjectwise.rpt"
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
-                            builder.Append("{TASK.Tree_Id} like " & sqt & Replace(Request.QueryString("Pattern").ToString().Trim, sqt, sqt & sqt) & "*" & sqt & "")
+                            builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(Request.QueryString("Pattern").ToString().Trim, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             If Not Request.QueryString("Report_FromDate") Is Nothing Then
                                 strFromDate = Request.QueryString("Report_FromDate").ToString()
                             End If
@@ -238,7 +238,7 @@ Partial Class ReportViewer
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
-                            builder.Append("{V_MatReqCategoryWise.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
+                            builder.Append("{V_MatReqCategoryWise.Tree_Id} like " & strQuote & Replace(strTreeID, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
 
                         Case 10, 2
@@ -246,7 +246,7 @@ Partial Class ReportViewer
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
-                            builder.Append("{TASK.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
+                            builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(strTreeID, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
 
                         Case 11, 3
@@ -254,7 +254,7 @@ Partial Class ReportViewer
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
-                            builder.Append("{TASK.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
+                            builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(strTreeID, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
                         Case 12, 4
                             ReportName = "LabCostBreakUp.rpt"
@@ -262,7 +262,7 @@ Partial Class ReportViewer
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
                             rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & strTaskName.ToString().Trim() & "'"
-                            builder.Append("{TASK.Tree_Id} like " & sqt & Replace(strTreeID, sqt, sqt & sqt) & "*" & sqt & "")
+                            builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(strTreeID, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
                     End Select
                 Case "VarianceReport"

@@ -1083,13 +1083,13 @@ Partial Class Master_Library_EquipmentLibrary
         rptManager = "EquipmentLibrary"
         Dim objExportExcelResponse As New ExportExcelResponse
         Try
-            Dim menu_DL As New TaskDL
+            Dim objTaskDL As New TaskDL
             Dim ExportExcelFileList As New List(Of HighriseEntityFramework.ExportExcelFileList)
             Dim strErrorMsg As String = ""
             Dim IsFileCreated As Boolean = False
             Dim PageIndex As Integer = 1
             Dim ds As DataSet = New DataSet()
-            ds = menu_DL.SP_ExportEngineeringLibrary_Reports(CInt(ddlLibrary.SelectedItem.Value), strTreeId, PageIndex, "HighriseReports..SP_ENGG_ExpRpt_EqpLib")
+            ds = objTaskDL.SP_ExportEngineeringLibrary_Reports(CInt(ddlLibrary.SelectedItem.Value), strTreeId, PageIndex, "HighriseReports..SP_ENGG_ExpRpt_EqpLib")
             If ds.Tables(2) IsNot Nothing AndAlso ds.Tables(2).Rows.Count > 0 Then
                 Dim totalpages As Integer = CInt(ds.Tables(0).Rows(0)("Total_Pages").ToString())
                 Dim exportExcel As New HighriseEntityFramework.ExportExcelFileList()
@@ -1113,7 +1113,7 @@ Partial Class Master_Library_EquipmentLibrary
 
                     For PageIndex = 0 To totalpages - 1
                         exportExcel = New HighriseEntityFramework.ExportExcelFileList()
-                        ds = menu_DL.SP_ExportEngineeringLibrary_Reports(CInt(ddlLibrary.SelectedItem.Value), strTreeId, PageIndex + 1, "HighriseReports..SP_ENGG_ExpRpt_EqpLib")
+                        ds = objTaskDL.SP_ExportEngineeringLibrary_Reports(CInt(ddlLibrary.SelectedItem.Value), strTreeId, PageIndex + 1, "HighriseReports..SP_ENGG_ExpRpt_EqpLib")
                         arrndat = CustomSpreadsheetService.CreateExcelDocument(ds, ds.Tables(0).Rows(0)("ReportFileName").ToString() & NowString & "_" & (PageIndex + 1).ToString("D5"), ds.Tables(0).Rows(0)("LogoFilePath").ToString())
 
                         If arrndat(0) = True Then

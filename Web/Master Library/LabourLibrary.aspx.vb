@@ -1372,11 +1372,11 @@ Public Class LabourLibrary
     <WebMethod(EnableSession:=True)>
     Public Shared Function GetControlsList(PageNo As String) As String
 
-        Dim objNVP As New LabourLibraryBL()
+        Dim objLabourLibraryBL As New LabourLibraryBL()
         Dim dt As DataTable
         ' Val takes the leading number of the text, for example "12" gives 12 and non-numeric text
         ' gives 0.
-        dt = objNVP.GetControlsList(Val(PageNo), SessionManager.GUID)
+        dt = objLabourLibraryBL.GetControlsList(Val(PageNo), SessionManager.GUID)
         Return JsonConvert.SerializeObject(dt)
     End Function
 
@@ -1390,7 +1390,7 @@ Public Class LabourLibrary
         ' these classes.
         Dim objPageControls = ser.ConvertToType(Of PageControlsList)(objControls)
         Dim dt As New DataTable
-        Dim objNVP As New LabourLibraryBL
+        Dim objLabourLibraryBL As New LabourLibraryBL
         dt.Columns.AddRange(New DataColumn() {
                 New DataColumn("CId", GetType(Integer)),
                 New DataColumn("IsMandatory", GetType(Boolean))
@@ -1400,7 +1400,7 @@ Public Class LabourLibrary
 
         Next
 
-        Dim i As Integer = objNVP.SaveControls(dt, SessionManager.GUID)
+        Dim i As Integer = objLabourLibraryBL.SaveControls(dt, SessionManager.GUID)
         ' Reports True only when the business layer returns a count above 0.
         If i > 0 Then
             bool = True

@@ -196,11 +196,11 @@ Partial Class Master_Library_MaterialLibraryCopy
     End Sub
     Private Sub PopulateTreeview_LibraryWise(ByVal intLibraryNo As Integer, Optional ByVal objParentNode As TreeNode = Nothing, _
                               Optional ByVal intParentNodeNo As Integer = 0, Optional ByVal strSearchNodeTreeID As String = "-1")
-        Dim objPurchaseOrderBL As New BusinessLogicLayer.MaterialLibraryBL
+        Dim objMaterialLibraryBL As New BusinessLogicLayer.MaterialLibraryBL
         Dim objMaterialLibrary As List(Of HighriseEntityFramework.MaterialLibrary)
         SearchMaterialPopUp.AutoExtenderContextKey = intLibraryNo
         objMaterialLibrary = Nothing
-        objMaterialLibrary = objPurchaseOrderBL.GetMaterialListLibraryWise(intLibraryNo, intParentNodeNo)
+        objMaterialLibrary = objMaterialLibraryBL.GetMaterialListLibraryWise(intLibraryNo, intParentNodeNo)
 
         tvw.PopulateHighriseEngineeringTreeview(UCHighriseEngineeringTreeview.TreeviewType.MaterialLibrary, _
                                              objMaterialLibrary, "~\Images\Material-Group.png", "~\Images\Material.png", _
@@ -1691,15 +1691,15 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             If Not objTemp.Tables(2) Is Nothing AndAlso objTemp.Tables(2).Rows.Count > 0 Then
                 Dim totalPages As Integer = objTemp.Tables(0).Rows(0)("Total_Pages").ToString()
-                Dim objPageNumber As New HighriseEntityFramework.ExportExcelFileList
+                Dim objExportFile As New HighriseEntityFramework.ExportExcelFileList
                 Dim objRes As New ArrayList
                 If totalPages = 1 Then
 
                     objRes = CustomSpreadsheetService.CreateExcelDocument(objTemp, intPageNumber.ToString() & objTemp.Tables(0).Rows(0)("ReportFileName").ToString(), objTemp.Tables(0).Rows(0)("LogoFilePath").ToString())
                     If objRes(0) = True Then
                         blnIsReportCreated = True
-                        objPageNumber.FileNmae = "Temp/" & objRes(1)
-                        objList.Add(objPageNumber)
+                        objExportFile.FileNmae = "Temp/" & objRes(1)
+                        objList.Add(objExportFile)
                     Else
                         blnIsReportCreated = False
                         strMsg = objRes(2)
@@ -1707,14 +1707,14 @@ Partial Class Master_Library_MaterialLibraryCopy
                     End If
                 Else
                     For intPageNumber = 0 To totalPages - 1
-                        objPageNumber = New HighriseEntityFramework.ExportExcelFileList
+                        objExportFile = New HighriseEntityFramework.ExportExcelFileList
                         objTemp = objTaskDL.SP_ExportEngineeringLibrary_Reports(intLibNo, TreeviewId, intPageNumber + 1, "HighriseReports..SP_ENGG_ExpRpt_MatLib")
                         objRes = CustomSpreadsheetService.CreateExcelDocument(objTemp, (intPageNumber + 1).ToString() & objTemp.Tables(0).Rows(0)("ReportFileName").ToString(), objTemp.Tables(0).Rows(0)("LogoFilePath").ToString())
 
                         If objRes(0) = True Then
                             blnIsReportCreated = True
-                            objPageNumber.FileNmae = "Temp/" & objRes(1)
-                            objList.Add(objPageNumber)
+                            objExportFile.FileNmae = "Temp/" & objRes(1)
+                            objList.Add(objExportFile)
                         Else
                             blnIsReportCreated = False
                             strMsg = objRes(2)

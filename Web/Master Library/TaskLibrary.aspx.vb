@@ -1063,7 +1063,7 @@ Public Partial Class Master_Library_TaskLibrary
             Dim arrNodeText(), arrNodeValue1() As String
             Dim dtQCDet As New DataTable
             Dim strSearchNodeTreeID As String = ""
-            Dim strIRN As String
+            Dim strNodeName As String
             Dim strName As String
 
             ' ViewState("SaveRecord_MatTree") is set just around the rebuild in
@@ -1084,10 +1084,10 @@ Public Partial Class Master_Library_TaskLibrary
                     arrNodeText = strText.Split("-")
                     ' Node text holds HTML entities, so decoding turns "&amp;" into "&". The name
                     ' is the part before the first "-".
-                    strIRN = Net.WebUtility.HtmlDecode(arrNodeText(0))
+                    strNodeName = Net.WebUtility.HtmlDecode(arrNodeText(0))
                     ' A new pick starts with an empty specification.
                     txtSpecification.Text = ""
-                    txtName.Text = strIRN
+                    txtName.Text = strNodeName
                     hdnSelectedNodeNo.Value = intNodeNo
                     hdnNodeValuePath.Value = objSelectedNode.ValuePath
                     hdnChildCount.Value = objSelectedNode.ChildNodes.Count

@@ -345,11 +345,11 @@ Partial Class QC_QualityCheckBrowse
     Public Shared Function GetQCBrowse_QcList(ProjectId As Integer) As Object
 
 
-        Dim objBALQcTrigger As New BusinessLogicLayer.QualityCheckBrowseBL
+        Dim objQualityCheckBrowseBL As New BusinessLogicLayer.QualityCheckBrowseBL
         Dim dtQcList As New DataTable
         Dim strJSon As String
         Dim objJSon As Object
-        dtQcList = objBALQcTrigger.GetQCBrowse_QcList(ProjectId)
+        dtQcList = objQualityCheckBrowseBL.GetQCBrowse_QcList(ProjectId)
         strJSon = Newtonsoft.Json.JsonConvert.SerializeObject(dtQcList)
         objJSon = strJSon
         Return objJSon
@@ -361,11 +361,11 @@ Partial Class QC_QualityCheckBrowse
     Public Shared Function GetQCBrowse_SpotList(ProjectId As Integer) As Object
 
 
-        Dim objBALQcTrigger As New BusinessLogicLayer.QualityCheckBrowseBL
+        Dim objQualityCheckBrowseBL As New BusinessLogicLayer.QualityCheckBrowseBL
         Dim dtSpotList As New DataTable
         Dim strJSon As String
         Dim objJSon As Object
-        dtSpotList = objBALQcTrigger.GetQCBrowse_SpotList(ProjectId)
+        dtSpotList = objQualityCheckBrowseBL.GetQCBrowse_SpotList(ProjectId)
         strJSon = Newtonsoft.Json.JsonConvert.SerializeObject(dtSpotList)
         objJSon = strJSon
         Return objJSon
@@ -376,11 +376,11 @@ Partial Class QC_QualityCheckBrowse
     Public Shared Function GetQcBrowse_TaskCategory(ProjectId As Integer, TriggerType As Integer, Type As Integer) As Object
 
 
-        Dim objBALQcTrigger As New BusinessLogicLayer.QualityCheckBrowseBL
+        Dim objQualityCheckBrowseBL As New BusinessLogicLayer.QualityCheckBrowseBL
         Dim dtTaskCategory As New DataTable
         Dim strJSon As String
         Dim objJSon As Object
-        dtTaskCategory = objBALQcTrigger.GetQcBrowse_TaskCategory(ProjectId, TriggerType, Type)
+        dtTaskCategory = objQualityCheckBrowseBL.GetQcBrowse_TaskCategory(ProjectId, TriggerType, Type)
         strJSon = Newtonsoft.Json.JsonConvert.SerializeObject(dtTaskCategory)
         objJSon = strJSon
         Return objJSon
@@ -392,11 +392,11 @@ Partial Class QC_QualityCheckBrowse
     Public Shared Function GetQcBrowse_TaskLibByCategory(Category As Integer, Type As Integer, ProjectId As Integer) As Object
 
 
-        Dim objBALQcTrigger As New BusinessLogicLayer.QualityCheckBrowseBL
+        Dim objQualityCheckBrowseBL As New BusinessLogicLayer.QualityCheckBrowseBL
         Dim dtTaskCategory As New DataTable
         Dim strJSon As String
         Dim objJSon As Object
-        dtTaskCategory = objBALQcTrigger.GetQcBrowse_TaskLibByCategory(Category, Type, ProjectId)
+        dtTaskCategory = objQualityCheckBrowseBL.GetQcBrowse_TaskLibByCategory(Category, Type, ProjectId)
         strJSon = Newtonsoft.Json.JsonConvert.SerializeObject(dtTaskCategory)
         objJSon = strJSon
         Return objJSon

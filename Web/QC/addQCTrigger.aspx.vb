@@ -539,49 +539,49 @@ Public Class QC_addQCTrigger
                     Dim lblExpiryDays As Label = DirectCast(grrow.FindControl("lblExpiryDays"), Label)
                     Dim hdQcTriggerType As HiddenField = DirectCast(grrow.FindControl("hdQCT_Type_No"), HiddenField)
                     If hdTaskno.Value > 0 Then
-                        Dim lstmqc As New HighriseEntityFramework.ManualQualityCheck
+                        Dim objManualQualityCheck As New HighriseEntityFramework.ManualQualityCheck
                         Dim ctxQcTrigger As New QcTriggerBL
-                        lstmqc.QC_Id = 0
-                        lstmqc.QCT_Id = hdQCT_Id.Value
+                        objManualQualityCheck.QC_Id = 0
+                        objManualQualityCheck.QCT_Id = hdQCT_Id.Value
                         ' Minute precision; seconds are dropped.
-                        lstmqc.QC_Date = Convert.ToDateTime(Date.Now).ToString("yyyy/MM/dd HH:mm")
+                        objManualQualityCheck.QC_Date = Convert.ToDateTime(Date.Now).ToString("yyyy/MM/dd HH:mm")
                         ' Joins the task and spot list names. For example, "Plaster" and "Wall"
                         ' give "Plaster_Wall".
-                        lstmqc.QC_Name = lbltasknm.Text & "_" & lblSpotListName.Text
-                        lstmqc.QC_Desc = txtRemark.Text
-                        lstmqc.Trigger_Type = 2 'Auto-2   Manual-1
-                        lstmqc.Project_Id = hdProjectId.Value
-                        lstmqc.QC_Type_No = hdQcTriggerType.Value
-                        lstmqc.QC_Type_RefNo = hdTaskno.Value
-                        lstmqc.QC_Type_Id = hdQCT_Type_Id.Value
-                        lstmqc.Ref_Type = 0
-                        lstmqc.Ref_Id = hdQCT_Type_Id.Value
-                        lstmqc.QCItem_Id = hdManualQCItemId.Value
-                        lstmqc.SpotItem_Id = hdManualSpotItemId.Value
-                        lstmqc.Description = txtRemark.Text
-                        lstmqc.Observation = txtRemark.Text
-                        lstmqc.AssignTo_CheckUCatId = hdCheckedBy.Value
-                        lstmqc.Check_Remark = txtRemark.Text
-                        lstmqc.Check_QC_Status_Id = 0
-                        lstmqc.Check_User_Name = Session("Username").ToString()
-                        lstmqc.Check_Host_Name = Session("CompName").ToString()
+                        objManualQualityCheck.QC_Name = lbltasknm.Text & "_" & lblSpotListName.Text
+                        objManualQualityCheck.QC_Desc = txtRemark.Text
+                        objManualQualityCheck.Trigger_Type = 2 'Auto-2   Manual-1
+                        objManualQualityCheck.Project_Id = hdProjectId.Value
+                        objManualQualityCheck.QC_Type_No = hdQcTriggerType.Value
+                        objManualQualityCheck.QC_Type_RefNo = hdTaskno.Value
+                        objManualQualityCheck.QC_Type_Id = hdQCT_Type_Id.Value
+                        objManualQualityCheck.Ref_Type = 0
+                        objManualQualityCheck.Ref_Id = hdQCT_Type_Id.Value
+                        objManualQualityCheck.QCItem_Id = hdManualQCItemId.Value
+                        objManualQualityCheck.SpotItem_Id = hdManualSpotItemId.Value
+                        objManualQualityCheck.Description = txtRemark.Text
+                        objManualQualityCheck.Observation = txtRemark.Text
+                        objManualQualityCheck.AssignTo_CheckUCatId = hdCheckedBy.Value
+                        objManualQualityCheck.Check_Remark = txtRemark.Text
+                        objManualQualityCheck.Check_QC_Status_Id = 0
+                        objManualQualityCheck.Check_User_Name = Session("Username").ToString()
+                        objManualQualityCheck.Check_Host_Name = Session("CompName").ToString()
 
-                        lstmqc.AssignTo_AppUCatId = hdApprovedBy.Value
-                        lstmqc.Approve_Remark = String.Empty
-                        lstmqc.Approve_QC_Status_Id = 0
-                        lstmqc.Approve_User_Name = Session("Username").ToString()
-                        lstmqc.Approve_Host_Name = Session("CompName").ToString()
+                        objManualQualityCheck.AssignTo_AppUCatId = hdApprovedBy.Value
+                        objManualQualityCheck.Approve_Remark = String.Empty
+                        objManualQualityCheck.Approve_QC_Status_Id = 0
+                        objManualQualityCheck.Approve_User_Name = Session("Username").ToString()
+                        objManualQualityCheck.Approve_Host_Name = Session("CompName").ToString()
 
-                        lstmqc.Party_Id = 0
-                        lstmqc.PO_WO_No = 0
-                        lstmqc.Debit_Amount = 0
+                        objManualQualityCheck.Party_Id = 0
+                        objManualQualityCheck.PO_WO_No = 0
+                        objManualQualityCheck.Debit_Amount = 0
                         ' Due_Date and Expiry_Date receive day counts from the row labels, not
                         ' dates. A blank or non-numeric label throws.
-                        lstmqc.Due_Date = CInt(lblDueDays.Text)
-                        lstmqc.Expiry_Date = CInt(lblExpiryDays.Text)
-                        lstmqc.Status = 0
+                        objManualQualityCheck.Due_Date = CInt(lblDueDays.Text)
+                        objManualQualityCheck.Expiry_Date = CInt(lblExpiryDays.Text)
+                        objManualQualityCheck.Status = 0
 
-                        ctxQcTrigger.QualityCheckInsert(lstmqc, SessionManager.GUID, Session("Username").ToString(), Session("CompName").ToString())
+                        ctxQcTrigger.QualityCheckInsert(objManualQualityCheck, SessionManager.GUID, Session("Username").ToString(), Session("CompName").ToString())
                         chkrow = 1
                     Else
                         strRegisterClientScript = strRegisterClientScript & "MsgBox('error', 'Please select task');"

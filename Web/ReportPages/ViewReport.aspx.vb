@@ -72,7 +72,7 @@ Public Class ViewReport
         Dim strHostName As String
         Dim strUsername As String = Session("username")
         Dim strProjectName, strReportPath, strReportName, strSelectedItem As String
-        Dim qo As String = """"
+        Dim strQuote As String = """"
         Dim dblBuiltUpArea As Double
         Dim strTaskname As String
         Dim strTreeIDForSQL As String
@@ -141,7 +141,7 @@ Public Class ViewReport
                     strReportPath = Server.MapPath("~/Reports/" & strReportName)
                     rptDoc.Load(strReportPath)
 
-                    strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & dictData.Item("Pattern") & "*" & qo & "")
+                    strSelectionFormula.Append("{TASK.Tree_Id} like " & strQuote & dictData.Item("Pattern") & "*" & strQuote & "")
 
                 Case "MIS"
                     intId = Convert.ToInt32(dictData.Item("ReportId"))
@@ -176,21 +176,21 @@ Public Class ViewReport
                             strReportPath = Server.MapPath("~/Reports/MatConsumptionBuiltUpAreawise.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
-                            strSelectionFormula.Append("{V_MatReqCategoryWise.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
+                            strSelectionFormula.Append("{V_MatReqCategoryWise.Tree_Id} like " & strQuote & strTreeIDForSQL & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 2
                             strReportPath = Server.MapPath("~/Reports/MatCostBreakUp1.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
-                            strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
+                            strSelectionFormula.Append("{TASK.Tree_Id} like " & strQuote & strTreeIDForSQL & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 3
                             strReportPath = Server.MapPath("~/Reports/TaskCostBreakUp.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
-                            strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
+                            strSelectionFormula.Append("{TASK.Tree_Id} like " & strQuote & strTreeIDForSQL & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
 
                         Case 4
@@ -198,7 +198,7 @@ Public Class ViewReport
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
                             rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & strTaskname.ToString.Trim & "'"
-                            strSelectionFormula.Append("{TASK.Tree_Id} like " & qo & strTreeIDForSQL & "*" & qo & "")
+                            strSelectionFormula.Append("{TASK.Tree_Id} like " & strQuote & strTreeIDForSQL & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
                     End Select
 

@@ -58,9 +58,9 @@ Partial Class Transactions_EstimateVersionBrowse_
                 Dim intLibnoforProject As Integer
                 intLibnoforProject = objTaskbl.GetLibraryNoForProject(ddlProject.SelectedItem.Value, SessionManager.GUID)
                 hdLibNo.Value = intLibnoforProject
-                Dim hg As String
-                hg = intLibnoforProject & "."
-                Me.ViewState("TreeId") = hg.ToString.Trim
+                Dim strTreeId As String
+                strTreeId = intLibnoforProject & "."
+                Me.ViewState("TreeId") = strTreeId.ToString.Trim
             End If
 
             If (rdbtnSelect.SelectedValue = 0) Then
@@ -842,14 +842,14 @@ Partial Class Transactions_EstimateVersionBrowse_
                 Next
                 dict.Add("ParentId", Parent.ToString())
 
-                Dim S1 As String
-                Dim T1ID1 As Integer
-                Dim T1ID2 As Integer
+                Dim strTreeId As String
+                Dim intDotCount As Integer
+                Dim intLevelId As Integer
 
-                S1 = dRow("Tree_id").ToString()
-                T1ID1 = S1.Split(".").Length - 1
-                T1ID2 = T1ID1 - 1
-                dict.Add("LevelId", T1ID2.ToString())
+                strTreeId = dRow("Tree_id").ToString()
+                intDotCount = strTreeId.Split(".").Length - 1
+                intLevelId = intDotCount - 1
+                dict.Add("LevelId", intLevelId.ToString())
                 rows.Add(dict)
             Next
         ElseIf (Parent <> 0) Then
@@ -890,14 +890,14 @@ Partial Class Transactions_EstimateVersionBrowse_
                 Next
                 dict.Add("ParentId", Parent.ToString())
 
-                Dim S1 As String
-                Dim T1ID1 As Integer
-                Dim T1ID2 As Integer
+                Dim strTreeId As String
+                Dim intDotCount As Integer
+                Dim intLevelId As Integer
 
-                S1 = dRow("Tree_id").ToString()
-                T1ID1 = S1.Split(".").Length - 1
-                T1ID2 = T1ID1 - 1
-                dict.Add("LevelId", T1ID2.ToString())
+                strTreeId = dRow("Tree_id").ToString()
+                intDotCount = strTreeId.Split(".").Length - 1
+                intLevelId = intDotCount - 1
+                dict.Add("LevelId", intLevelId.ToString())
                 rows.Add(dict)
             Next
         End If
@@ -918,27 +918,27 @@ Partial Class Transactions_EstimateVersionBrowse_
     End Function
 
     Private Shared Function GetImage(ByVal NodeTpe As String, ByVal Status As String) As String
-        Dim stra As String = ""
+        Dim strImageUrl As String = ""
 
         If NodeTpe = "Group" Then
-            stra = "http://webhost.example/ProjectApp/Images/Task-group.png"
+            strImageUrl = "http://webhost.example/ProjectApp/Images/Task-group.png"
         Else
             Select Case (Status)
                 Case "1"
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Tentative.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Tentative.png"
                 Case "2"
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Normal.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Normal.png"
                 Case "3"
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Confirm.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Confirm.png"
                 Case "4"
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Started.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Started.png"
                 Case "5"
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Completed.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Completed.png"
                 Case Else
-                    stra = "http://webhost.example/ProjectApp/Images/Task-Tentative.png"
+                    strImageUrl = "http://webhost.example/ProjectApp/Images/Task-Tentative.png"
             End Select
         End If
-        Return stra
+        Return strImageUrl
     End Function
     Public Shared Function DataTableToJSONWithJavaScriptSerializer(ByVal table As DataTable) As String
         Dim jsSerializer As New JavaScriptSerializer()

@@ -56,11 +56,11 @@ Partial Class Transactions_MSPInterface
         If ddlProject.SelectedItem IsNot Nothing Then
             PopulateTreeview(CInt(ddlProject.SelectedItem.Value))
         End If
-        Dim MSPXMLServer3 As DataSet
+        Dim dsMspXmlPath As DataSet
         Dim obj As DocumentManagementService.DocumentManagementService = New DocumentManagementService.DocumentManagementService()
-        MSPXMLServer3 = obj.GetDocumentPath(21, SessionManager.GUID)
-        If MSPXMLServer3.Tables(0).Rows.Count > 0 Then
-            hdMSPXMLServerPath.Value = MSPXMLServer3.Tables(0).Rows(0).Item(2)
+        dsMspXmlPath = obj.GetDocumentPath(21, SessionManager.GUID)
+        If dsMspXmlPath.Tables(0).Rows.Count > 0 Then
+            hdMSPXMLServerPath.Value = dsMspXmlPath.Tables(0).Rows(0).Item(2)
         End If
         txtTaskName.Text = "ALL"
         hdTaskName.Value = "ALL"
@@ -1152,20 +1152,20 @@ Partial Class Transactions_MSPInterface
             If rightResult = False Then
                 Exit Sub
             End If
-            Dim daaddpred As DataTable
-            daaddpred = objMSPBL.GetScheduleforMSPUpdate(hdTreeId.Value.ToString().Trim())
-            If daaddpred.Rows.Count <> 0 Then
-                For Each NewAddPred As DataRow In daaddpred.Rows
+            Dim dtMspSchedule As DataTable
+            dtMspSchedule = objMSPBL.GetScheduleforMSPUpdate(hdTreeId.Value.ToString().Trim())
+            If dtMspSchedule.Rows.Count <> 0 Then
+                For Each drMspSchedule As DataRow In dtMspSchedule.Rows
 
                     Dim Per As Double
-                    If NewAddPred("VOLOFWORK") > 0 Then
-                        Per = (NewAddPred("WC") / NewAddPred("VOLOFWORK")) * 100
+                    If drMspSchedule("VOLOFWORK") > 0 Then
+                        Per = (drMspSchedule("WC") / drMspSchedule("VOLOFWORK")) * 100
                     Else
                         Per = 0
                     End If
 
                     Dim Day As Double
-                    Day = NewAddPred("DaysReqd") * Per
+                    Day = drMspSchedule("DaysReqd") * Per
 
                     Dim duration As Long
                     Dim Hour As Long
@@ -1239,7 +1239,7 @@ Partial Class Transactions_MSPInterface
 
                     Dim tmpCount As Integer = 0
                     For indexLoop = 0 To UBound(intAttributeValue)
-                        If intAttributeValue(indexLoop) = NewAddPred("TaskNo") Then
+                        If intAttributeValue(indexLoop) = drMspSchedule("TaskNo") Then
                             'This is the index of extended attribute where its value equals to tasknumber.
                             intTask = intTaskUID(indexLoop)
 
@@ -1259,12 +1259,12 @@ Partial Class Transactions_MSPInterface
 
                                     xnode1 = xn1.ChildNodes
                                     LoopIndex = 0
-                                    Schedule_Date = Convert.ToDateTime(NewAddPred("actualstart_date"))
+                                    Schedule_Date = Convert.ToDateTime(drMspSchedule("actualstart_date"))
                                     ScheduleDate = (Schedule_Date).ToString("dd/MM/yyyy")
 
-                                    If ((Not (IsDBNull(NewAddPred("Completion_date"))) And (NewAddPred("Completion_date").ToString() <> " "))) Then
+                                    If ((Not (IsDBNull(drMspSchedule("Completion_date"))) And (drMspSchedule("Completion_date").ToString() <> " "))) Then
                                         Dim kkVarIndex As Integer
-                                        For kkVarIndex = 0 To CInt(DateDiff("d", NewAddPred("actualstart_date"), NewAddPred("Completion_date")))
+                                        For kkVarIndex = 0 To CInt(DateDiff("d", drMspSchedule("actualstart_date"), drMspSchedule("Completion_date")))
                                             For tmpCount = 0 To UBound(tmpDaysPresent)
                                                 If tmpDaysPresent(tmpCount, 0) = DatePart(DateInterval.Weekday, ScheduleDate) And tmpDaysPresent(tmpCount, 1) = 1 Then
                                                     LoopIndex = LoopIndex + 1
@@ -1284,30 +1284,30 @@ Partial Class Transactions_MSPInterface
                                         ElseIf xn2.Name = "Duration" And LoopIndex > 0 Then
                                             xn2.InnerText = "PT" & Val(LoopIndex) * 8 & "H0M0S"
                                         ElseIf xn2.Name = "EarlyFinish" Then
-                                            If NewAddPred("is_Completed") = 1 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                xn2.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd") & "T17:00:00"
+                                            If drMspSchedule("is_Completed") = 1 And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                xn2.InnerText = Format(drMspSchedule("Completion_date"), "yyyy-MM-dd") & "T17:00:00"
 
                                             End If
                                         ElseIf xn2.Name = "LateFinish" Then
-                                            If NewAddPred("is_Completed") = 1 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                xn2.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd") & "T17:00:00"
+                                            If drMspSchedule("is_Completed") = 1 And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                xn2.InnerText = Format(drMspSchedule("Completion_date"), "yyyy-MM-dd") & "T17:00:00"
                                             End If
                                         ElseIf xn2.Name = "OvertimeWork" Then
                                             Dim firstNode11 As XmlNode
                                             firstNode11 = xn2.NextSibling
                                             If xn2.NextSibling.Name = "ActualStart" Then
-                                                If NewAddPred("Status") = 4 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                    xn2.NextSibling.InnerText = Format(NewAddPred("actualstart_date"), "yyyy-MM-dd")
+                                                If drMspSchedule("Status") = 4 And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                    xn2.NextSibling.InnerText = Format(drMspSchedule("actualstart_date"), "yyyy-MM-dd")
                                                 End If
 
                                             Else
 
-                                                If NewAddPred("Status") = 4 Then
+                                                If drMspSchedule("Status") = 4 Then
                                                     Dim newxn2 As XmlElement
                                                     newxn2 = xDoc.CreateElement("ActualStart", xDoc.DocumentElement.NamespaceURI)
 
-                                                    If NewAddPred("is_started") = "Y" And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                        newxn2.InnerText = Format(NewAddPred("actualstart_date"), "yyyy-MM-dd")
+                                                    If drMspSchedule("is_started") = "Y" And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                        newxn2.InnerText = Format(drMspSchedule("actualstart_date"), "yyyy-MM-dd")
                                                     Else
                                                         newxn2.InnerText = ""
                                                     End If
@@ -1318,8 +1318,8 @@ Partial Class Transactions_MSPInterface
                                             End If
                                         ElseIf xn2.Name = "ActualFinish" Then
 
-                                            If Not IsDBNull(NewAddPred("Completion_date")) = True And NewAddPred("Status") = 5 Then
-                                                If (Format(NewAddPred("Completion_date"), "yyyy-MM-dd") <> "1900-01-01") Then
+                                            If Not IsDBNull(drMspSchedule("Completion_date")) = True And drMspSchedule("Status") = 5 Then
+                                                If (Format(drMspSchedule("Completion_date"), "yyyy-MM-dd") <> "1900-01-01") Then
                                                     Dim firstNode11 As XmlNode
                                                     firstNode11 = xn2.NextSibling
                                                     If xn2.NextSibling.Name = "ActualDuration" Then
@@ -1334,16 +1334,16 @@ Partial Class Transactions_MSPInterface
 
 
                                             If xn2.NextSibling.Name = "ActualFinish" Then
-                                                If NewAddPred("Status") = 5 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                    xn2.NextSibling.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd")
+                                                If drMspSchedule("Status") = 5 And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                    xn2.NextSibling.InnerText = Format(drMspSchedule("Completion_date"), "yyyy-MM-dd")
                                                 End If
                                             Else
-                                                If NewAddPred("Status") = 5 Then
+                                                If drMspSchedule("Status") = 5 Then
                                                     Dim newxn2 As XmlElement
                                                     newxn2 = xDoc.CreateElement("ActualFinish", xDoc.DocumentElement.NamespaceURI)
 
-                                                    If NewAddPred("is_started") = "Y" And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                        newxn2.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd")
+                                                    If drMspSchedule("is_started") = "Y" And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                        newxn2.InnerText = Format(drMspSchedule("Completion_date"), "yyyy-MM-dd")
                                                     Else
                                                         newxn2.InnerText = ""
                                                     End If
@@ -1371,15 +1371,15 @@ Partial Class Transactions_MSPInterface
                                         ElseIf xn2.Name = "Start" Then
                                             'ADD Field to update MSP for Start date
 
-                                            If NewAddPred("is_started") = "Y" And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                xn2.InnerText = Format(NewAddPred("actualstart_date"), "yyyy-MM-dd")
+                                            If drMspSchedule("is_started") = "Y" And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                xn2.InnerText = Format(drMspSchedule("actualstart_date"), "yyyy-MM-dd")
                                             Else
                                                 xn2.InnerText = ""
                                             End If
 
                                             If xn2.NextSibling.Name = "Finish" Then
-                                                If NewAddPred("is_Completed") = 1 And NewAddPred("TaskNo") = intAttributeValue(indexLoop) Then
-                                                    xn2.NextSibling.InnerText = Format(NewAddPred("Completion_date"), "yyyy-MM-dd")
+                                                If drMspSchedule("is_Completed") = 1 And drMspSchedule("TaskNo") = intAttributeValue(indexLoop) Then
+                                                    xn2.NextSibling.InnerText = Format(drMspSchedule("Completion_date"), "yyyy-MM-dd")
                                                 End If
 
                                             End If

@@ -42,8 +42,8 @@ Partial Class Transactions_ProjectSchedule
     ''' <remarks></remarks>
     Private Sub FillProjectList()
         Dim dt As New DataTable
-        Dim bp As New BusinessLogicLayer.ProjectBL
-        dt = bp.GetProjectList("", SessionManager.GUID, Me.Session("UserId").ToString)
+        Dim objProjectBL As New BusinessLogicLayer.ProjectBL
+        dt = objProjectBL.GetProjectList("", SessionManager.GUID, Me.Session("UserId").ToString)
         If Not IsNothing(dt) Then
             If dt.Rows.Count > 0 Then
                 ' Clearing first keeps the list from doubling if this runs again. When the query

@@ -435,8 +435,8 @@ Partial Class Transactions_PurchaseControl
             ddlLibrary.SelectedItem.Value = 0
         End If
         Dim intLibraryNo As Integer = CInt(ddlLibrary.SelectedItem.Value)
-        Dim objLibraryMngBl As New BusinessLogicLayer.PurchaseControlBL
-        DtblProject = objLibraryMngBl.GetProjectList(intLibraryNo, "", Session("UserId"), SessionManager.GUID)
+        Dim objPurchaseControlBL As New BusinessLogicLayer.PurchaseControlBL
+        DtblProject = objPurchaseControlBL.GetProjectList(intLibraryNo, "", Session("UserId"), SessionManager.GUID)
         If DtblProject.Rows.Count > 0 Then
             ddlProject.DataSource = DtblProject
             ddlProject.DataTextField = DtblProject.Columns("ProjNM").ToString()

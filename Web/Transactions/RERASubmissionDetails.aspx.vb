@@ -223,12 +223,12 @@ Partial Class Transactions_RERASubmissionDetails
     <ScriptMethod(ResponseFormat:=ResponseFormat.Json)>
     Public Shared Function GetSubmitionDetailsData(ByVal intProjID As Int32) As String
         Try
-            Dim objLocSub = New BusinessLogicLayer.RERASubmissionBL()
+            Dim objRERASubmissionBL = New BusinessLogicLayer.RERASubmissionBL()
             Dim dsProjectLandDetails As New DataTable
             Dim dtProjectLand As New DataTable
 
             dsProjectLandDetails.Clear()
-            dsProjectLandDetails = objLocSub.GetSubmitionDetails(intProjID)
+            dsProjectLandDetails = objRERASubmissionBL.GetSubmitionDetails(intProjID)
             ' A one-column result is serialized unchanged, with no total rows added.
             If dsProjectLandDetails.Columns.Count = 1 Then
                 Return Newtonsoft.Json.JsonConvert.SerializeObject(dsProjectLandDetails)
@@ -305,13 +305,13 @@ Partial Class Transactions_RERASubmissionDetails
     <ScriptMethod(ResponseFormat:=ResponseFormat.Json)>
     Public Shared Function GetSubmitionTaskDetailsData(ByVal intProjID As Int32, ByVal build_no As Int32, ByVal stageID As Int32) As String
         Try
-            Dim objLocSub = New BusinessLogicLayer.RERASubmissionBL()
+            Dim objRERASubmissionBL = New BusinessLogicLayer.RERASubmissionBL()
             Dim dsProjectLandDetails As New DataTable
             Dim dtProjectLand As New DataTable
 
             ' Returns the task rows for one building and stage as JSON, or an empty string on any
             ' failure.
-            dsProjectLandDetails = objLocSub.GetSubmitionTaskDetails(intProjID, build_no, stageID)
+            dsProjectLandDetails = objRERASubmissionBL.GetSubmitionTaskDetails(intProjID, build_no, stageID)
             Return Newtonsoft.Json.JsonConvert.SerializeObject(dsProjectLandDetails)
 
         Catch ex As Exception

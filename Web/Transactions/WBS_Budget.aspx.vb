@@ -195,15 +195,15 @@ Partial Class Transactions_WBS_Budget_
     End Sub
     Sub CreateGridControls()
 
-        Dim objESBV As EstimateChangeBrowseBL
-        objESBV = New EstimateChangeBrowseBL()
+        Dim objEstimateChangeBrowseBL As EstimateChangeBrowseBL
+        objEstimateChangeBrowseBL = New EstimateChangeBrowseBL()
         Dim VersionCount As Integer = 0
         Dim dtbl As DataTable
         dtbl = New DataTable()
 
         dtbl = GenerateTableForGrid()
 
-        VersionCount = objESBV.GetVersionCountProjectwise(ddlProject.SelectedItem.Value)
+        VersionCount = objEstimateChangeBrowseBL.GetVersionCountProjectwise(ddlProject.SelectedItem.Value)
         ViewState("columnCount") = VersionCount
         gvEstimateVersionBrowse.Columns.Clear()
         Dim col As New BoundField()
@@ -992,7 +992,7 @@ Partial Class Transactions_WBS_Budget_
         Dim columnCount As Integer = 0
         Dim GetListAllGwList As List(Of Dictionary(Of String, String))
         Dim GetRowGwList As Dictionary(Of String, String)
-        Dim tids As String
+        Dim strTreeId As String
         Dim index As Integer
 
         Dim jss As New System.Web.Script.Serialization.JavaScriptSerializer()
@@ -1036,8 +1036,8 @@ Partial Class Transactions_WBS_Budget_
                     End If
                 Next
                 GetRowGwList.Add("ParentId", Parent.ToString)
-                tids = row("Tree_id").ToString()
-                index = tids.Split(".").Length - 1
+                strTreeId = row("Tree_id").ToString()
+                index = strTreeId.Split(".").Length - 1
                 GetRowGwList.Add("LevelId", (index - 1).ToString)
                 GetListAllGwList.Add(GetRowGwList)
             Next
@@ -1066,8 +1066,8 @@ Partial Class Transactions_WBS_Budget_
                     End If
                 Next
                 GetRowGwList.Add("ParentId", Parent.ToString)
-                tids = dtGetBudget.Rows(i)("Tree_id").ToString()
-                index = tids.Split(".").Length - 1
+                strTreeId = dtGetBudget.Rows(i)("Tree_id").ToString()
+                index = strTreeId.Split(".").Length - 1
                 GetRowGwList.Add("LevelId", (index - 1).ToString)
                 GetListAllGwList.Add(GetRowGwList)
             Next
