@@ -1053,10 +1053,6 @@ Partial Class Master_Library_EquipmentLibrary
 
     Protected Sub btn_upload(sender As Object, e As EventArgs) Handles imgbtnImageUpload.Click
 
-        Dim tcksnd1 As Integer = 10
-
-        tcksnd1 = 10
-
     End Sub
 
 

@@ -41,8 +41,6 @@ Partial Class Master_Library_LibraryManager_
             ' For example, 23 records at 10 per page gives 2.3, which becomes 3 pages. A container
             ' size of zero throws DivideByZeroException.
             Dim pageCount = Decimal.Divide(totalRecords, GridViewPager1.PagerDataContainerSize)
-            Dim pagecr As Double = Convert.ToDouble(pageCount)
-            Dim pagercc As Integer = Math.Ceiling(pagecr)
             GridViewPager1.PagerMaxPageIndex = Math.Ceiling(Convert.ToDouble(pageCount))
             GridViewPager1.Visible = True
         Else

@@ -89,9 +89,7 @@ Partial Class Transactions_ProjectSchedule
                                  , Optional ByVal intParentNodeNo As Integer = 0, Optional ByVal strSearchNodeTreeID As String = "-1")
 
         Dim intLibraryNo As Integer = GetLibraryNoForProject(intProjectNo, SessionManager.GUID)
-        Dim strHAWBRelationCheck As String
         Dim strSearchString As String = ""
-        strHAWBRelationCheck = ""
 
         ' No parent node means the tree is built from its root, with intParentNodeNo as passed (0
         ' by default).

@@ -15,7 +15,6 @@ Partial Class Transactions_PurchaseControl
 #End Region
 
     Public Sub LoadHeaderLock()
-        Dim ua As String
     End Sub
 
     Protected Overrides Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -59,7 +58,6 @@ Partial Class Transactions_PurchaseControl
         PurchaseDetails.Visible = True
         Dim intStartIndex As Integer = GridViewPager1.PagerCurrentPage - GridViewPager1.DataContainerPageIndexPageNumberDifference
         objds = New DataSet
-        Dim ua As Integer
         Dim ProjName As String = ""
 
         Dim li As System.Web.UI.WebControls.ListItem
@@ -207,8 +205,6 @@ Partial Class Transactions_PurchaseControl
         lblMessage.Visible = False
         lblMessage.InnerText = ""
         Dim terms() As String
-        Dim objector As New BusinessLogicLayer.UpdateLibraryRateBL()
-        Dim strMessage As String = ""
         If Me.ViewState("SaveRecord") Is Nothing Then
             If objSelectedNode IsNot Nothing Then
                 terms = objSelectedNode.Value.Split(";")
