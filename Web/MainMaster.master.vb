@@ -36,7 +36,7 @@ Public Class MainMaster
                 End If
             Next
         Catch ex As Exception
-            'newly added Catch to fix inmc-2592 on 21 Jul, 2016
+            'newly added Catch on 21 Jul, 2016
             ExceptionHandler(ex, New System.Diagnostics.StackTrace().GetFrame(0).GetMethod().Name)
         End Try
     End Sub
@@ -105,7 +105,7 @@ Public Class MainMaster
             End If
             log.WriteToFile("MainMaster_Load  :MainMaster_Load End")
         Catch ex As Exception
-            'newly added Catch to fix inmc-2592 on 21 Jul, 2016
+            'newly added Catch on 21 Jul, 2016
             ExceptionHandler(ex, New System.Diagnostics.StackTrace().GetFrame(0).GetMethod().Name)
         End Try
 
@@ -415,7 +415,7 @@ Public Class MainMaster
         ' inserted, so the landing page or the encrypted string must supply it.
         Dim objAdminConfiService As New AdminConfigServiceProxy.AdminConfigService
         Dim virtualDirName As String = objAdminConfiService.GetModuleVirtualDirectory(ModuleIdentity)
-        If ModuleIdentity = 103 Then '103 for Library
+        If ModuleIdentity = 103 Then '103 is the Engineering module; its pages sit under Master Library
             Return (Services.GetBaseURL + "/" + virtualDirName.Trim + "/" + "Master%20Library/" + Landing_Page + GetModuleURLQueryString)
         Else
             Return (Services.GetBaseURL + "/" + virtualDirName.Trim + "/" + Landing_Page + GetModuleURLQueryString)
@@ -529,7 +529,7 @@ Public Class MainMaster
     ''' SetClientLogo : Sets the logo based on Organization id
     ''' </summary> 
     ''' <remarks></remarks>
-    Protected Sub SetClientLogo() 'Issue Id:5106, Set Logo has changed due to Document Management.
+    Protected Sub SetClientLogo() 'Set Logo has changed due to Document Management.
         Try
             Dim ObjDocumentServiceProxy As New DocumentManagementService.DocumentManagementService
             Dim ds As DataSet
