@@ -58,7 +58,7 @@ Friend Class CalculateExcel : Implements IDisposable
         End If
 
         ''-----INSERTING INTO TABLE 
-        CommonFunctions.SaveDocument(0, Convert.ToInt32(23), HdTaskID, filename, "Task Attachment Utility")
+        CommonFunctions.SaveDocument(0, Constants.DocTypeID.Engineering_Task, HdTaskID, filename, "Task Attachment Utility")
 
         ' The workbook is written to disk while still empty. Cells are filled afterwards and reach
         ' the file only through the Save further down.

@@ -18,7 +18,7 @@ Partial Public Class DordezoSupportDesk
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Protected Sub lbtnLoginAgain_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lbtnLoginAgain.Click
-        RedirectToModules(103)
+        RedirectToModules(Constants.MODULE_ID)
 
     End Sub
 
@@ -41,7 +41,7 @@ Partial Public Class DordezoSupportDesk
         ' An unknown module id leaves foundModule empty, so indexing its first row throws.
         strModuleName = foundModule(0)("Virtual_Directory").ToString().Trim
         Dim strLandingPageUrl As String = foundModule(0)("Landing_Page").ToString().Trim
-        If intModuleNo = 103 Then  'Dordezo Modules
+        If intModuleNo = Constants.MODULE_ID Then  'Dordezo Modules
             ' Landing pages for module 103 sit under the "Master Library" folder; %20 is the
             ' encoded space in that folder name.
             strRedirectUrl = HttpContext.Current.Request.Url.Scheme & "://" & HttpContext.Current.Request.Url.Authority & "/" & strModuleName.Trim & "/Master%20Library/" & strLandingPageUrl & GetModuleURLQueryString()

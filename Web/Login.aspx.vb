@@ -313,7 +313,7 @@ Partial Class Login
         Dim dr() As DataRow = Dt.Select("Module_Id=" & intModuleNo)
         Dim vdir As String = dr(0)("Virtual_Directory").ToString.Trim
         LandingPage = dr(0)("Landing_Page").ToString.Trim
-        If intModuleNo = 103 Then
+        If intModuleNo = Constants.MODULE_ID Then
             strVDir = HttpContext.Current.Request.Url.Scheme + "://" + HttpContext.Current.Request.Url.Authority + "/" + vdir.Trim + "/Master%20Library/" + LandingPage + GetModuleURLQueryString()
         Else
             strVDir = HttpContext.Current.Request.Url.Scheme + "://" + HttpContext.Current.Request.Url.Authority + "/" + vdir.Trim + "/" + LandingPage + GetModuleURLQueryString()

@@ -171,7 +171,7 @@ Public Class MainMaster
     Private Sub LoadTopLevelMenu()
         Dim dt As New DataTable
         Dim hasBlock As Boolean = False
-        dt = Services.GetMenuListByRoleId(Me.Session("RoleId"), 103, -1)
+        dt = Services.GetMenuListByRoleId(Me.Session("RoleId"), Constants.MODULE_ID, -1)
         Dim objLSBL As New BusinessLogicLayer.LicenseSubscriptionBL
         Dim dtlicsubs As New DataTable
         dtlicsubs = objLSBL.GetSubscribedMenu(103, Me.Session("LicenseKey"), -1)
@@ -313,7 +313,7 @@ Public Class MainMaster
     Private Sub SetMenuByRole(ByVal Menu_Type As Integer, ByVal mnu As System.Web.UI.WebControls.Menu)
         Dim dt As New DataTable
         Dim strRoleId As String = Me.Session("RoleId")
-        Dim intModuleCode As Integer = 103
+        Dim intModuleCode As Integer = Constants.MODULE_ID
         ' With no role in session the menu is left unchanged.
         If (Me.Session("RoleId") = Nothing) Then
         Else
@@ -415,7 +415,7 @@ Public Class MainMaster
         ' inserted, so the landing page or the encrypted string must supply it.
         Dim objAdminConfiService As New AdminConfigServiceProxy.AdminConfigService
         Dim virtualDirName As String = objAdminConfiService.GetModuleVirtualDirectory(ModuleIdentity)
-        If ModuleIdentity = 103 Then '103 is the Engineering module; its pages sit under Master Library
+        If ModuleIdentity = Constants.MODULE_ID Then '103 is the Engineering module; its pages sit under Master Library
             Return (Services.GetBaseURL + "/" + virtualDirName.Trim + "/" + "Master%20Library/" + Landing_Page + GetModuleURLQueryString)
         Else
             Return (Services.GetBaseURL + "/" + virtualDirName.Trim + "/" + Landing_Page + GetModuleURLQueryString)
@@ -502,7 +502,7 @@ Public Class MainMaster
             ' carries AC=Active and M=103.
             Dim virtualDirName As String = objAdminConfiService.GetModuleVirtualDirectory(101)
             Dim objurlmssg As New URLMessage
-            PostMessage = objurlmssg.Encrypt("AC=" + action + "&" + "M=" + CStr(103))
+            PostMessage = objurlmssg.Encrypt("AC=" + action + "&" + "M=" + CStr(Constants.MODULE_ID))
             ChangePasswordURL = Services.GetBaseURL + "/" + virtualDirName.Trim + "/" + "changepassword.aspx?" + PostMessage
             ' With False the response is not ended, so the rest of the page lifecycle still runs.
             HttpContext.Current.Response.Redirect(ChangePasswordURL, False)
@@ -533,7 +533,7 @@ Public Class MainMaster
         Try
             Dim ObjDocumentServiceProxy As New DocumentManagementService.DocumentManagementService
             Dim ds As DataSet
-            ds = ObjDocumentServiceProxy.GetDocumentPath(54, SessionManager.GUID)
+            ds = ObjDocumentServiceProxy.GetDocumentPath(Constants.OrgasationLogo, SessionManager.GUID)
             ' The logo src is set only when the document path table has a row. Otherwise the image
             ' keeps its src from markup.
             If ds.Tables.Count > 0 Then

@@ -116,7 +116,7 @@ Partial Class Master_Library_EquipmentLibrary
                     DisplayData()
                     lblGroupHead.Text = "Edit Group"
 
-                    If hdNodeType.Value = 60 Then
+                    If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Equipment Then
                         ShowImage()
                         lblEquipHead.Text = "Edit Equipment"
                     End If
@@ -137,7 +137,7 @@ Partial Class Master_Library_EquipmentLibrary
                         imgupload.Visible = True
                         imgBtnRemoveImage.Visible = False
                     End If
-                    If hdNodeType.Value = 61 Or hdNodeType.Value = 999 Then
+                    If hdNodeType.Value = HighriseTreeView.enumNodeTypes.EquipmentGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
                         imgbtnPasteTreeNode.Visible = True
                     Else
                         imgbtnPasteTreeNode.Visible = False
@@ -166,7 +166,7 @@ Partial Class Master_Library_EquipmentLibrary
                         DisplayData()
                         lblGroupHead.Text = "Edit Group"
 
-                        If hdNodeType.Value = 60 Then
+                        If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Equipment Then
                             ShowImage()
                             lblEquipHead.Text = "Edit Equipment"
                         End If
@@ -176,7 +176,7 @@ Partial Class Master_Library_EquipmentLibrary
                         lblErrorMessage.InnerText = String.Empty
                         lblSuccessMessage.InnerText = String.Empty
 
-                        If hdNodeType.Value = 61 Or hdNodeType.Value = 999 Then
+                        If hdNodeType.Value = HighriseTreeView.enumNodeTypes.EquipmentGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
                             imgbtnPasteTreeNode.Visible = True
                         Else
                             imgbtnPasteTreeNode.Visible = False
@@ -206,9 +206,9 @@ Partial Class Master_Library_EquipmentLibrary
 
         CommonFunctions.ClearControl(Page.Controls)
 
-        If hdNodeType.Value = 999 Then
+        If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
 
-            If hdNodeType.Value = 61 Or hdNodeType.Value = 999 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.EquipmentGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
                 CommonFunctions.SetLibraryMode(0, divDetailSection, divAddGroup, divButtonGroup, imgbtnRemoveGroup, imgbtnRemove, True)
             End If
         Else
@@ -217,11 +217,11 @@ Partial Class Master_Library_EquipmentLibrary
             If objEquipment.Rows.Count > 0 Then
                 Dim drwEquipment As DataRow = objEquipment.Rows(0)
 
-                If hdNodeType.Value = 61 Or hdNodeType.Value = 999 Then
+                If hdNodeType.Value = HighriseTreeView.enumNodeTypes.EquipmentGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
                     CommonFunctions.SetLibraryMode(0, divDetailSection, divAddGroup, divButtonGroup, imgbtnRemoveGroup, imgbtnRemove, True)
                     txtGroupName.Text = drwEquipment("Equip_Name").ToString().Trim()
                 End If
-                If hdNodeType.Value = 60 Then
+                If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Equipment Then
                     CommonFunctions.SetLibraryMode(1, divDetailSection, divAddGroup, divButtonGroup, imgbtnRemoveGroup, imgbtnRemove, False)
                     txtEqpName.Text = drwEquipment("Equip_Name").ToString().Trim()
 
@@ -590,7 +590,7 @@ Partial Class Master_Library_EquipmentLibrary
 
             End If
 
-            If hdNodeType.Value = 60 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Equipment Then
                 ShowImage()
             End If
 
@@ -1018,7 +1018,7 @@ Partial Class Master_Library_EquipmentLibrary
             End If
 
             If hdnSelectedNodeType.Value.ToString().Trim() <> "" Then
-                If (61 <> Convert.ToInt32(hdnSelectedNodeType.Value)) And (999 <> Convert.ToInt32(hdnSelectedNodeType.Value)) Then
+                If (HighriseTreeView.enumNodeTypes.EquipmentGroup <> Convert.ToInt32(hdnSelectedNodeType.Value)) And (HighriseTreeView.enumNodeTypes.Root <> Convert.ToInt32(hdnSelectedNodeType.Value)) Then
                     lblErrorMessage.Visible = True
                     lblErrorMessage.InnerText = "Please select a equipment group to 'paste' into."
 

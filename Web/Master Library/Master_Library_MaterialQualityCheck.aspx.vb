@@ -212,7 +212,7 @@ Partial Class Master_Library_MaterialQualityCheck
         Dim objDocumentManagementService As New DocumentManagementService.DocumentManagementService
 
         ' The document type passed here is kept equal to hdDocTypeID below.
-        ProcessedDs = objDocumentManagementService.GetDocumentPath(20, SessionManager.GUID)
+        ProcessedDs = objDocumentManagementService.GetDocumentPath(Constants.DocTypeID.Material, SessionManager.GUID)
 
         If ProcessedDs.Tables(0).Rows.Count > 0 Then
             ' The path is taken from the third column of the first row. With no rows hdFilePath
@@ -220,7 +220,7 @@ Partial Class Master_Library_MaterialQualityCheck
             hdFilePath.Value = ProcessedDs.Tables(0).Rows(0)(2).ToString().Trim()
         End If
         hDDocType.Value = "Material"
-        hdDocTypeID.Value = 20
+        hdDocTypeID.Value = Constants.DocTypeID.Material
         hdSelectedNode.Value = 0
         hdMaterialNo.Value = 0
         hdMaterialNo.Value = 0

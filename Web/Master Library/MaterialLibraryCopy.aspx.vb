@@ -65,12 +65,12 @@ Partial Class Master_Library_MaterialLibraryCopy
     Private Sub DefaultSetting()
         Dim objdt As DataSet
         Dim objservice As New DocumentManagementService.DocumentManagementService
-        objdt = objservice.GetDocumentPath(20, SessionManager.GUID)
+        objdt = objservice.GetDocumentPath(Constants.DocTypeID.Material, SessionManager.GUID)
         If objdt.Tables(0).Rows.Count > 0 Then
             hdFilePath.Value = objdt.Tables(0).Rows(0)(2).ToString.Trim
         End If
         hDDocType.Value = "Material"
-        hdDocTypeID.Value = 20
+        hdDocTypeID.Value = Constants.DocTypeID.Material
         hdSelectedNode.Value = 0
         hdMaterialNo.Value = 0
         hdMaterialNo.Value = 0
@@ -264,7 +264,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                     hdChildCount.Value = objSelectedNode.ChildNodes.Count
                     hdNodeType.Value = Convert.ToInt32(arrSelectedNodeInfo(0))
 
-                    If hdNodeType.Value = 50 Then
+                    If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                         hdMaterialNo.Value = Convert.ToInt32(arrSelectedNodeInfo(1))
                         divButtonGroup.Visible = False
                         lblMaterialHead.Text = "Edit Material"
@@ -285,7 +285,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
                     DisplayMaterialLibraryData()
                     hdnSelectedNodeTreeID.Value = strTreeNodeID
-                    If hdNodeType.Value = 50 Then
+                    If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                         ShowImage()
                     End If
                     Dim strFilePath As String = hdFilePath.Value
@@ -338,7 +338,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                         hdChildCount.Value = objSelectedNode.ChildNodes.Count
                         hdNodeType.Value = Convert.ToInt32(arrSelectedNodeInfo(0))
 
-                        If hdNodeType.Value = 50 Then
+                        If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                             hdMaterialNo.Value = Convert.ToInt32(arrSelectedNodeInfo(1))
                             divButtonGroup.Visible = False
                             lblMaterialHead.Text = "Edit Material"
@@ -422,12 +422,12 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             Dim objRow As DataRow = objDataTable.Rows(0)
 
-            If hdNodeType.Value = 51 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.MaterialGroup Then
 
                 txtGroupName.Text = objRow.Item("Material_Name")
             End If
 
-            If hdNodeType.Value = 50 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                 txtMaterialName.Text = objRow.Item("Material_Name")
                 If IsDBNull(objRow.Item("Unit_Technical")) Then
                     objRow.Item("Unit_Technical") = 0
@@ -492,13 +492,13 @@ Partial Class Master_Library_MaterialLibraryCopy
         Dim objMaterialLibraryBL As New BusinessLogicLayer.MaterialLibraryBL
         Dim objDataTable As DataTable
         ClearControls()
-        If hdNodeType.Value = 999 Then
+        If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root Then
             CommonFunctions.SetLibraryMode(Constants.RecordState.Disable, _
                                       divDetailSection, divAddGroup, _
                                       divButtonGroup, imgbtnDeleteGroup, imgbtnDeleteMaterial, True)
             txtGroupName.Text = ""
         Else
-            If hdNodeType.Value = 51 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.MaterialGroup Then
                 objDataTable = objMaterialLibraryBL.GetMaterialLibraryDetails(hdGroupMaterialNo.Value)
                 If objDataTable.Rows.Count > 0 Then
                     Dim objRow As DataRow = objDataTable.Rows(0)
@@ -513,7 +513,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                 End If
             End If
 
-            If hdNodeType.Value = 50 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                 objDataTable = objMaterialLibraryBL.GetMaterialLibraryDetails(hdMaterialNo.Value)
                 If objDataTable.Rows.Count > 0 Then
                     Dim objRow As DataRow = objDataTable.Rows(0)
@@ -672,7 +672,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                     hdfTaxAmount.Value = Format(objRow.Item("Tax_Amt"), "#0.00")
                     hdfPriceIncludingtax.Value = Format(objRow.Item("price"), "#0.00")
 
-                    If hdNodeType.Value = 50 Then
+                    If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
 
                         ShowImage()
                     End If
@@ -1131,7 +1131,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             End If
             SaveImage(intMaterialNo)
-            If hdNodeType.Value = 50 Then
+            If hdNodeType.Value = HighriseTreeView.enumNodeTypes.Material Then
                 ShowImage()
             End If
 
@@ -1336,7 +1336,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
         Dim objdt As DataSet
         Dim objservice As New DocumentManagementService.DocumentManagementService
-        objdt = objservice.GetDocumentPath(20, SessionManager.GUID)
+        objdt = objservice.GetDocumentPath(Constants.DocTypeID.Material, SessionManager.GUID)
         Try
             If txtMaterialName.Text.Trim = "" Then
 
@@ -1599,7 +1599,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                 Exit Sub
             End If
             If Not hdnSelectedNodeType.Value.ToString().Trim() = "" Then
-                If Not 51 = Convert.ToInt32(hdnSelectedNodeType.Value) And Not 999 = Convert.ToInt32(hdnSelectedNodeType.Value) Then
+                If Not HighriseTreeView.enumNodeTypes.MaterialGroup = Convert.ToInt32(hdnSelectedNodeType.Value) And Not HighriseTreeView.enumNodeTypes.Root = Convert.ToInt32(hdnSelectedNodeType.Value) Then
                     lblErrMessage.Visible = True
                     lblErrMessage.InnerText = "Please select a Material group to 'paste' into."
                     Exit Sub

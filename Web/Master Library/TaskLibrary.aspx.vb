@@ -213,7 +213,7 @@ Public Partial Class Master_Library_TaskLibrary
             Case Else
                 ' Other types hide the library section. The exceptions are an hdNodeType of 999 or
                 ' a task or task-group type; then the visibility set by the caller stays.
-                If hdNodeType.Value <> 999 And hdNodeType.Value <> enumNodeTypes.TaskForTaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskNodeForTaskLibrary Then
+                If hdNodeType.Value <> enumNodeTypes.TaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskForTaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskNodeForTaskLibrary Then
                     If eNodeType <> enumNodeTypes.MaterialForTaskLibrary And eNodeType <> enumNodeTypes.LabourForTaskLibrary And eNodeType <> enumNodeTypes.EquipmentForTaskLibrary And eNodeType <> enumNodeTypes.QualityCheckForTaskLibrary Then
                         CommonFunctions.SetLibraryMode(5, divTaskDetail, divAddGroup, divButtonGroup, imgbtnRemoveGroup, imgbtnRemove, True)
                         divExtraDetails.Visible = False
@@ -614,7 +614,7 @@ Public Partial Class Master_Library_TaskLibrary
                 ImageAddQC.Visible = False
 
             Case Else
-                If hdNodeType.Value <> 999 And hdNodeType.Value <> enumNodeTypes.TaskForTaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskNodeForTaskLibrary Then
+                If hdNodeType.Value <> enumNodeTypes.TaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskForTaskLibrary And hdNodeType.Value <> enumNodeTypes.TaskNodeForTaskLibrary Then
                     If eNodeType <> enumNodeTypes.MaterialForTaskLibrary And eNodeType <> enumNodeTypes.LabourForTaskLibrary And eNodeType <> enumNodeTypes.EquipmentForTaskLibrary And eNodeType <> enumNodeTypes.QualityCheckForTaskLibrary Then
                         CommonFunctions.SetLibraryMode(5, divTaskDetail, divAddGroup, divButtonGroup, imgbtnRemoveGroup, imgbtnRemove, True)
                         divExtraDetails.Visible = False
@@ -1680,7 +1680,7 @@ Public Partial Class Master_Library_TaskLibrary
             If hdnSelectedNodeType.Value.ToString.Trim <> "" Then
                 ' When a selected type was posted, only LabourGroupForOrderRec or 999 are accepted
                 ' as targets. An empty value skips this check.
-                If Not Convert.ToInt32(hdnSelectedNodeType.Value) = enumNodeTypes.LabourGroupForOrderRec And Not Convert.ToInt32(hdnSelectedNodeType.Value) = 999 Then
+                If Not Convert.ToInt32(hdnSelectedNodeType.Value) = enumNodeTypes.LabourGroupForOrderRec And Not Convert.ToInt32(hdnSelectedNodeType.Value) = enumNodeTypes.TaskLibrary Then
                     lblErrorMessage.Visible = True
                     lblErrorMessage.InnerText = "Please select a task group to 'paste' into."
                     Return

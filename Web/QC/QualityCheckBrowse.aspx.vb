@@ -44,7 +44,7 @@ Partial Class QC_QualityCheckBrowse
                 divGrid.Visible = False
                 GridViewPager.PopulatePager(GridViewPager.PagerHide)
             End If
-            hdDocTypeID.Value = CStr(50)
+            hdDocTypeID.Value = CStr(Constants.DocTypeID.QCCompletion)
             hdGUID.Value = SessionManager.GUID
         Catch ex As Exception
             Dim strAdditionalInfo As New System.Text.StringBuilder

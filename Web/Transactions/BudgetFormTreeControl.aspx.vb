@@ -157,7 +157,7 @@ Public Shared Function GetWBSBudgetDetails(WB_Id As Integer) As WBSBalanceDetail
 
             Dim errMsg As String = ""
             Dim dt As New DataTable
-            dt = Services.GetProcessListByUserId(CStr(HttpContext.Current.Session("UserId")), 14, Convert.ToInt32(ProjectId), 140)  'Budget and Forcast menu  and Save Budget 
+            dt = Services.GetProcessListByUserId(CStr(HttpContext.Current.Session("UserId")), ProcessEnum.Budget, Convert.ToInt32(ProjectId), ProcessActionEnum.BudgetSave)  'Budget and Forcast menu  and Save Budget 
             If (dt.Rows.Count = 0) Then
 
 

@@ -171,7 +171,7 @@ Partial Class Transactions_BudgetTransactionBrowse
     <WebMethod(EnableSession:=True)>
     Public Shared Function ApproveWbsTransactionValidate(ProjectId As String) As String
         Dim dt As New DataTable
-        dt = Services.GetProcessListByUserId(System.Web.HttpContext.Current.Session("UserId"), 14, Convert.ToInt32(ProjectId), 175)
+        dt = Services.GetProcessListByUserId(System.Web.HttpContext.Current.Session("UserId"), ProcessEnum.Budget, Convert.ToInt32(ProjectId), ProcessActionEnum.BudgetApprove)
         If dt.Rows.Count = 0 Then
             Return "False"
         ElseIf dt.Rows(0)("right") = 0 Then

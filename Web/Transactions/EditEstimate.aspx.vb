@@ -549,7 +549,7 @@ Partial Class Transactions_EditEstimate
             End If
             Select Case (Convert.ToInt32(hdNodeSelected.Value))
                 Case enumNodeTypes.MaterialLibrary
-                    If hdnNodeType.Value = "51" Or hdnNodeType.Value = "" Then
+                    If hdnNodeType.Value = CStr(enumNodeTypes.MaterialGroup) Or hdnNodeType.Value = "" Then
                         lblErrMessage.Visible = True
                         lblErrMessage.InnerText = "Please Select Material !!"
                         Exit Sub
@@ -569,7 +569,7 @@ Partial Class Transactions_EditEstimate
                         End If
                     End If
                 Case enumNodeTypes.LabourLibrary
-                    If hdnNodeType.Value = "41" Or hdnNodeType.Value = "" Then
+                    If hdnNodeType.Value = CStr(enumNodeTypes.LabourGroup) Or hdnNodeType.Value = "" Then
                         lblErrMessage.Visible = True
                         lblErrMessage.InnerText = "Please Select Labour !!"
                         Exit Sub
@@ -589,7 +589,7 @@ Partial Class Transactions_EditEstimate
                         End If
                     End If
                 Case enumNodeTypes.EquipmentLibrary
-                    If hdnNodeType.Value = "61" Or hdnNodeType.Value = "" Then
+                    If hdnNodeType.Value = CStr(enumNodeTypes.EquipmentGroup) Or hdnNodeType.Value = "" Then
                         lblErrMessage.Visible = True
                         lblErrMessage.InnerText = "Please Select Equipment !!"
                         Exit Sub
@@ -615,7 +615,7 @@ Partial Class Transactions_EditEstimate
                         lblErrMessage.InnerText = "Please Select Quality Check !!"
                         Exit Sub
                     Else
-                        If hdnNodeType.Value = "71" Or hdnNodeType.Value = "" Then
+                        If hdnNodeType.Value = CStr(enumNodeTypes.QualityCheckGroup) Or hdnNodeType.Value = "" Then
                             lblErrMessage.Visible = True
                             lblErrMessage.InnerText = "Please Select Quality Check !!"
                             Exit Sub

@@ -140,7 +140,7 @@ Partial Class Transactions_EstimateVersionBrowse_
         hdTaskNo.Value = 0
         Dim ds As DataSet
         Dim objDoc As New DocumentManagementService.DocumentManagementService()
-        ds = objDoc.GetDocumentPath(21, SessionManager.GUID)
+        ds = objDoc.GetDocumentPath(Constants.DocTypeID.MSPXML, SessionManager.GUID)
         If ds.Tables(0).Rows.Count > 0 Then
             hdMSPXMLServerPath.Value = ds.Tables(0).Rows(0).Item(2)
         End If

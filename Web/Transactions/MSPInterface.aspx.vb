@@ -58,7 +58,7 @@ Partial Class Transactions_MSPInterface
         End If
         Dim dsMspXmlPath As DataSet
         Dim obj As DocumentManagementService.DocumentManagementService = New DocumentManagementService.DocumentManagementService()
-        dsMspXmlPath = obj.GetDocumentPath(21, SessionManager.GUID)
+        dsMspXmlPath = obj.GetDocumentPath(Constants.DocTypeID.MSPXML, SessionManager.GUID)
         If dsMspXmlPath.Tables(0).Rows.Count > 0 Then
             hdMSPXMLServerPath.Value = dsMspXmlPath.Tables(0).Rows(0).Item(2)
         End If
@@ -123,7 +123,7 @@ Partial Class Transactions_MSPInterface
 
     Private Function GetMSPXMLServerPath() As String
         Dim obj As DocumentManagementService.DocumentManagementService = New DocumentManagementService.DocumentManagementService()
-        Dim dsPath As DataSet = obj.GetDocumentPath(21, SessionManager.GUID)
+        Dim dsPath As DataSet = obj.GetDocumentPath(Constants.DocTypeID.MSPXML, SessionManager.GUID)
         If dsPath.Tables(0).Rows.Count > 0 Then
             Return dsPath.Tables(0).Rows(0).Item(2).ToString()
         End If

@@ -339,7 +339,7 @@ Partial Class Transactions_MergeDuplicates
     Protected Sub btnlnkmerge_Click(sender As Object, e As EventArgs)
 
         Dim objMaterialLibraryBL = New MaterialLibraryBL()
-        If hdnodetypeno1.Value = "50" And hdnodetypeno.Value = "50" Then
+        If hdnodetypeno1.Value = CStr(enumNodeTypes.Material) And hdnodetypeno.Value = CStr(enumNodeTypes.Material) Then
             ' Merge Material With left Side Material
             Try
                 objMaterialLibraryBL.MergeMaterialLabourTask(hdnodeno.Value, hdnodeno1.Value, "Material")
@@ -351,7 +351,7 @@ Partial Class Transactions_MergeDuplicates
                 ExceptionHandler(ex, strBuilder.ToString())
                 Exit Sub
             End Try
-        ElseIf hdnodetypeno1.Value = "40" And hdnodetypeno.Value = "40" Then
+        ElseIf hdnodetypeno1.Value = CStr(enumNodeTypes.Labour) And hdnodetypeno.Value = CStr(enumNodeTypes.Labour) Then
             ' Merge Labour with left side Labour 
             Try
                 objMaterialLibraryBL.MergeMaterialLabourTask(hdnodeno.Value, hdnodeno1.Value, "Labour")
@@ -363,7 +363,7 @@ Partial Class Transactions_MergeDuplicates
                 ExceptionHandler(ex, strBuilder.ToString())
                 Exit Sub
             End Try
-        ElseIf hdnodetypeno1.Value = "4" And hdnodetypeno.Value = "4" Then
+        ElseIf hdnodetypeno1.Value = CStr(enumNodeTypes.Task) And hdnodetypeno.Value = CStr(enumNodeTypes.Task) Then
             ' Merge Task With Left side Task
             Try
                 objMaterialLibraryBL.MergeMaterialLabourTask(hdnodeno.Value, hdnodeno1.Value, "Task")

@@ -127,7 +127,7 @@ Partial Class Transactions_WBS_Budget_
 
         Dim dsDocumentPath As DataSet
         Dim objDMS As New DocumentManagementService.DocumentManagementService
-        dsDocumentPath = objDMS.GetDocumentPath(21, SessionManager.GUID)
+        dsDocumentPath = objDMS.GetDocumentPath(Constants.DocTypeID.MSPXML, SessionManager.GUID)
         If dsDocumentPath.Tables(0).Rows.Count > 0 Then
             hdMSPXMLServerPath.Value = dsDocumentPath.Tables(0).Rows(0).Item(2)
         End If

@@ -163,7 +163,7 @@ Partial Public Class UserControls_WbsTreePopUpQC
         ' Only node types 31 and 4, plus the 999 set by InitiateWBSTree, enable Select. When
         ' objSelectedNode is Nothing, the hidden fields keep their earlier values and the check
         ' runs on those.
-        If (hdNodeType.Value = 31 Or hdNodeType.Value = 4 Or hdNodeType.Value = 999) Then 'FOR TaskGroup/Task MODE
+        If (hdNodeType.Value = HighriseTreeView.enumNodeTypes.TaskGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Tasks Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root) Then 'FOR TaskGroup/Task MODE
             lblErrorMsg.Visible = False
             lblErrorMsg.InnerText = ""
             btnSelect.Enabled = True
@@ -196,7 +196,7 @@ Partial Public Class UserControls_WbsTreePopUpQC
             PopulateTreeview(CInt(ProjectID), intGUID, Nothing, 0, (SelectedNodeTreeId.ToString.Trim()))
         End If
         ' Setting 999 after the load lets Select succeed before any node is clicked.
-        hdNodeType.Value = 999
+        hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root
 
     End Sub
 
@@ -270,7 +270,7 @@ Partial Public Class UserControls_WbsTreePopUpQC
         Try
             lblErrorMsg.Visible = False
             lblErrorMsg.InnerText = ""
-            If (hdNodeType.Value = 31 Or hdNodeType.Value = 4 Or hdNodeType.Value = 999) Then 'FOR TaskGroup/Task MODE
+            If (hdNodeType.Value = HighriseTreeView.enumNodeTypes.TaskGroup Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Tasks Or hdNodeType.Value = HighriseTreeView.enumNodeTypes.Root) Then 'FOR TaskGroup/Task MODE
                 ' Choosing "All" reports the project itself. For example, ProjectID "42" becomes
                 ' tree id "42.".
                 If hdSelectedNode.Value = "All" Then
