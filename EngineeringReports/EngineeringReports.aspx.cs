@@ -1221,9 +1221,6 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
     {
         int intLibraryNo = GetLibraryNoForProject(intProjectNo);
         hdLibno.Value = Conversions.ToString(intLibraryNo);
-        string strNodeText = "";
-        string strLibraryName = "";
-        strLibraryName = "";
         if (objParentNode == null)
         {
             //Populate level 1 nodes
@@ -1356,14 +1353,9 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
     protected void TreeNodeSelected(TreeNode objSelectedNode)
     {
         string[] nodes = default;
-        bool blnTimeLogged = false;
-        DataTable objdt = new DataTable();
-        BusinessLogicLayer.CategoryBudgetBL objcb = new BusinessLogicLayer.CategoryBudgetBL();
 
         try
         {
-            objdt = new DataTable();
-            string strDeviceId = "";
             if (objSelectedNode != null)
             {
                 nodes = objSelectedNode.Value.Split(';');
@@ -1670,10 +1662,6 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
 
                 //start adding other details at the bottom after populate all the records in database.
-                string strtaskname = "";
-                string strrootTaskname = "";
-                string strtaskleve = "";
-                string strtaskcode = "";
                 int rowcount = 8;
                 foreach (DataRow dr in objdt.Tables[1].Rows)
                 {
@@ -1857,10 +1845,6 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
 
                 //start adding other details at the bottom after populate all the records in database.
-                string strtaskname = "";
-                string strrootTaskname = "";
-                string strtaskleve = "";
-                string strtaskcode = "";
                 int rowcount = 8;
                 foreach (DataRow dr in objdt.Tables[1].Rows)
                 {
@@ -1923,10 +1907,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
     {
         lblMessage.Visible = false;
         lblMessage.InnerText = "";
-        string strTreeId = "";
-        strTreeId = "";
         int intchkShowBasic;
-        string tpe;
         BusinessLogicLayer.ReportBL objrep1;
         string z, CDateTime, toDateTime;
         int sel;
@@ -1967,7 +1948,6 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         else if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 13 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 14 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 15 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 16)
         {
             z = "";
-            int selected;
             sel = 0;
             CDateTime = "01/01/1900";
             toDateTime = "01/01/2099";
@@ -2219,10 +2199,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         string msg = "";
         bool isSuccess = false;
         List<ExportExcelFileList> exportExcelFileList = new List<ExportExcelFileList>();
-        //0>Non Started 4>Started 5>Complete
-        int dtype;
         DataSet objdt; //declare object of Datatable
-        string z = "", strfilterdate, strshowbasic;
+        string strfilterdate, strshowbasic;
         DateTime FromDate;
         DateTime TODate;
         List<string> items = new List<string>();
@@ -2230,10 +2208,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         {
             DataAccessLayer.TaskDL objTaskSql = new DataAccessLayer.TaskDL();
 
-            dtype = 0;
             strfilterdate = "";
             strshowbasic = "";
-            z = "";
             FromDate = System.Convert.ToDateTime("01/01/1900");
             TODate = System.Convert.ToDateTime("01/01/2099");
 
