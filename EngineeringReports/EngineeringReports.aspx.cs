@@ -791,7 +791,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         // Categories are loaded only for a real project, meaning a value above 0. The "--Select
         // project--" placeholder carries 0 and leaves the category list untouched, so any entries
         // from an earlier project stay in the list.
-        BusinessLogicLayer.TaskBL objv = new BusinessLogicLayer.TaskBL();
+        BusinessLogicLayer.TaskBL objProjectTaskBL = new BusinessLogicLayer.TaskBL();
         ReportBL objBl = new ReportBL();
         DataTable objDt = new DataTable();
         int libno = 0;
@@ -799,7 +799,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         {
             // Categories are stored per library rather than per project, so the project number is
             // first mapped to its library number.
-            libno = objv.GetLibraryNoForProject(Conversions.ToInteger(ddlProjectList.SelectedItem.Value), SessionManager.GUID);
+            libno = objProjectTaskBL.GetLibraryNoForProject(Conversions.ToInteger(ddlProjectList.SelectedItem.Value), SessionManager.GUID);
             objDt = objBl.GetCategoryListLibraryWise(libno);
             if (objDt.Rows.Count > 0)
             {
@@ -907,7 +907,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
             if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 9 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 10 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 11 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 12)
             {
-                string fileNmae = "BuiltUpReports";
+                string strFileName = "BuiltUpReports";
                 // The IsExeceedReportLimit app setting chooses between two viewers. When it is
                 // true, the parameters are encrypted into a query string appended to the
                 // ReportingUrl setting. When it is false, the local ReportViewer.aspx is opened
@@ -917,7 +917,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
                     // The encrypted variant also carries the session GUID, which the plain
                     // ReportViewer.aspx query does not include.
-                    string EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&TreeID=" + strTreeId + "&FileName=" + fileNmae + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea + "&TaskName=" + hdTaskName.Value.ToString().Trim());
+                    string EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea + "&TaskName=" + hdTaskName.Value.ToString().Trim());
                     string CrystalReportURL = System.Configuration.ConfigurationManager.AppSettings["ReportingUrl"].ToString();
                     string CompleteCrystalURL = CrystalReportURL + EnCrystalreportUrlparams;
 
@@ -925,7 +925,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 }
                 else
                 {
-                    scriptString = OpenReportWindowScript("../ReportViewer.aspx?TreeID=" + strTreeId + "&FileName=" + fileNmae + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea+ "&TaskName=" + hdTaskName.Value.ToString().Trim() + " ");
+                    scriptString = OpenReportWindowScript("../ReportViewer.aspx?TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea+ "&TaskName=" + hdTaskName.Value.ToString().Trim() + " ");
                 }
                 // All branches register under the same key "r", so at most one report window
                 // script is emitted per response.
@@ -934,18 +934,18 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             else if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 13 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 14 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 15 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 16)
             {
                 //Task category variance for level-2 
-                string z = "";
-                int sel = 0;
+                string strStatusIds = "";
+                int intDateType = 0;
                 // When no date filter is applied, this wide 1900–2099 window stands in for "all
                 // dates". The strings are parsed again by Conversions.ToDate below, so their
                 // format must be readable under the server culture.
                 string TaskFromDate = "01/01/1900", TaskTODate = "01/01/2099";
                 // The title is built before the filter values are read. It reads the same
                 // controls, so it parses the same date texts and throws on the same bad input.
-                string ss = VarianceReportTitlestring();
+                string strReportTitle = VarianceReportTitlestring();
                 if (chkApply.Checked)
                 {
-                    sel = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
+                    intDateType = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
                     // Round-tripping through DateTime normalises whatever the user typed into the
                     // culture's own date format. Unparseable text throws here and is reported
                     // through ExceptionHandler.
@@ -957,7 +957,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         // picking "4" and "1,2,3" gives "4,1,2,3,". TaskVaraince_Insert receives
                         // that string exactly as built.
                         if (chklistStatus.Items[i].Selected)
-                            z = z + chklistStatus.Items[i].Value + ",";
+                            strStatusIds = strStatusIds + chklistStatus.Items[i].Value + ",";
                     }
                 }
                 // ischecked is reused here to hold the numeric report id that goes into the viewer
@@ -992,21 +992,21 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     // The variance rows are written under the session GUID before the viewer is
                     // opened. The viewer's report presumably reads them back by that GUID, so the
                     // insert must stay ahead of the script registration.
-                    objrep.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 0, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), z, sel, Conversions.ToDate(TaskFromDate), Conversions.ToDate(TaskTODate), SessionManager.GUID, intShowBasic);
+                    objrep.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 0, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), strStatusIds, intDateType, Conversions.ToDate(TaskFromDate), Conversions.ToDate(TaskTODate), SessionManager.GUID, intShowBasic);
                     selectedCategory = Conversions.ToInteger(ddlCategory.SelectedItem.Value);
                 }
                 else
                 {
-                    objrep.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 1, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), z, sel, Conversions.ToDate(TaskFromDate), Conversions.ToDate(TaskTODate), SessionManager.GUID, intShowBasic);
+                    objrep.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 1, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), strStatusIds, intDateType, Conversions.ToDate(TaskFromDate), Conversions.ToDate(TaskTODate), SessionManager.GUID, intShowBasic);
                     selectedCategory = 0;
                 }
                 // Session["CompName"] is read here, but Session["compname"] is passed to the
                 // insert above. ASP.NET session keys are case-insensitive by default, so both
                 // names address the same entry under default settings.
-                string Ccomp = Session["CompName"].ToString();
+                string strCompanyName = Session["CompName"].ToString();
 
                 //send report generating paramater into guid
-                string fileNmae = "VarianceReport";
+                string strFileName = "VarianceReport";
                 string scriptString1;
 
 
@@ -1019,9 +1019,9 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
                     //performing operation when apply checkbox is checked.
                     if (chkApply.Checked)
-                        EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&hostname=" + Ccomp + "&FileName=" + fileNmae + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + "&sbreporttitle= " + ss);
+                        EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&hostname=" + strCompanyName + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + "&sbreporttitle= " + strReportTitle);
                     else
-                        EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&hostname=" + Ccomp + "&FileName=" + fileNmae + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname);
+                        EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&hostname=" + strCompanyName + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname);
                     string CrystalReportURL = System.Configuration.ConfigurationManager.AppSettings["ReportingUrl"].ToString();
                     string CompleteCrystalURL = CrystalReportURL + EnCrystalreportUrlparams;
                     scriptString1 = OpenReportWindowScript(CompleteCrystalURL);
@@ -1029,7 +1029,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 }
                 else
                 {
-                    scriptString1 = OpenReportWindowScript(Conversions.ToString("../ReportViewer.aspx?hostname=" + Ccomp + "&FileName=" + fileNmae + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + " "));
+                    scriptString1 = OpenReportWindowScript(Conversions.ToString("../ReportViewer.aspx?hostname=" + strCompanyName + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + " "));
                 }
 
                 this.Page.ClientScript.RegisterStartupScript(this.GetType(), "r", scriptString1);
@@ -1037,7 +1037,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             else
             {
                 //send report generating paramater into guid
-                string fileNmae = "EngineeringReports";
+                string strFileName = "EngineeringReports";
                 string strrdStartEnd = "";
                 string scriptString1;
                 string EncryptedUrlStr = "";
@@ -1072,15 +1072,15 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                             // bound still comes from the date box, whose text btnReset_Click and
                             // chkApply_CheckedChanged set to today, so the report covers
                             // everything up to that date.
-                            string CDateTime = "01/01/1900";
-                            EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + CDateTime + "&ToDate=" + txtToDate_TaskVar.Text + "&ReportTitleString=" + reportTitlestring + "&ischecked=" + ischecked1);
+                            string strFromDate = "01/01/1900";
+                            EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + strFromDate + "&ToDate=" + txtToDate_TaskVar.Text + "&ReportTitleString=" + reportTitlestring + "&ischecked=" + ischecked1);
                         }
                         else
                         {
 
                             ischecked1 = "1";
                             ddlstatustypetext = ddlDateType.SelectedItem.Text;
-                            string StsStr = "";
+                            string strStatusList = "";
                             List<string> items = new List<string>();
                             foreach (ListItem cb in chklistStatus.Items)
                             {
@@ -1103,9 +1103,9 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                                 }
                             }
 
-                            StsStr = string.Join(",", items.ToArray());
+                            strStatusList = string.Join(",", items.ToArray());
 
-                            EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + txtFromDate_TaskVar.Text + "&ToDate=" + txtToDate_TaskVar.Text + "&ReportTitleString=" + reportTitlestring + "&ischecked=" + ischecked1 + "&ddltype=" + ddlstatustypetext + "&rdstatusstr=" + StsStr);
+                            EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + txtFromDate_TaskVar.Text + "&ToDate=" + txtToDate_TaskVar.Text + "&ReportTitleString=" + reportTitlestring + "&ischecked=" + ischecked1 + "&ddltype=" + ddlstatustypetext + "&rdstatusstr=" + strStatusList);
 
                         }
 
@@ -1113,7 +1113,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     else
                     {
 
-                        EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value);
+                        EncryptedUrlStr = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value);
 
                     }
                     crystalReportURL = System.Configuration.ConfigurationManager.AppSettings["ReportingUrl"].ToString();
@@ -1128,18 +1128,18 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     {
                         if (!chkApply.Checked)
                         {
-                            string CDateTime = "01/01/1900";
-                            scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + CDateTime + "&ToDate=" + txtToDate_TaskVar.Text + " ");
+                            string strFromDate = "01/01/1900";
+                            scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + strFromDate + "&ToDate=" + txtToDate_TaskVar.Text + " ");
 
                         }
                         else
                         {
-                            scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + txtFromDate_TaskVar.Text + "&ToDate=" + txtToDate_TaskVar.Text + " ");
+                            scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&RdstartEnd=" + strrdStartEnd + "&FromDate=" + txtFromDate_TaskVar.Text + "&ToDate=" + txtToDate_TaskVar.Text + " ");
                         }
                     }
                     else
                     {
-                        scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + fileNmae + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + " ");
+                        scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?Projectno=" + ddlProjectList.SelectedItem.Value + "&FileName=" + strFileName + "&Pattern=" + strTreeId + "&ReportId=" + rbtnReportList.SelectedItem.Value + " ");
 
                     }
 
@@ -1549,16 +1549,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         lblMessage.InnerText = "";
         string strTreeId = "";
         //0>Non Started 4>Started 5>Complete
-        int sel;
-        string z;
+        int intDateType;
+        string strStatusIds;
         DataSet objdt; //declare object of Datatable
         DateTime FromDate;
         DateTime TODate;
         try
         {
             DataAccessLayer.TaskDL objTaskSql = new DataAccessLayer.TaskDL();
-            sel = 0;
-            z = "";
+            intDateType = 0;
+            strStatusIds = "";
             if (Conversions.ToDouble(hdTaskNo.Value) == 0)
                 strTreeId = ddlProjectList.SelectedItem.Value + ".";
             else
@@ -1572,20 +1572,20 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
             if (chkApply.Checked)
             {
-                sel = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
+                intDateType = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
                 FromDate = System.Convert.ToDateTime(txtFromDate_TaskVar.Text.Trim());
                 TODate = System.Convert.ToDateTime(txtToDate_TaskVar.Text.Trim());
                 for (int i = 0; i <= chklistStatus.Items.Count - 1; i++)
                 {
                     if (chklistStatus.Items[i].Selected)
-                        z = z + chklistStatus.Items[i].Value + ",";
+                        strStatusIds = strStatusIds + chklistStatus.Items[i].Value + ",";
                 }
             }
             int pagenumber = 1;
             // Val takes the leading numeric part of the project value and Round makes it whole
             // before the integer conversion. A built-up area that cannot be read as a decimal
             // throws here and ends up in the label.
-            objdt = objTaskSql.SP_ExpRpt_MatCostBreakup(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, sel, FromDate, TODate, z, pagenumber, Conversions.ToInteger(ConfigurationManager.AppSettings["ExcelReportPageSize"]), System.Convert.ToDecimal(builtuparea));
+            objdt = objTaskSql.SP_ExpRpt_MatCostBreakup(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, intDateType, FromDate, TODate, strStatusIds, pagenumber, Conversions.ToInteger(ConfigurationManager.AppSettings["ExcelReportPageSize"]), System.Convert.ToDecimal(builtuparea));
 
             //defines workbook object
             if (objdt.Tables[1].Rows.Count > 0)
@@ -1740,16 +1740,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         lblMessage.InnerText = "";
         string strTreeId = "";
         //0>Non Started 4>Started 5>Complete
-        int sel;
-        string z;
+        int intDateType;
+        string strStatusIds;
         DataSet objdt; //declare object of Datatable
         DateTime FromDate;
         DateTime TODate;
         try
         {
             DataAccessLayer.TaskDL objTaskSql = new DataAccessLayer.TaskDL();
-            sel = 0;
-            z = "";
+            intDateType = 0;
+            strStatusIds = "";
             if (Conversions.ToDouble(hdTaskNo.Value) == 0)
                 strTreeId = ddlProjectList.SelectedItem.Value + ".";
             else
@@ -1761,17 +1761,17 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
             if (chkApply.Checked)
             {
-                sel = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
+                intDateType = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
                 FromDate = System.Convert.ToDateTime(txtFromDate_TaskVar.Text.Trim());
                 TODate = System.Convert.ToDateTime(txtToDate_TaskVar.Text.Trim());
                 for (int i = 0; i <= chklistStatus.Items.Count - 1; i++)
                 {
                     if (chklistStatus.Items[i].Selected)
-                        z = z + chklistStatus.Items[i].Value + ",";
+                        strStatusIds = strStatusIds + chklistStatus.Items[i].Value + ",";
                 }
             }
             int pagenumber = 1;
-            objdt = objTaskSql.SP_ExpRpt_LabCostBreakup(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, sel, FromDate, TODate, z, pagenumber, Conversions.ToInteger(ConfigurationManager.AppSettings["ExcelReportPageSize"]), System.Convert.ToDecimal(builtuparea));
+            objdt = objTaskSql.SP_ExpRpt_LabCostBreakup(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, intDateType, FromDate, TODate, strStatusIds, pagenumber, Conversions.ToInteger(ConfigurationManager.AppSettings["ExcelReportPageSize"]), System.Convert.ToDecimal(builtuparea));
 
             //defines workbook object
             if (objdt.Tables[1].Rows.Count > 0)
@@ -1909,8 +1909,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         lblMessage.InnerText = "";
         int intchkShowBasic;
         BusinessLogicLayer.ReportBL objrep1;
-        string z, CDateTime, toDateTime;
-        int sel;
+        string strStatusIds, strFromDate, strToDate;
+        int intDateType;
         if (rbtnReportList.SelectedItem == null)
         {
             lblMessage.Visible = true;
@@ -1947,19 +1947,19 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         }
         else if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 13 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 14 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 15 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 16)
         {
-            z = "";
-            sel = 0;
-            CDateTime = "01/01/1900";
-            toDateTime = "01/01/2099";
+            strStatusIds = "";
+            intDateType = 0;
+            strFromDate = "01/01/1900";
+            strToDate = "01/01/2099";
             if (chkApply.Checked)
             {
-                sel = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
-                CDateTime = Conversions.ToString(System.Convert.ToDateTime(txtFromDate_TaskVar.Text.Trim()));
-                toDateTime = Conversions.ToString(System.Convert.ToDateTime(txtToDate_TaskVar.Text.Trim()));
+                intDateType = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
+                strFromDate = Conversions.ToString(System.Convert.ToDateTime(txtFromDate_TaskVar.Text.Trim()));
+                strToDate = Conversions.ToString(System.Convert.ToDateTime(txtToDate_TaskVar.Text.Trim()));
                 for (int i = 0; i <= chklistStatus.Items.Count - 1; i++)
                 {
                     if (chklistStatus.Items[i].Selected)
-                        z = z + chklistStatus.Items[i].Value + ",";
+                        strStatusIds = strStatusIds + chklistStatus.Items[i].Value + ",";
                 }
             }
             if (chkShowBasic.Checked)
@@ -1977,10 +1977,10 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             // for the viewer path. The 0/1 flag separates task-category variance from
             // material/labour variance.
             if (Conversions.ToDouble(rbtnReportList.SelectedValue) == 13 | Conversions.ToDouble(rbtnReportList.SelectedValue) == 14)
-                objrep1.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 0, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), z, sel, Conversions.ToDate(CDateTime), Conversions.ToDate(toDateTime), SessionManager.GUID, intchkShowBasic);
+                objrep1.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 0, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), strStatusIds, intDateType, Conversions.ToDate(strFromDate), Conversions.ToDate(strToDate), SessionManager.GUID, intchkShowBasic);
             else
             {
-                objrep1.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 1, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), z, sel, Conversions.ToDate(CDateTime), Conversions.ToDate(toDateTime), SessionManager.GUID, intchkShowBasic);
+                objrep1.TaskVaraince_Insert(Conversions.ToInteger(hdTaskNo.Value), Conversions.ToString(Session["username"]), 1, Conversions.ToInteger(ddlProjectList.SelectedItem.Value), Conversions.ToString(Session["compname"]), strStatusIds, intDateType, Conversions.ToDate(strFromDate), Conversions.ToDate(strToDate), SessionManager.GUID, intchkShowBasic);
             }
 
             string reportname = rbtnReportList.SelectedItem.Text;
@@ -2069,16 +2069,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         List<ExportExcelFileList> exportExcelFileList = new List<ExportExcelFileList>();
         string strTreeId = "";
         //0>Non Started 4>Started 5>Complete
-        int sel;
-        string z;
+        int intDateType;
+        string strStatusIds;
         DataSet objdt; //declare object of Datatable
         DateTime FromDate;
         DateTime TODate;
         try
         {
             DataAccessLayer.TaskDL objTaskSql = new DataAccessLayer.TaskDL();
-            sel = 0;
-            z = "";
+            intDateType = 0;
+            strStatusIds = "";
             if (Conversions.ToDouble(hdTaskNo.Value) == 0)
                 strTreeId = ddlProjectList.SelectedItem.Value + ".";
             else
@@ -2090,26 +2090,26 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
             if (chkApply.Checked)
             {
-                sel = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
+                intDateType = Conversions.ToInteger(ddlDateType.SelectedItem.Value);
                 FromDate = System.Convert.ToDateTime(txtFromDate_TaskVar.Text.Trim());
                 TODate = System.Convert.ToDateTime(txtToDate_TaskVar.Text.Trim());
                 for (int i = 0; i <= chklistStatus.Items.Count - 1; i++)
                 {
                     if (chklistStatus.Items[i].Selected)
-                        z = z + chklistStatus.Items[i].Value + ",";
+                        strStatusIds = strStatusIds + chklistStatus.Items[i].Value + ",";
                 }
             }
 
             int currentPageNumber = 1;
             //Get result sets from database
             objdt = new DataSet();
-            objdt = objTaskSql.SP_ExportEngineering_Reports(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, sel, FromDate, TODate, z, currentPageNumber, SPName);
+            objdt = objTaskSql.SP_ExportEngineering_Reports(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, intDateType, FromDate, TODate, strStatusIds, currentPageNumber, SPName);
             // Table 2 holding rows is the "has data" test. Tables 0 and 2 must both exist,
             // otherwise the indexer throws and the exception message is sent to the client.
             if (objdt.Tables[2] != null && objdt.Tables[2].Rows.Count > 0)
             {
                 int totalPages = Conversions.ToInteger(objdt.Tables[0].Rows[0]["Total_Pages"].ToString());
-                ExportExcelFileList objMakertfile = new ExportExcelFileList();
+                ExportExcelFileList objExportFile = new ExportExcelFileList();
                 ArrayList arrFile = new ArrayList();
 
                 //For unique file name
@@ -2128,8 +2128,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         isSuccess = true;
                         // The path is made relative to the Temp folder so that the client script
                         // can request each file.
-                        objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                        exportExcelFileList.Add(objMakertfile);
+                        objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                        exportExcelFileList.Add(objExportFile);
                     }
                     else
                     {
@@ -2142,14 +2142,14 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 {
                     for (int i = 0; i <= totalPages - 1; i++)
                     {
-                        objMakertfile = new ExportExcelFileList();
-                        objdt = objTaskSql.SP_ExportEngineering_Reports(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, sel, FromDate, TODate, z, i + 1, SPName);
+                        objExportFile = new ExportExcelFileList();
+                        objdt = objTaskSql.SP_ExportEngineering_Reports(Conversions.ToInteger(Math.Round(Conversion.Val(ddlProjectList.SelectedValue))), strTreeId, intDateType, FromDate, TODate, strStatusIds, i + 1, SPName);
                         arrFile = CustomSpreadsheetService.CreateExcelDocument(objdt, objdt.Tables[0].Rows[0]["ReportFileName"].ToString() + filenamesuffix + "_" + (i + 1).ToString("D5"), objdt.Tables[0].Rows[0]["LogoFilePath"].ToString());
                         if (Operators.ConditionalCompareObjectEqual(arrFile[0], true, false))
                         {
                             isSuccess = true;
-                            objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                            exportExcelFileList.Add(objMakertfile);
+                            objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                            exportExcelFileList.Add(objExportFile);
                         }
                         else
                         {
@@ -2268,7 +2268,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             if (objdt.Tables[2] != null && objdt.Tables[2].Rows.Count > 0)
             {
                 int totalPages = Conversions.ToInteger(objdt.Tables[0].Rows[0]["Total_Pages"].ToString());
-                ExportExcelFileList objMakertfile = new ExportExcelFileList();
+                ExportExcelFileList objExportFile = new ExportExcelFileList();
                 ArrayList arrFile = new ArrayList();
 
                 //For unique file name
@@ -2280,8 +2280,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     if (Operators.ConditionalCompareObjectEqual(arrFile[0], true, false))
                     {
                         isSuccess = true;
-                        objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                        exportExcelFileList.Add(objMakertfile);
+                        objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                        exportExcelFileList.Add(objExportFile);
                     }
                     else
                     {
@@ -2294,14 +2294,14 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 {
                     for (int i = 0; i <= totalPages - 1; i++)
                     {
-                        objMakertfile = new ExportExcelFileList();
+                        objExportFile = new ExportExcelFileList();
                         objdt = objTaskSql.SP_ExportEngineeringVariance_Reports(ProjectName, TaskName, strfilterdate, strshowbasic, Conversions.ToString(Session["username"]), Session["CompName"].ToString(), SessionManager.GUID, i + 1, SPName);
                         arrFile = CustomSpreadsheetService.CreateExcelDocument(objdt, objdt.Tables[0].Rows[0]["ReportFileName"].ToString() + filenamesuffix + "_" + (i + 1).ToString("D5"), objdt.Tables[0].Rows[0]["LogoFilePath"].ToString());
                         if (Operators.ConditionalCompareObjectEqual(arrFile[0], true, false))
                         {
                             isSuccess = true;
-                            objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                            exportExcelFileList.Add(objMakertfile);
+                            objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                            exportExcelFileList.Add(objExportFile);
                         }
                         else
                         {
@@ -2366,7 +2366,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             if (objdt.Tables[2] != null && objdt.Tables[2].Rows.Count > 0)
             {
                 int totalPages = Conversions.ToInteger(objdt.Tables[0].Rows[0]["Total_Pages"].ToString());
-                ExportExcelFileList objMakertfile = new ExportExcelFileList();
+                ExportExcelFileList objExportFile = new ExportExcelFileList();
                 ArrayList arrFile = new ArrayList();
 
                 //For unique file name
@@ -2378,8 +2378,8 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     if (Operators.ConditionalCompareObjectEqual(arrFile[0], true, false))
                     {
                         isSuccess = true;
-                        objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                        exportExcelFileList.Add(objMakertfile);
+                        objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                        exportExcelFileList.Add(objExportFile);
                     }
                     else
                     {
@@ -2392,14 +2392,14 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 {
                     for (int i = 0; i <= totalPages - 1; i++)
                     {
-                        objMakertfile = new ExportExcelFileList();
+                        objExportFile = new ExportExcelFileList();
                         objdt = objTaskSql.SP_ExportEngineeringCostBreakUp_Reports(ProjectId, strTreeId, Builtuparea, i + 1, SPName);
                         arrFile = CustomSpreadsheetService.CreateExcelDocument(objdt, objdt.Tables[0].Rows[0]["ReportFileName"].ToString() + filenamesuffix + "_" + (i + 1).ToString("D5"), objdt.Tables[0].Rows[0]["LogoFilePath"].ToString());
                         if (Operators.ConditionalCompareObjectEqual(arrFile[0], true, false))
                         {
                             isSuccess = true;
-                            objMakertfile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
-                            exportExcelFileList.Add(objMakertfile);
+                            objExportFile.FileNmae = Conversions.ToString(Operators.ConcatenateObject("Temp/", arrFile[1]));
+                            exportExcelFileList.Add(objExportFile);
                         }
                         else
                         {
@@ -2459,11 +2459,11 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             reportTitledisplay = reportTitledisplay + "Task : " + TaskName;
             // The date boxes are parsed with the current culture. Text that cannot be parsed
             // throws, and the calling print handler reports it.
-            DateTime cd = System.Convert.ToDateTime(txtFromDate_TaskVar.Text);
-            DateTime ctd = System.Convert.ToDateTime(txtToDate_TaskVar.Text);
+            DateTime dtFromDate = System.Convert.ToDateTime(txtFromDate_TaskVar.Text);
+            DateTime dtToDate = System.Convert.ToDateTime(txtToDate_TaskVar.Text);
 
             reportTitledisplay = reportTitledisplay + " - Having " + ddlDateType.SelectedItem.Text;
-            reportTitledisplay = reportTitledisplay + " Date Between " + Conversions.ToString(cd) + " To " + Conversions.ToString(ctd) + "";
+            reportTitledisplay = reportTitledisplay + " Date Between " + Conversions.ToString(dtFromDate) + " To " + Conversions.ToString(dtToDate) + "";
 
             string checkedItems = "";
             List<string> items = new List<string>();
@@ -2514,11 +2514,11 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         if (chkApply.Checked)
         {
 
-            DateTime cd = System.Convert.ToDateTime(txtFromDate_TaskVar.Text);
-            DateTime ctd = System.Convert.ToDateTime(txtToDate_TaskVar.Text);
+            DateTime dtFromDate = System.Convert.ToDateTime(txtFromDate_TaskVar.Text);
+            DateTime dtToDate = System.Convert.ToDateTime(txtToDate_TaskVar.Text);
 
             reportTitledisplay = reportTitledisplay + ddlDateType.SelectedItem.Text;
-            reportTitledisplay = reportTitledisplay + " Date Between " + Conversions.ToString(cd) + " To " + Conversions.ToString(ctd) + "";
+            reportTitledisplay = reportTitledisplay + " Date Between " + Conversions.ToString(dtFromDate) + " To " + Conversions.ToString(dtToDate) + "";
 
             string checkedItems = "";
             List<string> items = new List<string>();
