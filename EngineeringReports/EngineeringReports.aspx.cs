@@ -812,7 +812,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 // A blank item with value 0 is put at the top. Variance reports send this 0 as "no
                 // category", and btnReset_Click selects it by value.
                 objLI.Text = "";
-                objLI.Value = Conversions.ToString(0);
+                objLI.Value = Conversions.ToString(Constants.DEFAULT_DROPDOWN_VALUE);
                 ddlCategory.Items.Insert(0, objLI);
             }
         }
@@ -837,7 +837,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             // The placeholder value 0 is the sentinel that imgbtnPrint_Click checks for to refuse
             // a report when no project is chosen.
             objLI.Text = "--Select project--";
-            objLI.Value = Conversions.ToString(0);
+            objLI.Value = Conversions.ToString(Constants.DEFAULT_DROPDOWN_VALUE);
             ddlProjectList.Items.Insert(0, objLI);
         }
     }
@@ -864,7 +864,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             lblMessage.Visible = false;
             lblMessage.InnerText = "";
             BusinessLogicLayer.ReportBL objrep = new BusinessLogicLayer.ReportBL();
-            if (Conversions.ToDouble(ddlProjectList.SelectedItem.Value) == 0)
+            if (Conversions.ToDouble(ddlProjectList.SelectedItem.Value) == Constants.DEFAULT_DROPDOWN_VALUE)
             {
                 lblMessage.Visible = true;
                 lblMessage.InnerText = "Please select the project";
@@ -1182,7 +1182,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         // This relies on the blank "0" item that GetCategoryList inserts. If the list was never
         // filled, for example for a project with no categories, there is no item with value 0 to
         // select.
-        ddlCategory.SelectedValue = Conversions.ToString(0);
+        ddlCategory.SelectedValue = Conversions.ToString(Constants.DEFAULT_DROPDOWN_VALUE);
     }
 
     protected void ddlProjectList_SelectedIndexChanged(object sender, EventArgs e)
@@ -1331,7 +1331,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             if (ddlProjectList.SelectedItem != null)
             {
 
-                if (Conversions.ToDouble(ddlProjectList.SelectedItem.Value) != 0)
+                if (Conversions.ToDouble(ddlProjectList.SelectedItem.Value) != Constants.DEFAULT_DROPDOWN_VALUE)
                     intProjectNo = System.Convert.ToInt32(ddlProjectList.SelectedItem.Value);
                 else
                     intProjectNo = 1;
@@ -1594,7 +1594,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 //Defines Excelpackage object
 
                 ExcelPackage objExcelpakage = new ExcelPackage();
-                string logoFile = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath + "Images\\GetImageHandler.png";
+                string logoFile = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath + Constants.CompanyImageLogofile;
                 //(from report  table )
                 OfficeOpenXml.ExcelWorksheet workSheet1 = objExcelpakage.Workbook.Worksheets.Add(fileName);
                 int rowStart = 0;
@@ -1780,7 +1780,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 //Defines Excelpackage object
 
                 ExcelPackage objExcelpakage = new ExcelPackage();
-                string logoFile = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath + "Images\\GetImageHandler.png";
+                string logoFile = System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath + Constants.CompanyImageLogofile;
                 //(from report  table )
                 OfficeOpenXml.ExcelWorksheet workSheet1 = objExcelpakage.Workbook.Worksheets.Add("TaskDetails");
                 int rowStart = 0;
