@@ -917,7 +917,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
                     // The encrypted variant also carries the session GUID, which the plain
                     // ReportViewer.aspx query does not include.
-                    string EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea + "&TaskName=" + hdTaskName.Value.ToString().Trim());
+                    string EnCrystalreportUrlparams = objUrlMessage.Encrypt("GUID=" + Conversions.ToString(SessionManager.GUID) + "&TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea + "&TaskName=" + hdTaskName.Value.Trim());
                     string CrystalReportURL = System.Configuration.ConfigurationManager.AppSettings["ReportingUrl"].ToString();
                     string CompleteCrystalURL = CrystalReportURL + EnCrystalreportUrlparams;
 
@@ -925,7 +925,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 }
                 else
                 {
-                    scriptString = OpenReportWindowScript("../ReportViewer.aspx?TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea+ "&TaskName=" + hdTaskName.Value.ToString().Trim() + " ");
+                    scriptString = OpenReportWindowScript("../ReportViewer.aspx?TreeID=" + strTreeId + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + rbtnReportList.SelectedItem.Value + "&BuiltUpArea=" + strBuiltUpArea+ "&TaskName=" + hdTaskName.Value.Trim() + " ");
                 }
                 // All branches register under the same key "r", so at most one report window
                 // script is emitted per response.
@@ -1029,7 +1029,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 }
                 else
                 {
-                    scriptString1 = OpenReportWindowScript(Conversions.ToString("../ReportViewer.aspx?hostname=" + strCompanyName + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + " "));
+                    scriptString1 = OpenReportWindowScript("../ReportViewer.aspx?hostname=" + strCompanyName + "&FileName=" + strFileName + "&ProjectNo=" + ddlProjectList.SelectedItem.Value + "&ReportId=" + Conversions.ToString(ischecked) + "&login_name=" + Session["username"] + "&Taskno=" + hdTaskNo.Value + "&ProjectName=" + ddlProjectList.SelectedItem.Text.Trim() + "&SelectedCategory=" + selectedCategory + "&strSelectedItem= " + hdSelectedItem.Value + "&strTaskName= " + strtaskname + " ");
                 }
 
                 this.Page.ClientScript.RegisterStartupScript(this.GetType(), "r", scriptString1);
@@ -1226,7 +1226,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             //Populate level 1 nodes
             List<ProjectTask> objTaskList = null;
             objTaskList = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo);
-            tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.PrjTask, objTaskList, "~\\Images\\Task-group.png", "~\\Images\\Task-Tentative.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+            tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.PrjTask, objTaskList, "~\\Images\\Task-group.png", "~\\Images\\Task-Tentative.png", objParentNode, strSearchNodeTreeID.Trim());
 
         }
         else
@@ -1238,7 +1238,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
             // throws before the switch.
             int intNodeValue = System.Convert.ToInt32(nodes[1]);
             HighriseTreeView.enumNodeTypes eNodeType = (HighriseTreeView.enumNodeTypes)System.Convert.ToInt32(nodes[0]);
-            string strTypeText = nodes[2].ToString().Trim();
+            string strTypeText = nodes[2].Trim();
             switch (eNodeType)
             {
                 case HighriseTreeView.enumNodeTypes.PrjTask:
@@ -1248,7 +1248,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         // Child tasks are found by intParentNodeNo, which the expand event
                         // supplies. The id parsed from the node value is not used for this lookup.
                         objTaskList = objTaskBL.GetTaskListFromTaskTbl(intProjectNo, intParentNodeNo);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.PrjTask, objTaskList, "~\\Images\\Task-group.png", "~\\Images\\Task-Tentative.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.PrjTask, objTaskList, "~\\Images\\Task-group.png", "~\\Images\\Task-Tentative.png", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1259,7 +1259,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         // the task and the project's library. QC requirements below depend on the
                         // task only.
                         objMaterialReqList = objTaskBL.GetMaterialRequirementForTaskAndLibrary(intNodeValue, intLibraryNo);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.MaterialLibrary, objMaterialReqList, "~\\Images\\Material-Group.png", "~\\Images\\Material.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.MaterialLibrary, objMaterialReqList, "~\\Images\\Material-Group.png", "~\\Images\\Material.png", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1267,7 +1267,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     {
                         List<Labour> objLabourReqList = null;
                         objLabourReqList = objTaskBL.GetLabourRequirementForTaskAndLibrary(intNodeValue, intLibraryNo);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.Labour, objLabourReqList, "~\\Images\\labour-Group.png", "~\\Images\\Labour.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.Labour, objLabourReqList, "~\\Images\\labour-Group.png", "~\\Images\\Labour.png", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1275,7 +1275,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     {
                         List<EquipmentLibrary> objEquipmentReqList = null;
                         objEquipmentReqList = objTaskBL.GetEquipmentRequirementForTaskAndLibrary(intNodeValue, intLibraryNo);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.EquipmentLibrary, objEquipmentReqList, "~\\Images\\Equipments-Group.png", "~\\Images\\Equipments.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.EquipmentLibrary, objEquipmentReqList, "~\\Images\\Equipments-Group.png", "~\\Images\\Equipments.png", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1283,7 +1283,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     {
                         List<QualityCheck> objQCReqList = null;
                         objQCReqList = objTaskBL.GetQCRequirementForTask(intNodeValue);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.QualityCheck, objQCReqList, "~\\Images\\quality-check-group.png", "~\\Images\\quality-check.png", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.QualityCheck, objQCReqList, "~\\Images\\quality-check-group.png", "~\\Images\\quality-check.png", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1299,7 +1299,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         objWorkOrderList = objTaskBL.GetWorkOrdersForTaskAndLabour(intLabourId, intTaskno);
                         // Empty image paths are passed on purpose for these node types, so no
                         // group or leaf icon is supplied.
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.LabourWorkOrder, objWorkOrderList, "", "", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.LabourWorkOrder, objWorkOrderList, "", "", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
 
@@ -1310,7 +1310,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                         int intTaskno = Conversions.ToInteger(strNodeValue[2]);
                         List<Requisition> objRequisitionList = null;
                         objRequisitionList = objTaskBL.GetRequisitionsForTaskAndMaterial(intMaterialId, intTaskno);
-                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.MaterialRequisition, objRequisitionList, "", "", objParentNode, strSearchNodeTreeID.ToString().Trim());
+                        tvw.PopulateHighriseEngineeringTreeview(UserControls_UCHighriseEngineeringTreeview_ContextMenu.TreeviewType.MaterialRequisition, objRequisitionList, "", "", objParentNode, strSearchNodeTreeID.Trim());
                         break;
                     }
             }
@@ -1337,7 +1337,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     intProjectNo = 1;
             }
             
-            PopulateTreeview(intProjectNo, objParentNode, intParentNodeNo, hdnSearchNodeTreeID.Value.ToString().Trim());
+            PopulateTreeview(intProjectNo, objParentNode, intParentNodeNo, hdnSearchNodeTreeID.Value.Trim());
         }
 
         catch (Exception ex)
@@ -1363,7 +1363,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 // from this hidden field as the selected task group.
                 hdnselectedtaskgroup.Value = objSelectedNode.ToolTip;
                 hdTaskNo.Value = Conversions.ToString(System.Convert.ToInt32(nodes[1]));
-                hdTreeId.Value = nodes[2].ToString();
+                hdTreeId.Value = nodes[2];
                 // Node text is rendered with highlight spans. These exact markup strings are
                 // stripped so that the stored name and the label hold plain text. A change to the
                 // tree control's span markup must be matched here.
@@ -1478,7 +1478,7 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
         }
         // The filter is reset on every report change, because the date types loaded for one report
         // group (GetOnApply 1 or 2) do not apply to the other.
-        btnReset_Click(RuntimeHelpers.GetObjectValue(sender), e);
+        btnReset_Click(sender, e);
         //to load report when user selects tasktype and applies from date and to date
         System.Web.UI.ScriptManager.RegisterStartupScript(this.Page, this.Page.GetType(), "pageLoad", "pageLoadSearch();", true);
 
@@ -1622,24 +1622,24 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 //end row heading etc
                 ExcelRange excelrang = workSheet1.Cells["B2:I2"];
                 workSheet1.Cells["B2:I2"].Merge = true;
-                workSheet1.Cells["B2:I2"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B2:I2"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B2:I2"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B2:I2"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B2:I2"].Value = fileName;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 12.5f;
 
                 excelrang = workSheet1.Cells["B3:I3"];
                 workSheet1.Cells["B3:I3"].Merge = true;
-                workSheet1.Cells["B3:I3"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B3:I3"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B3:I3"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B3:I3"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B3:I3"].Value = ProjectName;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 12;
 
                 excelrang = workSheet1.Cells["B4:I4"];
                 workSheet1.Cells["B4:I4"].Merge = true;
-                workSheet1.Cells["B4:I4"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B4:I4"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B4:I4"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B4:I4"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B4:I4"].Value = "Built Up := " + builtuparea;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 11;
@@ -1648,16 +1648,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
                 //print header in xl sheet
                 workSheet1.Cells["A7:A7"].Value = "Sr.No.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A7:A7", true, 1, false, "white", true, 1, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A7:A7", true, 1, false, "white", true, 1, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "A7:A7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["B7:B7"].Value = "Material Category";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B7:B7", true, 1, false, "white", true, 2, 30, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B7:B7", true, 1, false, "white", true, 2, 30, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "B7:B7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["C7:C7"].Value = "Estimated Cost / Sft.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C7:C7", true, 1, false, "white", true, 3, 20, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C7:C7", true, 1, false, "white", true, 3, 20, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "C7:C7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["D7:D7"].Value = "Actual Cost /Sft.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D7:D7", true, 1, false, "white", true, 4, 20, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D7:D7", true, 1, false, "white", true, 4, 20, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "D7:D7", false, 10, false, "", true, 1, "");
 
 
@@ -1670,17 +1670,17 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                     // are written as doubles so Excel treats them as numbers. A non-numeric or
                     // null cost throws and aborts the export.
                     workSheet1.Cells["A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount)].Value = System.Convert.ToDouble(dr["ROW_NUM"].ToString().Trim());
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                     workSheet1.Cells["B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount)].Value = (dr["Material Category"]);
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     double estcost = System.Convert.ToDouble(dr["Estimated Cost / Sft."].ToString().Trim());
                     workSheet1.Cells["C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount)].Value = estcost;
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     double actualcost = System.Convert.ToDouble(dr["Actual Cost /Sft."].ToString().Trim());
                     workSheet1.Cells["D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount)].Value = actualcost;
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     rowcount += 1;
 
@@ -1805,24 +1805,24 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 //end row heading etc
                 ExcelRange excelrang = workSheet1.Cells["B2:I2"];
                 workSheet1.Cells["B2:I2"].Merge = true;
-                workSheet1.Cells["B2:I2"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B2:I2"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B2:I2"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B2:I2"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B2:I2"].Value = fileName;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 12.5f;
 
                 excelrang = workSheet1.Cells["B3:I3"];
                 workSheet1.Cells["B3:I3"].Merge = true;
-                workSheet1.Cells["B3:I3"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B3:I3"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B3:I3"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B3:I3"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B3:I3"].Value = ProjectName;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 12;
 
                 excelrang = workSheet1.Cells["B4:I4"];
                 workSheet1.Cells["B4:I4"].Merge = true;
-                workSheet1.Cells["B4:I4"].Style.HorizontalAlignment = (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
-                workSheet1.Cells["B4:I4"].Style.VerticalAlignment = (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
+                workSheet1.Cells["B4:I4"].Style.HorizontalAlignment = OfficeOpenXml.Style.ExcelHorizontalAlignment.Center;
+                workSheet1.Cells["B4:I4"].Style.VerticalAlignment = OfficeOpenXml.Style.ExcelVerticalAlignment.Center;
                 workSheet1.Cells["B4:I4"].Value = "Built Up := " + builtuparea;
                 excelrang.Style.Font.Bold = true;
                 excelrang.Style.Font.Size = 11;
@@ -1831,16 +1831,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
 
                 //print header in xl sheet
                 workSheet1.Cells["A7:A7"].Value = "Sr.No.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A7:A7", true, 1, false, "white", true, 1, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A7:A7", true, 1, false, "white", true, 1, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "A7:A7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["B7:B7"].Value = "Labour Category";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B7:B7", true, 1, false, "white", true, 2, 30, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B7:B7", true, 1, false, "white", true, 2, 30, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "B7:B7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["C7:C7"].Value = "Estimated Cost / Sft.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C7:C7", true, 1, false, "white", true, 3, 20, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C7:C7", true, 1, false, "white", true, 3, 20, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "C7:C7", false, 10, false, "", true, 1, "");
                 workSheet1.Cells["D7:D7"].Value = "Actual Cost /Sft.";
-                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D7:D7", true, 1, false, "white", true, 4, 20, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D7:D7", true, 1, false, "white", true, 4, 20, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                 CustomSpreadsheetService.ApplyStyleSheetFontS(workSheet1, "D7:D7", false, 10, false, "", true, 1, "");
 
 
@@ -1849,17 +1849,17 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 foreach (DataRow dr in objdt.Tables[1].Rows)
                 {
                     workSheet1.Cells["A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount)].Value = System.Convert.ToDouble(dr["ROW_NUM"].ToString().Trim());
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "A" + Conversion.Val(rowcount) + ":A" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
                     workSheet1.Cells["B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount)].Value = (dr["Labour Category"]);
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "B" + Conversion.Val(rowcount) + ":B" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     double estcost = System.Convert.ToDouble(dr["Estimated Cost / Sft."].ToString().Trim());
                     workSheet1.Cells["C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount)].Value = (estcost);
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "C" + Conversion.Val(rowcount) + ":C" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     double actualcost = System.Convert.ToDouble(dr["Actual Cost /Sft."].ToString().Trim());
                     workSheet1.Cells["D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount)].Value = (actualcost);
-                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, (OfficeOpenXml.Style.ExcelHorizontalAlignment)OfficeOpenXml.Style.ExcelHorizontalAlignment.General, (OfficeOpenXml.Style.ExcelVerticalAlignment)OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
+                    CustomSpreadsheetService.ApplyStyleSheetBorder(workSheet1, "D" + Conversion.Val(rowcount) + ":D" + Conversion.Val(rowcount), true, 1, false, "white", false, 0, 10, false, OfficeOpenXml.Style.ExcelHorizontalAlignment.General, OfficeOpenXml.Style.ExcelVerticalAlignment.Center, false, 0.0d, 0.0d, false, 0, 10);
 
                     rowcount += 1;
 
