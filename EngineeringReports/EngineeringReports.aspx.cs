@@ -963,15 +963,15 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 // ischecked is reused here to hold the numeric report id that goes into the viewer
                 // URL. From this point on it no longer means "a report is selected".
                 ischecked = Conversions.ToInteger(rbtnReportList.SelectedValue);
-                DataTable Taskname = new DataTable();
+                DataTable dtTaskName = new DataTable();
                 string strtaskname = "";
                 // This throws on a non-numeric hdTaskNo. The hidden field holds "0" or a node
                 // number only after a node has been selected or the page has set it.
-                Taskname = objrep.GetTaskName(System.Convert.ToInt32(hdTaskNo.Value));
+                dtTaskName = objrep.GetTaskName(System.Convert.ToInt32(hdTaskNo.Value));
 
-                if (Taskname.Rows.Count > 0)
+                if (dtTaskName.Rows.Count > 0)
                 {
-                    strtaskname = Conversions.ToString(Taskname.Rows[0][0]);
+                    strtaskname = Conversions.ToString(dtTaskName.Rows[0][0]);
                 }
                 int intShowBasic;
                 if (chkShowBasic.Checked)
