@@ -84,10 +84,8 @@ namespace Dordezo.OpenXmlExcel
 
                 // Create a spreadsheet document by supplying the stream.
                 spreadSheet = SpreadsheetDocument.Create(SpreadsheetStream, SpreadsheetDocumentType.Workbook);
-                WorkbookPart workbookPart1 = spreadSheet.AddWorkbookPart();
+                spreadSheet.AddWorkbookPart();
                 Workbook workBook = new Workbook();
-                FileVersion fileVersion = new FileVersion();
-                fileVersion.ApplicationName = "Wibble Wobble";
 
                 //get style
                 Worksheet worksheet = new Worksheet();
@@ -132,10 +130,8 @@ namespace Dordezo.OpenXmlExcel
 
                 // Create a spreadsheet document by supplying the filepath.
                 spreadSheet = SpreadsheetDocument.Create(execelFilePath, SpreadsheetDocumentType.Workbook);
-                WorkbookPart workbookPart1 = spreadSheet.AddWorkbookPart();
+                spreadSheet.AddWorkbookPart();
                 Workbook workBook = new Workbook();
-                FileVersion fileVersion = new FileVersion();
-                fileVersion.ApplicationName = "Wibble Wobble";
 
                 //get style
                 Worksheet worksheet = new Worksheet();
@@ -278,7 +274,6 @@ namespace Dordezo.OpenXmlExcel
                 Type type = items.GetType();
                 if (type.Equals(typeof(String)))
                 {
-                    var content = items.ToString();
                     // In a header, empty strings get no cell. Because each cell takes the column
                     // after the previous one, the later headers shift one column left.
                     // AddHeaderWithBlank keeps these blanks in place.
@@ -309,7 +304,6 @@ namespace Dordezo.OpenXmlExcel
                 Type type = items.GetType();
                 if (type.Equals(typeof(String)))
                 {
-                    var content = items.ToString();
                     // Unlike AddHeader, an empty string still produces a cell, so column positions
                     // stay aligned with the list.
                     AppendCell(row, (uint)row.RowIndex, items.ToString(), styleIndex, (int)CellType.STRING);
@@ -412,8 +406,7 @@ namespace Dordezo.OpenXmlExcel
 
             if (DataType == (int)CellType.STRING)
             {
-                Text t = new Text();
-                t = new Text() { Text = value, Space = SpaceProcessingModeValues.Preserve };
+                Text t = new Text() { Text = value, Space = SpaceProcessingModeValues.Preserve };
                 InlineString inlineString = new InlineString();
                 inlineString.AppendChild(t);
                 cell.AppendChild(inlineString);
@@ -482,8 +475,7 @@ namespace Dordezo.OpenXmlExcel
 
             if (DataType == (int)CellType.STRING)
             {
-                Text t = new Text();
-                t = new Text() { Text = value, Space = SpaceProcessingModeValues.Preserve };
+                Text t = new Text() { Text = value, Space = SpaceProcessingModeValues.Preserve };
                 InlineString inlineString = new InlineString();
                 inlineString.AppendChild(t);
                 cell.AppendChild(inlineString);
@@ -1040,7 +1032,6 @@ namespace Dordezo.OpenXmlExcel
                 Drawing drawing = new Drawing();
                 drawing.Id = dp.GetIdOfPart(imgp);
                 wsDr.Save(dp);
-                Random r = new Random();
                 SheetData sheetData = (SheetData)(_getWorkSheet(sheetId).Where(x => x.LocalName == "sheetData")).First();
                 Worksheet worksheet = _getWorkSheet(sheetId);
                 worksheet.Append(drawing);
