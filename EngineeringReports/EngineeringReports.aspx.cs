@@ -1371,16 +1371,16 @@ public class EngineeringReports : System.Web.UI.Page, System.Web.SessionState.IR
                 nodes[0] = nodes[0].Replace("<span class='sel' style='color:#0099FF!important' >", "");
                 nodes[0] = nodes[0].Replace("</span>", "");
                 hdTaskName.Value = objSelectedNode.ToolTip;
-                string strNodeText2;
+                string strNodeText;
                 string strTypeText;
-                strNodeText2 = objSelectedNode.Text;
-                strNodeText2 = strNodeText2.Replace("<span class='con' style='color:#2006C9!important' >", "");
-                strNodeText2 = strNodeText2.Replace("<span class='sel' style='color:#0099FF!important' >", "");
-                strNodeText2 = strNodeText2.Replace("</span>", "");
-                lblTaskDetails.Text = strNodeText2;
+                strNodeText = objSelectedNode.Text;
+                strNodeText = strNodeText.Replace("<span class='con' style='color:#2006C9!important' >", "");
+                strNodeText = strNodeText.Replace("<span class='sel' style='color:#0099FF!important' >", "");
+                strNodeText = strNodeText.Replace("</span>", "");
+                lblTaskDetails.Text = strNodeText;
                 // A third span variant is removed only for the report title. The label above may
                 // still contain it.
-                strTypeText = Strings.Replace(strNodeText2, "<span class='con conNode' >", "", 1, -1, CompareMethod.Binary);
+                strTypeText = Strings.Replace(strNodeText, "<span class='con conNode' >", "", 1, -1, CompareMethod.Binary);
                 hdreporttitle.Value = strTypeText.Trim();
 
             }
