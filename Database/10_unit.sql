@@ -1,4 +1,4 @@
--- Units: the organisation's unit master (057 UnitLibrary) and each library's units (017 TaskLibrary),
+-- Units: the organisation's unit master (UnitLibrary) and each library's units (TaskLibrary),
 -- with the procedures behind DataAccessLayer/UnitLibraryDL.vb.
 
 CREATE TABLE IF NOT EXISTS Unit_Master (
@@ -27,7 +27,7 @@ INSERT INTO Unit_Master (Unit_Name, GUID, Created_By)
 DELIMITER //
 
 -- Paged lists: T0 the page's rows (Unit_No, Unit_Name), T1 the total count. p_PageIndex is the 0-based page
--- index (057 passes its page number less one); an empty or NULL p_UnitName lists every unit.
+-- index (UnitLibrary passes its page number less one); an empty or NULL p_UnitName lists every unit.
 DROP PROCEDURE IF EXISTS SP_Web_UnitLibrary_GetUnitMaster //
 CREATE PROCEDURE SP_Web_UnitLibrary_GetUnitMaster(IN p_UnitName VARCHAR(50), IN p_PageIndex INT, IN p_PageSize INT, IN p_GUID INT)
 BEGIN
@@ -50,7 +50,7 @@ BEGIN
   WHERE Lib_No = p_LibNo AND Unit_Name LIKE CONCAT('%', IFNULL(p_UnitName, ''), '%');
 END //
 
--- p_LibNo carries the caller's order number (057 passes 0). Returns the new Unit_No.
+-- p_LibNo carries the caller's order number (UnitLibrary passes 0). Returns the new Unit_No.
 DROP PROCEDURE IF EXISTS SP_Web_UnitLibrary_UnitMasterInsert //
 CREATE PROCEDURE SP_Web_UnitLibrary_UnitMasterInsert(IN p_Name VARCHAR(50), IN p_LibNo INT, IN p_GUID INT, IN p_UserName VARCHAR(100))
 BEGIN

@@ -1,5 +1,6 @@
--- The login's data side: DataAccessLayer/DataAccess.vb (009 Login, 055, 001 CustomClasses for 068 MainMaster),
--- LicenseSubscriptionDL.Membership_UpdateUserInfo (009, 008) and LoginDL.GetUserPassword/UserPasswordUpdate (061).
+-- The login's data side: DataAccessLayer/DataAccess.vb (Login, DordezoSupportDesk, CustomClasses for MainMaster),
+-- LicenseSubscriptionDL.Membership_UpdateUserInfo (Login, Home) and LoginDL.GetUserPassword/UserPasswordUpdate
+-- (Transactions_Password, ChangePassword.aspx).
 -- Reads the tables of 20_services.sql (User_Master passwords are Base64 of UTF-8) and of 05_membership.sql.
 -- Login_Log.Operating_System holds what the login passes in that place: the browser fingerprint (hdAuthKey).
 

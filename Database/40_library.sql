@@ -1,7 +1,7 @@
 -- Keys: Library_Master(Lib_No; GUID, Lib_Name), Tax_Scheme(Tax_Scheme_Id; GUID, Tax_Scheme_Name, Tax1_Rate..Tax8_Rate %),
 -- HSN_SAC_Code(Code; Description, Code_Type 1 HSN / 2 SAC). Seed: library 1 (with the seed units in Unit_Lib) and tax
 -- schemes 1-4 of organisation GUID 1.
--- Libraries (027 LibraryManager), tax schemes (TaxSchemeService, library pages) and HSN/SAC codes (034), with the
+-- Libraries (LibraryManager), tax schemes (TaxSchemeService, library pages) and HSN/SAC codes (HsnSacCode), with the
 -- procedures behind LibraryManagerDL, TaxSchemeDL and HsnSacCodeDL.
 
 CREATE TABLE IF NOT EXISTS Library_Master (

@@ -1,7 +1,7 @@
--- Material library (010 MaterialLibraryCopy): material categories 1-5, the library's groups and materials, brands and
--- their links (047, 082), material quality checks (044), the material searches (081 search pop-up, 067 search.aspx)
--- and the library's Excel export, with the procedures behind MaterialLibraryDL, MaterialBrandDL,
--- MaterialQualityCheckDL and the SearchDL members those pages reach.
+-- Material library (MaterialLibraryCopy): material categories 1-5, the library's groups and materials, brands and
+-- their links (MaterialBrands, MaterialBrands_old), material quality checks (Master_Library_MaterialQualityCheck), the
+-- material searches (searchpopup.ascx, search.aspx) and the library's Excel export, with the procedures behind
+-- MaterialLibraryDL, MaterialBrandDL, MaterialQualityCheckDL and the SearchDL members those pages reach.
 -- Tree ids: "<Lib_No>." for the library, then "<Material_No>." per level ("1.12.15."); Parent_No 0 = top level.
 
 CREATE TABLE IF NOT EXISTS Material_Category (
@@ -202,8 +202,8 @@ BEGIN
   END IF;
 END //
 
--- Excel export (010 btnexcel): T0 page info, T1 heading rows, T2 data (page p_PageNo of 5000 rows), T3 columns;
--- p_TreeId "<lib>." = whole library.
+-- Excel export (MaterialLibraryCopy btnexcel): T0 page info, T1 heading rows, T2 data (page p_PageNo of 5000 rows), T3
+-- columns; p_TreeId "<lib>." = whole library.
 DROP PROCEDURE IF EXISTS SP_ENGG_ExpRpt_MatLib //
 CREATE PROCEDURE SP_ENGG_ExpRpt_MatLib(IN p_LibNo INT, IN p_TreeId VARCHAR(500), IN p_PageNo INT)
 BEGIN
@@ -334,7 +334,8 @@ BEGIN
   SELECT ROW_COUNT() AS Rows_Changed;
 END //
 
--- Search pop-up (081): materials of the library whose name holds the text (Id, Name), and a material's tree id.
+-- Search pop-up (searchpopup.ascx): materials of the library whose name holds the text (Id, Name), and a material's
+-- tree id.
 DROP PROCEDURE IF EXISTS SP_Web_Search_GetMaterialListUC //
 CREATE PROCEDURE SP_Web_Search_GetMaterialListUC(IN p_MaterialName VARCHAR(200), IN p_LibNo INT)
 BEGIN
@@ -349,7 +350,7 @@ BEGIN
   SELECT Tree_Id FROM Material_Library WHERE Material_No = p_MaterialNo;
 END //
 
--- search.aspx (067), paged by 0-based p_PageIndex: T0 Id, Name; T1 the total. PageType 1 material master (every
+-- search.aspx, paged by 0-based p_PageIndex: T0 Id, Name; T1 the total. PageType 1 material master (every
 -- library's materials), 2 material library.
 DROP PROCEDURE IF EXISTS SP_Web_Search_GetMaterialMasterSearchPaging //
 CREATE PROCEDURE SP_Web_Search_GetMaterialMasterSearchPaging(IN p_Name VARCHAR(200), IN p_PageIndex INT, IN p_PageSize INT)

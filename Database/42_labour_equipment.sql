@@ -1,6 +1,6 @@
--- Labour and equipment libraries (059 LabourLibrary, 006 EquipmentLibrary), their lookups (employment types, labour
--- categories 1-3), the labour page's mandatory-field settings, the rate lists and report staging of 048
--- UpdateLibraryRate, and 011 MergeDuplicates; procedures behind LabourLibraryDL, EquipmentLibraryDL,
+-- Labour and equipment libraries (LabourLibrary, EquipmentLibrary), their lookups (employment types, labour
+-- categories 1-3), the labour page's mandatory-field settings, the rate lists and report staging of
+-- UpdateLibraryRate, and MergeDuplicates; procedures behind LabourLibraryDL, EquipmentLibraryDL,
 -- UpdateLibraryRateDL, MaterialLibraryDL.MergeMaterialLabourTask and ProjectDL.GetLibrary.
 -- Tree ids: "<Lib_No>." for the library, then each node's number and a dot ("1.5.12."), so a node's subtree is every
 -- row whose Tree_Id starts with its own. Parent 0 = top level; Lib_Child_No 1 = group, 0 = item.
@@ -62,7 +62,8 @@ CREATE TABLE IF NOT EXISTS Equipment_Lib (
   KEY (Lib_No, Parent), KEY (Tree_Id)
 );
 
--- Mandatory-field settings of a page (059's page methods): the pages, their controls, and each organisation's flags.
+-- Mandatory-field settings of a page (LabourLibrary's page methods): the pages, their controls, and each
+-- organisation's flags.
 CREATE TABLE IF NOT EXISTS Page_List (
   Page_No INT PRIMARY KEY,
   Page_Name VARCHAR(100) NOT NULL
@@ -80,7 +81,8 @@ CREATE TABLE IF NOT EXISTS Page_Control_Setting (
   PRIMARY KEY (CId, GUID)
 );
 
--- Rate lists of a library (048's ddlRateList): Item_Type 0 material, 1 labour; each line one item's rate on a date.
+-- Rate lists of a library (UpdateLibraryRate's ddlRateList): Item_Type 0 material, 1 labour; each line one item's rate
+-- on a date.
 CREATE TABLE IF NOT EXISTS Rate_List (
   RM_Id INT AUTO_INCREMENT PRIMARY KEY,
   RM_Name VARCHAR(200) NOT NULL,
@@ -97,7 +99,7 @@ CREATE TABLE IF NOT EXISTS Rate_List_Detail (
   Conversion_Factor DECIMAL(18,4) NOT NULL DEFAULT 1,
   Tax_Scheme_Id INT NOT NULL DEFAULT 0
 );
--- The rows of the rate report 048 prints, per user and host.
+-- The rows of the rate report UpdateLibraryRate prints, per user and host.
 CREATE TABLE IF NOT EXISTS MatLab_Lib_Rate (
   Id INT AUTO_INCREMENT PRIMARY KEY,
   Lib_No INT NOT NULL, Item_No INT NOT NULL, Item_Name VARCHAR(200) NOT NULL,
@@ -234,7 +236,7 @@ END //
 DROP PROCEDURE IF EXISTS SP_Web_LabourLibrary_GetPageList //
 CREATE PROCEDURE SP_Web_LabourLibrary_GetPageList(IN p_ModuleId INT)
 BEGIN
-  -- p_ModuleId carries the page the caller names (059 passes enmWebPageNames.LABOURLIBRARY = 4).
+  -- p_ModuleId carries the page the caller names (LabourLibrary passes enmWebPageNames.LABOURLIBRARY = 4).
   SELECT Page_No, Page_Name FROM Page_List WHERE Page_No = p_ModuleId;
 END //
 
@@ -360,7 +362,8 @@ BEGIN
        + (SELECT COUNT(*) FROM Project_Task_Labour WHERE Labour_No = p_LabourNo) AS Labour_Status;
 END //
 
--- Excel exports (059, 006 btnexcel): T0 page info, T1 heading rows, T2 data, T3 columns; p_TreeId "<lib>." = whole library.
+-- Excel exports (LabourLibrary, EquipmentLibrary btnexcel): T0 page info, T1 heading rows, T2 data, T3 columns;
+-- p_TreeId "<lib>." = whole library.
 DROP PROCEDURE IF EXISTS SP_ENGG_ExpRpt_LabLib //
 CREATE PROCEDURE SP_ENGG_ExpRpt_LabLib(IN p_LibNo INT, IN p_TreeId VARCHAR(500), IN p_PageNo INT)
 BEGIN
@@ -401,7 +404,7 @@ BEGIN
   UNION ALL SELECT 'Minimum_Qty', 10, 'Money', '', 14;
 END //
 
--- ---------------------------------------------------------------- 048 UpdateLibraryRate (UpdateLibraryRateDL)
+-- ---------------------------------------------------------------- UpdateLibraryRate (UpdateLibraryRateDL)
 
 -- Rate lists of the library (p_LibType carries the library number): column 0 id, column 1 name.
 DROP PROCEDURE IF EXISTS SP_Web_UpdateLibraryRate_GetMaterialMasterRate //
@@ -521,7 +524,7 @@ BEGIN
   SELECT ROW_COUNT() AS Rows_Added;
 END //
 
--- ---------------------------------------------------------------- 011 MergeDuplicates
+-- ---------------------------------------------------------------- MergeDuplicates
 
 -- Merges item p_OldNo (the left tree's pick) into p_NewNo: task-library requirements, project-task estimates and rate
 -- lines move to p_NewNo (a requirement the task already has for p_NewNo is kept), then p_OldNo is deleted.
@@ -556,7 +559,7 @@ BEGIN
   SELECT ROW_COUNT() AS Rows_Deleted;
 END //
 
--- ---------------------------------------------------------------- tree search pop-ups (081: labour type 17, equipment 24)
+-- ---------------------------------------------------------------- tree search pop-ups (searchpopup.ascx: labour type 17, equipment 24)
 
 -- Labour / equipment of the library whose name holds the text (Id, Name), and an item's tree id.
 DROP PROCEDURE IF EXISTS SP_Web_Search_GetLabourListUC //

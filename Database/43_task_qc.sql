@@ -1,4 +1,4 @@
--- Task library (017 TaskLibrary) and quality-check library (042 QualityCheckLibrary), with the procedures
+-- Task library (TaskLibrary) and quality-check library (QualityCheckLibrary), with the procedures
 -- behind TaskLibraryDL, TaskCategoriesDL and QCDL.
 
 -- Task_Lib: Lib_Task_No; Lib_No, Lib_Parent_No (0 = top), Task_Type (31 group, 4 task), Unit_No (Unit_Lib), Tree_Id "<lib>.<no>.<no>."
@@ -396,8 +396,8 @@ BEGIN
   DROP TEMPORARY TABLE Tmp_Task_Tree;
 END //
 
--- Excel export of the task library (017 btnexcel, HighriseReports..SP_ENGG_ExpRpt_TaskLib): T0 pages/file/logo, T1 heading,
--- T2 the groups and tasks under p_TreeId ("<lib>." = whole library), T3 the columns.
+-- Excel export of the task library (TaskLibrary btnexcel, HighriseReports..SP_ENGG_ExpRpt_TaskLib):
+-- T0 pages/file/logo, T1 heading, T2 the groups and tasks under p_TreeId ("<lib>." = whole library), T3 the columns.
 DROP PROCEDURE IF EXISTS SP_ENGG_ExpRpt_TaskLib //
 CREATE PROCEDURE SP_ENGG_ExpRpt_TaskLib(IN p_LibNo INT, IN p_TreeId VARCHAR(400), IN p_PageNo INT)
 BEGIN
@@ -476,7 +476,7 @@ BEGIN
   SELECT ROW_COUNT() AS Rows_Deleted;
 END //
 
--- The task search pop-up of 017 (SearchPopup type 25, context key "<lib>|2": 1 = groups, 2 = tasks) and the tree id
+-- The task search pop-up of TaskLibrary (SearchPopup type 25, context key "<lib>|2": 1 = groups, 2 = tasks) and the tree id
 -- of the task it picks.
 DROP PROCEDURE IF EXISTS SP_Web_Search_GetTaskLibraryListUC //
 CREATE PROCEDURE SP_Web_Search_GetTaskLibraryListUC(IN p_Name VARCHAR(500), IN p_LibNo INT, IN p_TaskType INT)

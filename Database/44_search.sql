@@ -1,5 +1,5 @@
--- The search pop-ups' labour, equipment, task library and project WBS searches: search.aspx (067) PageType 3, 4, 6,
--- 7, 8 (paged by 0-based p_PageIndex: T0 Id, Name; T1 the total) and searchpopup.ascx (081, unpaged: WbsTask 26 with
+-- The search pop-ups' labour, equipment, task library and project WBS searches: search.aspx PageType 3, 4, 6,
+-- 7, 8 (paged by 0-based p_PageIndex: T0 Id, Name; T1 the total) and searchpopup.ascx (unpaged: WbsTask 26 with
 -- context key "<ProjNo>|<TaskType>", Projects 1). Task types as 43_task_qc.sql reads them: 1 = groups (Task_Type 31),
 -- else tasks (4). The material searches are in 41_material.sql.
 

@@ -1,6 +1,6 @@
--- Projects (012 project master), their WBS/task tree and each task's estimated material, labour, equipment and
--- QC requirements, stores; the lookups of the project form; the procedures behind ProjectDL's project members,
--- ProjectSearchDL, TaskDL's tree list and TaskLockDL.GetTreeId.
+-- Projects (project.aspx, the project master), their WBS/task tree and each task's estimated material, labour,
+-- equipment and QC requirements, stores; the lookups of the project form; the procedures behind ProjectDL's project
+-- members, ProjectSearchDL, TaskDL's tree list and TaskLockDL.GetTreeId.
 
 -- Company_Master: Company_No, Name, GUID (the companies a project belongs to).
 CREATE TABLE IF NOT EXISTS Company_Master (
@@ -81,7 +81,7 @@ CREATE TABLE IF NOT EXISTS Project_Master (
   Updated_On DATETIME NULL
 );
 
--- Project_Right: Role_Id, Projno (the roles given a project; 012 gives the creator's role its new project).
+-- Project_Right: Role_Id, Projno (the roles given a project; project.aspx gives the creator's role its new project).
 CREATE TABLE IF NOT EXISTS Project_Right (
   Role_Id CHAR(36) NOT NULL,
   Projno INT NOT NULL,
@@ -177,7 +177,8 @@ INSERT IGNORE INTO State_Master (State_ID, State) VALUES (1, 'Maharashtra'), (2,
 
 DELIMITER //
 
--- 012 form lookups: T0 companies, T1 (not read: libraries), T2/T3 categories 1/2, T4 statuses, T5 local bodies, T6 states.
+-- project.aspx form lookups: T0 companies, T1 (not read: libraries), T2/T3 categories 1/2, T4 statuses, T5 local
+-- bodies, T6 states.
 DROP PROCEDURE IF EXISTS SP_Web_Project_GetProjectMasterData //
 CREATE PROCEDURE SP_Web_Project_GetProjectMasterData(IN p_GUID INT)
 BEGIN
@@ -310,7 +311,7 @@ BEGIN
   SELECT v_ProjNo AS ProjNo;
 END //
 
--- 012 passes (0, RoleId, 1, 0, ProjNo, 1, ''): the role gets the project (p_RightId).
+-- project.aspx passes (0, RoleId, 1, 0, ProjNo, 1, ''): the role gets the project (p_RightId).
 DROP PROCEDURE IF EXISTS SP_Web_Project_UserRightsInsertUpdate_ByRoleID //
 CREATE PROCEDURE SP_Web_Project_UserRightsInsertUpdate_ByRoleID(IN p_UserRightId INT, IN p_RoleId VARCHAR(50), IN p_RightType INT,
   IN p_RefId INT, IN p_RightId INT, IN p_Right INT, IN p_Remark VARCHAR(500))
@@ -335,7 +336,7 @@ BEGIN
   SELECT ROW_COUNT() AS Result;
 END //
 
--- Export layout of the project list (012 btnexcel): T0 Total_Pages, ReportFileName, LogoFilePath; T1 header rows;
+-- Export layout of the project list (project.aspx btnexcel): T0 Total_Pages, ReportFileName, LogoFilePath; T1 header rows;
 -- T2 the page's rows (p_PageNo 1-based, 1000 a page); T3 Column_Name, SeqNo, Datatype, DataFormat, Colwidth.
 DROP PROCEDURE IF EXISTS SP_ENGG_ExpRpt_ProjectList //
 CREATE PROCEDURE SP_ENGG_ExpRpt_ProjectList(IN p_GUID INT, IN p_SearchName VARCHAR(200), IN p_PageNo INT)
@@ -355,7 +356,8 @@ BEGIN
   UNION ALL SELECT 'Start Date', 5, 'DateTime', 'dd/MM/yyyy', 14;
 END //
 
--- 046 pop-up, paged: T0 ProjNo, ProjNM of the user's organisation (name filter), T1 the total; p_PageIndex 0-based.
+-- ProjectSearch pop-up, paged: T0 ProjNo, ProjNM of the user's organisation (name filter), T1 the total;
+-- p_PageIndex 0-based.
 DROP PROCEDURE IF EXISTS SP_Web_ProjectSearch_GetProjectist //
 CREATE PROCEDURE SP_Web_ProjectSearch_GetProjectist(IN p_ProjName VARCHAR(200), IN p_UserName VARCHAR(100), IN p_PageIndex INT, IN p_PageSize INT)
 BEGIN

@@ -1,7 +1,8 @@
--- Estimates (issue 13): edit reasons and the edit history of task estimates (004 EditEstimate, 014 ReEstimate, 007
--- EstimateChangeBrowse), estimate versions made by approval (029, 037), task locks (072), task status (073) and
--- dependencies (013); the procedures behind EditEstimateDL, ReEstimateDL, EstimateChangeBrowseDL, CategoryBudgetDL,
--- TaskEstimateApprovalDL, TaskLockDL, QCDL.QCRemove and the project-task members of TaskDL and ProjectDL they use.
+-- Estimates: edit reasons and the edit history of task estimates (EditEstimate, ReEstimate, EstimateChangeBrowse),
+-- estimate versions made by approval (TaskEstimateApproval, EstimateVersionBrowse_), task locks (TaskLock), task
+-- status (TaskStatus) and dependencies (ProjectSchedule); the procedures behind EditEstimateDL, ReEstimateDL,
+-- EstimateChangeBrowseDL, CategoryBudgetDL, TaskEstimateApprovalDL, TaskLockDL, QCDL.QCRemove and the project-task
+-- members of TaskDL and ProjectDL they use.
 -- Estimated cost of a task = sum of its material, labour and equipment Qty_Required * Rate.
 
 CREATE TABLE IF NOT EXISTS Estimate_Reason (
@@ -81,7 +82,7 @@ CREATE TABLE IF NOT EXISTS Task_Dependency (
   PRIMARY KEY (Task_No, Dependancy)
 );
 
--- A task's QC requirement gets its own id: 004 removes one by the number its tree node carries.
+-- A task's QC requirement gets its own id: EditEstimate removes one by the number its tree node carries.
 ALTER TABLE Project_Task_QC ADD COLUMN IF NOT EXISTS Task_QC_Id INT NOT NULL AUTO_INCREMENT UNIQUE KEY,
   ADD COLUMN IF NOT EXISTS Mandatory VARCHAR(1) NULL, ADD COLUMN IF NOT EXISTS Remark VARCHAR(500) NULL,
   ADD COLUMN IF NOT EXISTS Checked_On DATETIME NULL, ADD COLUMN IF NOT EXISTS Checked VARCHAR(1) NULL, ADD COLUMN IF NOT EXISTS Checked_By VARCHAR(100) NULL;
@@ -186,7 +187,7 @@ BEGIN
   WHERE d.Task_No = p_TaskNo ORDER BY t.Tree_Id;
 END //
 
--- ---------------------------------------------------------------- task status (073)
+-- ---------------------------------------------------------------- task status (TaskStatus)
 
 DROP PROCEDURE IF EXISTS SP_Web_Task_GetTaskDetails //
 CREATE PROCEDURE SP_Web_Task_GetTaskDetails(IN p_TaskNo INT)
@@ -226,7 +227,7 @@ BEGIN
   SELECT COUNT(*) AS TotalRecords FROM Project_Task WHERE Projno = p_ProjectNo AND Task_Type = 4;
 END //
 
--- ---------------------------------------------------------------- edit estimate (004)
+-- ---------------------------------------------------------------- edit estimate (EditEstimate)
 
 DROP PROCEDURE IF EXISTS SP_Web_EditEstimate_GetReason //
 CREATE PROCEDURE SP_Web_EditEstimate_GetReason()
@@ -392,7 +393,7 @@ BEGIN
   SELECT ROW_COUNT() AS Result;
 END //
 
--- ---------------------------------------------------------------- re-estimate (014)
+-- ---------------------------------------------------------------- re-estimate (ReEstimate)
 
 DROP PROCEDURE IF EXISTS SP_Web_ReEstimate_GetMaterialLibListForReEstimate //
 CREATE PROCEDURE SP_Web_ReEstimate_GetMaterialLibListForReEstimate(IN p_LibNo INT)
@@ -577,7 +578,7 @@ BEGIN
   SELECT ROW_COUNT() AS Result;
 END //
 
--- ---------------------------------------------------------------- estimate change browse (007)
+-- ---------------------------------------------------------------- estimate change browse (EstimateChangeBrowse)
 
 -- Direct children of p_TaskNo (0 = top-level tasks of the organisation's projects).
 DROP PROCEDURE IF EXISTS SP_Web_EstimateChangeBrowse_GetParentTask //
@@ -642,7 +643,7 @@ BEGIN
   ORDER BY e.Item_No, e.Edit_Id;
 END //
 
--- ---------------------------------------------------------------- versions (037) and approval (029)
+-- ---------------------------------------------------------------- versions (EstimateVersionBrowse_) and approval (TaskEstimateApproval)
 
 DROP PROCEDURE IF EXISTS SP_Web_EstimateChangeBrowse_GetVersionCountProjectwise //
 CREATE PROCEDURE SP_Web_EstimateChangeBrowse_GetVersionCountProjectwise(IN p_ProjNo INT)
@@ -702,15 +703,15 @@ BEGIN
   DEALLOCATE PREPARE v_Stmt;
 END //
 
--- 037's page method GetAllData: the rows under node p_TaskNo as above.
+-- EstimateVersionBrowse_'s page method GetAllData: the rows under node p_TaskNo as above.
 DROP PROCEDURE IF EXISTS SP_Web_Project_GetEstimateVersionDetails //
 CREATE PROCEDURE SP_Web_Project_GetEstimateVersionDetails(IN p_ProjNo INT, IN p_TaskNo INT, IN p_SelectType INT, IN p_LibItemNo INT)
 BEGIN
   CALL SP_Web_EstimateChangeBrowse_GetEstVersionBrowseDetails(p_ProjNo, '', p_TaskNo);
 END //
 
--- 037 asks for the project's MS Project file path on project change (value unused); MS Project data is issue 15's
--- (62_rera_msp.sql, loaded later, redefines this): no path here.
+-- EstimateVersionBrowse_ asks for the project's MS Project file path on project change (value unused); MS Project
+-- data belongs to 62_rera_msp.sql (loaded later, it redefines this): no path here.
 DROP PROCEDURE IF EXISTS SP_Web_MSP_GetMPDPath //
 CREATE PROCEDURE SP_Web_MSP_GetMPDPath(IN p_ProjNo INT)
 BEGIN
@@ -724,7 +725,8 @@ BEGIN
   WHERE Projno = p_ProjNo AND Parent = IFNULL(p_Parent, 0) ORDER BY Seq_No, Tree_Id;
 END //
 
--- A task's items (037, 020): p_Type 1 as last approved (the task's latest estimate version), else as estimated now.
+-- A task's items (EstimateVersionBrowse_, WBS_Budget): p_Type 1 as last approved (the task's latest estimate version),
+-- else as estimated now.
 DROP PROCEDURE IF EXISTS SP_Web_CategoryBudget_GetMaterialDetails //
 CREATE PROCEDURE SP_Web_CategoryBudget_GetMaterialDetails(IN p_Type INT, IN p_TaskNo INT, IN p_ProjNo INT)
 BEGIN
@@ -813,7 +815,7 @@ BEGIN
   SELECT CAST(v_Count AS CHAR) AS Result;
 END //
 
--- ---------------------------------------------------------------- task locks (072)
+-- ---------------------------------------------------------------- task locks (TaskLock)
 
 -- Sets lock level p_Lock (0-6) on (p_Type 1) or off (0) for the task with tree id p_TreeId and every task under it.
 DROP PROCEDURE IF EXISTS SP_Web_TaskLock_TaskLock //

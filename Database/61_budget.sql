@@ -1,7 +1,7 @@
--- Budgets (issue 14): budget and release transactions of project tasks (062 budgetentry, 080 BudgetFormTreeControl,
--- 035 BudgetTransactionBrowse, 036 categorybudgetdemo), the WBS budget report and its templates (020 WBS_Budget),
--- the budget lock of a project (076 SetBudgetLock) and the project-wise purchase control of library materials and
--- labour (075 PurchaseControl). A node's figures sum the tasks under it (tree id prefix); its estimate is the sum of
+-- Budgets: budget and release transactions of project tasks (budgetentry, BudgetFormTreeControl,
+-- BudgetTransactionBrowse, categorybudgetdemo), the WBS budget report and its templates (WBS_Budget),
+-- the budget lock of a project (SetBudgetLock) and the project-wise purchase control of library materials and
+-- labour (PurchaseControl). A node's figures sum the tasks under it (tree id prefix); its estimate is the sum of
 -- its tasks' material, labour and equipment Qty_Required * Rate. Nothing is expended here: purchase and site
 -- consumption belong to other modules.
 
@@ -54,7 +54,7 @@ CREATE TABLE IF NOT EXISTS WBS_Report_Field (
   PRIMARY KEY (Report_Id, Field_Id)
 );
 
--- Rows of the estimate-version print (020), per user; the report viewer filters on User_Name.
+-- Rows of the estimate-version print (WBS_Budget), per user; the report viewer filters on User_Name.
 CREATE TABLE IF NOT EXISTS TempTask_Version (
   Id INT AUTO_INCREMENT PRIMARY KEY,
   Item_No VARCHAR(50) NULL, Name VARCHAR(500) NULL, Row_Type VARCHAR(5) NULL,
@@ -65,7 +65,7 @@ CREATE TABLE IF NOT EXISTS TempTask_Version (
   User_Name VARCHAR(100) NULL, Comp_Name VARCHAR(200) NULL, Tree_Id VARCHAR(200) NULL, Projno INT NULL, Spare VARCHAR(50) NULL
 );
 
--- A project's own rate and tax of a library material / labour (075).
+-- A project's own rate and tax of a library material / labour (PurchaseControl).
 CREATE TABLE IF NOT EXISTS Purchase_Control (
   Projno INT NOT NULL,
   Material_No INT NOT NULL,
@@ -141,10 +141,10 @@ BEGIN
   GROUP BY n.Task_No;
 END //
 
--- 062/036/080: the children of p_TaskNo (0 = top level), in tree order or (p_ByIdentification 1) by the tasks'
--- identifications. Budget_Amt = budgets entered, Budget_Approved the approved ones, Budget_Allocated = approved
--- releases, Budget_Balance / Budget_UnAllocated = approved budget not released; rates are per unit of a task's volume
--- of work. WBSBudget_Id = the task (the id the balance methods take).
+-- budgetentry/categorybudgetdemo/BudgetFormTreeControl: the children of p_TaskNo (0 = top level), in tree order or
+-- (p_ByIdentification 1) by the tasks' identifications. Budget_Amt = budgets entered, Budget_Approved the approved
+-- ones, Budget_Allocated = approved releases, Budget_Balance / Budget_UnAllocated = approved budget not released;
+-- rates are per unit of a task's volume of work. WBSBudget_Id = the task (the id the balance methods take).
 DROP PROCEDURE IF EXISTS SP_Web_Budget_TaskRows //
 CREATE PROCEDURE SP_Web_Budget_TaskRows(IN p_ProjNo INT, IN p_TaskNo INT, IN p_ByIdentification INT)
 BEGIN
@@ -181,7 +181,7 @@ BEGIN
   CALL SP_Web_Project_GetTaskBudgetDetails(p_ProjNo, p_Parent);
 END //
 
--- 020 WBS budget report: Task_No, Task_Name, Tree_id, Task_type, then the columns of template p_ReportId (every
+-- WBS_Budget's WBS budget report: Task_No, Task_Name, Tree_id, Task_type, then the columns of template p_ReportId (every
 -- column when it has none), figures of the transactions entered between the dates.
 DROP PROCEDURE IF EXISTS SP_Web_Project_GetBudgetProcessDetails //
 CREATE PROCEDURE SP_Web_Project_GetBudgetProcessDetails(IN p_ProjNo INT, IN p_Parent INT, IN p_Type INT, IN p_Level INT,
@@ -275,7 +275,7 @@ BEGIN
   ORDER BY b.WBTrans_Id;
 END //
 
--- 080: the transactions of one type on the task and the tasks under it, newest first.
+-- BudgetFormTreeControl: the transactions of one type on the task and the tasks under it, newest first.
 DROP PROCEDURE IF EXISTS SP_Web_Project_LoadAllocateHistory //
 CREATE PROCEDURE SP_Web_Project_LoadAllocateHistory(IN p_TaskNo INT, IN p_TransType INT)
 BEGIN
@@ -332,8 +332,8 @@ BEGIN
   SELECT Ref_Type_Id, Ref_Type_Name FROM Budget_Ref_Type WHERE Trans_Type = p_Type ORDER BY Ref_Type_Id;
 END //
 
--- 035, paged (p_PageIndex 0-based): T0 the transactions of the project, under tree id p_TreeNo ('' = all), of type,
--- reference type and status (0 or '' = any), entered between the dates; T1 the total.
+-- BudgetTransactionBrowse, paged (p_PageIndex 0-based): T0 the transactions of the project, under tree id
+-- p_TreeNo ('' = all), of type, reference type and status (0 or '' = any), entered between the dates; T1 the total.
 DROP PROCEDURE IF EXISTS SP_Web_Project_GetTranscationBrowseData //
 CREATE PROCEDURE SP_Web_Project_GetTranscationBrowseData(IN p_ProjectNo INT, IN p_TreeNo VARCHAR(200), IN p_TransactionType VARCHAR(10),
   IN p_ConsumptionType VARCHAR(10), IN p_Status VARCHAR(10), IN p_FromDate DATETIME, IN p_ToDate DATETIME, IN p_PageIndex INT, IN p_PageSize VARCHAR(10))
@@ -358,7 +358,7 @@ BEGIN
   SELECT COUNT(*) AS TotalRecords FROM tmp_BudgetBrowse;
 END //
 
--- 076: the project's budget lock (4 = the budget pages list the project); the number of projects matched.
+-- SetBudgetLock: the project's budget lock (4 = the budget pages list the project); the number of projects matched.
 DROP PROCEDURE IF EXISTS SP_Web_Project_UpdateChkStatus //
 CREATE PROCEDURE SP_Web_Project_UpdateChkStatus(IN p_ProjNo VARCHAR(20), IN p_UseBudgetLock VARCHAR(10), IN p_GUID VARCHAR(20),
   IN p_UserName VARCHAR(100), IN p_HostName VARCHAR(200))
@@ -368,7 +368,7 @@ BEGIN
   SELECT COUNT(*) AS Result FROM Project_Master WHERE Projno = CAST(p_ProjNo AS INT) AND GUID = CAST(p_GUID AS INT);
 END //
 
--- ---------------------------------------------------------------- estimate-version print (020)
+-- ---------------------------------------------------------------- estimate-version print (WBS_Budget)
 
 DROP PROCEDURE IF EXISTS SP_Web_EstimateChangeBrowse_RptEstimateversion_Delete //
 CREATE PROCEDURE SP_Web_EstimateChangeBrowse_RptEstimateversion_Delete(IN p_UserName VARCHAR(100), IN p_GUID INT)
@@ -394,7 +394,7 @@ BEGIN
   SELECT ROW_COUNT() AS Result;
 END //
 
--- ---------------------------------------------------------------- purchase control (075)
+-- ---------------------------------------------------------------- purchase control (PurchaseControl)
 
 DROP PROCEDURE IF EXISTS SP_Web_PurchaseControl_GetProjectList //
 CREATE PROCEDURE SP_Web_PurchaseControl_GetProjectList(IN p_LibNo INT, IN p_RoleId VARCHAR(50), IN p_UserId VARCHAR(50), IN p_GUID INT)

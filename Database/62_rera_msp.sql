@@ -1,4 +1,4 @@
--- RERA submissions (074 RERASubmission, 049 RERASubmissionDetails) and the MS Project interface (077 MSPInterface):
+-- RERA submissions (RERASubmission, RERASubmissionDetails) and the MS Project interface (MSPInterface):
 -- the procedures behind RERASubmissionDL and MSPDL, on the project tasks of 50_project.sql.
 
 -- Task identifications: Type 1 buildings (Project_Task.Identification1), Type 4 stages (Identification4).
@@ -48,7 +48,7 @@ CREATE TABLE IF NOT EXISTS MSP_Export (
   PRIMARY KEY (Projno, Task_No)
 );
 
--- Rows of an imported .xlsx (077), held per user until TaskEstDate_Update applies them.
+-- Rows of an imported .xlsx (MSPInterface), held per user until TaskEstDate_Update applies them.
 CREATE TABLE IF NOT EXISTS Tasks_To_Highrise (
   Id INT AUTO_INCREMENT PRIMARY KEY,
   Task_No INT NOT NULL,
@@ -79,7 +79,7 @@ BEGIN
   SELECT Projno AS ProjNo, Projnm AS ProjNM FROM Project_Master WHERE GUID = p_GUID ORDER BY Projnm;
 END //
 
--- Status is column 3 once Submission_Id and Project_No are taken out (074's Excel export).
+-- Status is column 3 once Submission_Id and Project_No are taken out (RERASubmission's Excel export).
 DROP PROCEDURE IF EXISTS SP_Web_RERASubmission_GetRERA_Submission //
 CREATE PROCEDURE SP_Web_RERASubmission_GetRERA_Submission(IN p_ProjId INT)
 BEGIN

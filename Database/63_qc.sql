@@ -1,6 +1,6 @@
--- Quality checks (issue 16): spot categories and items, spot lists (026 QC_SpotList), QC lists (checks of the QC
--- library, 43_task_qc.sql), the checker/approver categories, QC triggers on project tasks (033 addQCTrigger, 053
--- QCTriggerBrowse) and the quality checks recorded from them (031 QualityCheckBrowse); procedures behind SpotListDL,
+-- Quality checks: spot categories and items, spot lists (QC_SpotList), QC lists (checks of the QC
+-- library, 43_task_qc.sql), the checker/approver categories, QC triggers on project tasks (addQCTrigger,
+-- QCTriggerBrowse) and the quality checks recorded from them (QualityCheckBrowse); procedures behind SpotListDL,
 -- SpotItemDL.GetSpotCategoryByCatId, QcTriggerDL, QCTriggerBrowseDL and QualityCheckBrowseDL.
 -- Trigger types (QCT_Type_No): 1 = task (QCT_Type_Id = the library task, Task_Lib), 2 = labour (QCT_Type_Id =
 -- Labour_Lib.Labour_No). A filter argument of 0 (or '' for text) means "any".
@@ -167,7 +167,7 @@ LEFT JOIN QC_User_Category c2 ON c2.UCat_Id = g.AssignTo_UCatId_App;
 
 DELIMITER //
 
--- ------------------------------------------------------------------ 026 spot lists
+-- ------------------------------------------------------------------ spot lists (QC_SpotList)
 
 DROP PROCEDURE IF EXISTS SP_Web_SpotList_GetAllSpotList //
 CREATE PROCEDURE SP_Web_SpotList_GetAllSpotList(IN p_GUID INT)
@@ -240,7 +240,7 @@ BEGIN
   SELECT ROW_COUNT() AS Removed;
 END //
 
--- Spot categories of category slot p_CatTypeId (1-3; 0 = all): 026's category filter.
+-- Spot categories of category slot p_CatTypeId (1-3; 0 = all): QC_SpotList's category filter.
 DROP PROCEDURE IF EXISTS SP_Web_SpotItem_GetSpotCategoryByCatId //
 CREATE PROCEDURE SP_Web_SpotItem_GetSpotCategoryByCatId(IN p_GUID INT, IN p_CatTypeId INT)
 BEGIN
@@ -248,7 +248,7 @@ BEGIN
   WHERE GUID = p_GUID AND (IFNULL(p_CatTypeId, 0) = 0 OR CatType_Id = p_CatTypeId) ORDER BY Category_Name;
 END //
 
--- ------------------------------------------------------------------ 033 addQCTrigger: filter lists
+-- ------------------------------------------------------------------ addQCTrigger: filter lists
 
 DROP PROCEDURE IF EXISTS SP_Web_QcTrigger_GetProjectList //
 CREATE PROCEDURE SP_Web_QcTrigger_GetProjectList(IN p_UserName VARCHAR(100), IN p_GUID INT)
@@ -309,7 +309,7 @@ BEGIN
   SELECT Task_No, TaskNm, Projno FROM Project_Task WHERE Task_Type = 4 ORDER BY Projno, Tree_Id;
 END //
 
--- ------------------------------------------------------------------ 033 addQCTrigger: candidates and saving
+-- ------------------------------------------------------------------ addQCTrigger: candidates and saving
 
 -- The project's tasks (library task category/task, under tree id p_TreeId) to trigger QC on. T0 is paged (0-based
 -- p_PageIndex), with empty text columns the page fills with its choices; T1 the total.
@@ -428,7 +428,7 @@ BEGIN
   SELECT LAST_INSERT_ID() AS QC_Id;
 END //
 
--- ------------------------------------------------------------------ 053 QCTriggerBrowse
+-- ------------------------------------------------------------------ QCTriggerBrowse
 
 -- Categories for the task/labour category filter: p_TriggerType 1 = the project library's task categories,
 -- 2 = its labour categories; p_Type = the category slot (task 1-2, labour 1-3; 0 = all).
@@ -571,7 +571,7 @@ BEGIN
   SELECT ROW_COUNT() AS Copied;
 END //
 
--- ------------------------------------------------------------------ 031 QualityCheckBrowse
+-- ------------------------------------------------------------------ QualityCheckBrowse
 
 DROP PROCEDURE IF EXISTS SP_Web_QualityCheckBrowse_GetQCBrowse_QcList //
 CREATE PROCEDURE SP_Web_QualityCheckBrowse_GetQCBrowse_QcList(IN p_ProjectId INT)

@@ -1,5 +1,5 @@
--- Task attachments (030 TaskAttachmentBrowse: documents of types 8 and 23 on project tasks) and the measurement
--- book (054 MeasurementBook.ascx, MeasurementBook.asmx): measurement rows and steel rows of a project task,
+-- Task attachments (TaskAttachmentBrowse: documents of types 8 and 23 on project tasks) and the measurement
+-- book (MeasurementBook.ascx, MeasurementBook.asmx): measurement rows and steel rows of a project task,
 -- road sides, steel data of materials. Documents themselves are in Document/Document_Type (20_services.sql).
 
 -- TaskMB: one measurement row of a task (Material_Id 0) or one steel row (Material_Id = material, Number = rod dia).

@@ -1,8 +1,9 @@
--- Reports (issue 18): the engineering reports page (005) and its Excel exports, the variance work table the variance
--- reports read (Rpt_taskvariance), the date types of its filter, the balance-cost project selection (070), the MIS
--- planning rows (052) and the cost breakup charts (001 HighchartService). Estimated cost = Qty_Required * Rate of a
--- task's material, labour and equipment; "original" = the same in the project's first estimate version (60); actual
--- cost = approved budget releases (61) for material purchase (material), work orders (labour) and site expense (equipment).
+-- Reports: the engineering reports page (EngineeringReports) and its Excel exports, the variance work table the
+-- variance reports read (Rpt_taskvariance), the date types of its filter, the balance-cost project selection
+-- (BalanceCostReport), the MIS planning rows (MisHome) and the cost breakup charts (HighchartService). Estimated
+-- cost = Qty_Required * Rate of a task's material, labour and equipment; "original" = the same in the project's first
+-- estimate version (60); actual cost = approved budget releases (61) for material purchase (material), work orders
+-- (labour) and site expense (equipment).
 
 -- Date types of the report filter: Apply_Type 1 variance reports (13-16), 2 engineering reports (1-8).
 CREATE TABLE IF NOT EXISTS Report_Date_Type (
@@ -399,7 +400,7 @@ BEGIN
   CALL SP_Web_Report_Variance('ResourceCategoryVarianceDetails', 'Material / Labour Category Variance Details', p_ProjectName, p_TaskName, p_FilterCaption, p_ShowBasicCaption, p_UserName, p_CompName, p_GUID, p_PageNo);
 END //
 
--- ---------------------------------------------------------------- BalanceCostRepDL (070)
+-- ---------------------------------------------------------------- BalanceCostRepDL (BalanceCostReport)
 
 DROP PROCEDURE IF EXISTS SP_Web_BalanceCostRep_GetProjectist //
 CREATE PROCEDURE SP_Web_BalanceCostRep_GetProjectist(IN p_RoleId VARCHAR(50), IN p_GUID INT, IN p_UserId VARCHAR(50))
@@ -416,7 +417,7 @@ BEGIN
   SELECT ROW_COUNT() AS Stored;
 END //
 
--- ---------------------------------------------------------------- QcTriggerDL.GetTaskForPlanning (052 MIS home)
+-- ---------------------------------------------------------------- QcTriggerDL.GetTaskForPlanning (MisHome)
 
 -- The project's tasks under the parent tree id (empty = all) as planning rows; start/end in milliseconds since 1970.
 DROP PROCEDURE IF EXISTS SP_Web_QcTrigger_GetTaskForPlanning //
@@ -431,7 +432,7 @@ BEGIN
   FROM Project_Task t WHERE t.Projno = p_ProjId AND t.Tree_Id LIKE CONCAT(IFNULL(p_ParentTreeId, ''), '%') ORDER BY t.Tree_Id;
 END //
 
--- ---------------------------------------------------------------- HighchartService (001): cost breakup of the task in Session("TaskNo")
+-- ---------------------------------------------------------------- HighchartService (AdminToolSpace): cost breakup of the task in Session("TaskNo")
 
 -- Per task at or under it: estimated material, labour and equipment cost.
 DROP PROCEDURE IF EXISTS SP_Web_G1_GetEstCostBreakup //
