@@ -6,8 +6,8 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 14 through the running site: 062 budgetentry, 080 BudgetFormTreeControl, 035 BudgetTransactionBrowse,
-''' 076 SetBudgetLock, 036 categorybudgetdemo (and HRMaster's module buttons), 075 PurchaseControl, 020 WBS_Budget,
+''' Through the running site: budgetentry, BudgetFormTreeControl, BudgetTransactionBrowse,
+''' SetBudgetLock, categorybudgetdemo (and HRMaster's module buttons), PurchaseControl, WBS_Budget,
 ''' each test on a project of its own.
 ''' </summary>
 Public Class BudgetTests
@@ -38,7 +38,7 @@ Public Class BudgetTests
         objBrowser.PostBack(F & strTree, strAction & "|" & objMatch.Groups(1).Value)
     End Sub
 
-    ' ------------------------------------------------------------------ 062 budgetentry
+    ' ------------------------------------------------------------------ budgetentry
 
     <Fact>
     Public Sub BudgetEntrySavesApprovesAndBalancesABudgetOfATask()
@@ -111,7 +111,7 @@ Public Class BudgetTests
         Assert.Equal("1", Scalar("SELECT GROUP_CONCAT(Trans_Type) FROM WBS_Budget_Trans WHERE Task_No = @t", "@t", arrIds(2)).ToString())
     End Sub
 
-    ' ------------------------------------------------------------------ 080 BudgetFormTreeControl
+    ' ------------------------------------------------------------------ BudgetFormTreeControl
 
     <Fact>
     Public Sub BudgetFormTreeControlShowsTheTreeSavesAndApprovesAReleaseAndItsHistory()
@@ -135,7 +135,7 @@ Public Class BudgetTests
         Assert.Contains("""Release_Approved_Budget"":250", PageMethod(objBrowser, P & "GetWBSBudgetDetails", "{""WB_Id"":" & arrIds(2) & "}"))
     End Sub
 
-    ' ------------------------------------------------------------------ 035 BudgetTransactionBrowse
+    ' ------------------------------------------------------------------ BudgetTransactionBrowse
 
     <Fact>
     Public Sub BudgetTransactionBrowseFiltersAndApprovesSelectedTransactions()
@@ -169,7 +169,7 @@ Public Class BudgetTests
         Assert.Equal(2, CInt(Scalar("SELECT Status FROM WBS_Budget_Trans WHERE WBTrans_Id = @i", "@i", intPending)))
     End Sub
 
-    ' ------------------------------------------------------------------ 076 SetBudgetLock
+    ' ------------------------------------------------------------------ SetBudgetLock
 
     <Fact>
     Public Sub SetBudgetLockListsProjectsPagedAndSwitchesTheLock()
@@ -192,7 +192,7 @@ Public Class BudgetTests
         Assert.Equal(4, CInt(Scalar("SELECT Use_BudgetLock FROM Project_Master WHERE Projno = @p", "@p", intFirst)))
     End Sub
 
-    ' ------------------------------------------------------------------ 036 categorybudgetdemo and HRMaster
+    ' ------------------------------------------------------------------ categorybudgetdemo and HRMaster
 
     <Fact>
     Public Sub CategoryBudgetDemoGivesTheTaskBudgetColumnsAndRows()
@@ -222,7 +222,7 @@ Public Class BudgetTests
         Assert.Equal("http://127.0.0.1:8080/highrise/underconstration.aspx", New Uri(objBrowser.Redirects(0)).AbsoluteUri)
     End Sub
 
-    ' ------------------------------------------------------------------ 075 PurchaseControl
+    ' ------------------------------------------------------------------ PurchaseControl
 
     <Fact>
     Public Sub PurchaseControlSavesProjectRatesOfAMaterialGroupAndALabour()
@@ -256,7 +256,7 @@ Public Class BudgetTests
         Assert.Equal("850.00/1", Scalar("SELECT CONCAT(Rate, '/', Tax_Scheme_Id) FROM Labour_Control WHERE Projno = @p AND Labour_No = @l", "@p", intProj, "@l", intMason))
     End Sub
 
-    ' ------------------------------------------------------------------ 020 WBS_Budget
+    ' ------------------------------------------------------------------ WBS_Budget
 
     <Fact>
     Public Sub WbsBudgetSavesAReportTemplateAndReportsItsColumns()

@@ -5,8 +5,8 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 17 through the running site: 071 UploadDoc, 030 TaskAttachmentBrowse with the controls 041 DocumentUpload and
-''' 054 MeasurementBook it hosts for the chosen task (issue 26), 064 FileAttachment (which has no host page in the program:
+''' Through the running site: UploadDoc, TaskAttachmentBrowse with the controls DocumentUpload and
+''' MeasurementBook it hosts for the chosen task, FileAttachment (which has no host page in the program:
 ''' its test writes a plain host page under Web/Temp for the run) and MeasurementBook.asmx. Files land in the document
 ''' folders of 20_services.sql.
 ''' </summary>
@@ -58,7 +58,7 @@ Public Class DocumentTests
         Query("DELETE FROM Project_Master WHERE Projno = @p", "@p", intProject)
     End Sub
 
-    ' ------------------------------------------------------------------ 071 UploadDoc
+    ' ------------------------------------------------------------------ UploadDoc
 
     <Fact>
     Public Sub UploadDocUploadsListsPicksAndDeletesDocuments()
@@ -102,7 +102,7 @@ Public Class DocumentTests
         End Try
     End Sub
 
-    ' ------------------------------------------------------------------ 041 DocumentUpload, 064 FileAttachment
+    ' ------------------------------------------------------------------ DocumentUpload, FileAttachment
 
     <Fact>
     Public Sub DocumentUploadAttachesListsDownloadsAndRemovesTheTasksDocuments()
@@ -133,7 +133,7 @@ Public Class DocumentTests
         End Try
     End Sub
 
-    ' ------------------------------------------------------------------ 054 MeasurementBook, MeasurementBook.asmx
+    ' ------------------------------------------------------------------ MeasurementBook, MeasurementBook.asmx
 
     <Fact>
     Public Sub MeasurementBookRecordsTheTasksMeasurementsAndSteelAndPrintsTheSteel()
@@ -186,7 +186,7 @@ Public Class DocumentTests
         Assert.Equal("{""d"":""{\""SteelData\"":[]}""}", PostJson(objBrowser, "MeasurementBook.asmx/GetMBSteelData", "{""MaterialId"":-1}"))
     End Sub
 
-    ' ------------------------------------------------------------------ 030 TaskAttachmentBrowse
+    ' ------------------------------------------------------------------ TaskAttachmentBrowse
 
     <Fact>
     Public Sub TaskAttachmentBrowseOpensATaskGroupIntoItsTasks()

@@ -5,8 +5,8 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 13 through the running site: 004 EditEstimate, 014 ReEstimate, 007 EstimateChangeBrowse, 037 EstimateVersionBrowse_,
-''' 029 TaskEstimateApproval, 072 TaskLock, 073 TaskStatus, 013 ProjectSchedule, each test on a project of its own in library 1.
+''' Through the running site: EditEstimate, ReEstimate, EstimateChangeBrowse, EstimateVersionBrowse_,
+''' TaskEstimateApproval, TaskLock, TaskStatus, ProjectSchedule, each test on a project of its own in library 1.
 ''' </summary>
 Public Class EstimateTests
     Private Const F As String = "ctl00$contentMain$"
@@ -35,7 +35,7 @@ Public Class EstimateTests
         objBrowser.PostBack(F & strTree, strAction & "|" & objMatch.Groups(1).Value)
     End Sub
 
-    ' ------------------------------------------------------------------ 004 EditEstimate
+    ' ------------------------------------------------------------------ EditEstimate
 
     <Fact>
     Public Sub EditEstimateAddsChangesAndRemovesAMaterialOfATask()
@@ -122,7 +122,7 @@ Public Class EstimateTests
         Assert.Contains("WO NO : 7   -- Kumar Contractors 03/11/2026  2 Issued", objBrowser.Body)
     End Sub
 
-    ' ------------------------------------------------------------------ 014 ReEstimate
+    ' ------------------------------------------------------------------ ReEstimate
 
     <Fact>
     Public Sub ReEstimateRecomputesQuantitiesAndCostsFromTheTaskLibrary()
@@ -178,7 +178,7 @@ Public Class EstimateTests
         Assert.Equal(45D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
     End Sub
 
-    ' ------------------------------------------------------------------ 007 EstimateChangeBrowse
+    ' ------------------------------------------------------------------ EstimateChangeBrowse
 
     <Fact>
     Public Sub EstimateChangeBrowseListsATasksChangesByTypeReasonAndDate()
@@ -206,7 +206,7 @@ Public Class EstimateTests
         Assert.Contains("second cut", objBrowser.Body)
     End Sub
 
-    ' ------------------------------------------------------------------ 029 TaskEstimateApproval and 037 EstimateVersionBrowse_
+    ' ------------------------------------------------------------------ TaskEstimateApproval and EstimateVersionBrowse_
 
     <Fact>
     Public Sub TaskEstimatesAreListedApprovedAndUnapprovedByThePageMethods()
@@ -257,7 +257,7 @@ Public Class EstimateTests
         Assert.Contains("Structure", strWbs)
     End Sub
 
-    ' ------------------------------------------------------------------ 072 TaskLock
+    ' ------------------------------------------------------------------ TaskLock
 
     <Fact>
     Public Sub TaskLocksAreShownSavedLockedAllAndReset()
@@ -285,7 +285,7 @@ Public Class EstimateTests
         Assert.Equal("0000000", Scalar(strLocks, "@t", intTask))
     End Sub
 
-    ' ------------------------------------------------------------------ 073 TaskStatus
+    ' ------------------------------------------------------------------ TaskStatus
 
     <Fact>
     Public Sub TaskStatusIsSetForCheckedTasksInTheTreeAndTheDateList()
@@ -315,7 +315,7 @@ Public Class EstimateTests
         Assert.Equal(New DateTime(2026, 11, 25), CDate(drTask("Completion_Date")))
     End Sub
 
-    ' ------------------------------------------------------------------ 013 ProjectSchedule
+    ' ------------------------------------------------------------------ ProjectSchedule
 
     <Fact>
     Public Sub ProjectScheduleShowsEachTasksDependencies()

@@ -2,8 +2,8 @@ Imports System.Web.UI.WebControls
 Imports Xunit
 
 ''' <summary>
-''' The tree control that the project and library trees (045, 085) use: the selected node's
-''' SelectAction follows TreeNodeSelectActionMode_Select on load and when the selection changes.
+''' The tree control that the project and library trees (UCHighriseEngineeringTreeview_ContextMenu, TasksTreeviewPopup)
+''' use: the selected node's SelectAction follows TreeNodeSelectActionMode_Select on load and when the selection changes.
 ''' </summary>
 Public Class HighriseTreeviewTests
 

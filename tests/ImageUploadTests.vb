@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Item images through the running site: the pop-up 025 UploadImage.aspx opened with the URL
+''' Item images through the running site: the pop-up UploadImage.aspx opened with the URL
 ''' CommonFunctions.UploadImageScript builds.
 ''' </summary>
 Public Class ImageUploadTests

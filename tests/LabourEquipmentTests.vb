@@ -4,7 +4,7 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' 059 LabourLibrary, 006 EquipmentLibrary, 048 UpdateLibraryRate and 011 MergeDuplicates driven as a browser does,
+''' LabourLibrary, EquipmentLibrary, UpdateLibraryRate and MergeDuplicates driven as a browser does,
 ''' in the seed's library 1, each test on names of its own.
 ''' </summary>
 Public Class LabourEquipmentTests
@@ -52,7 +52,7 @@ Public Class LabourEquipmentTests
         Return Query(strSql, arrParameters).Rows(0)
     End Function
 
-    ' ------------------------------------------------------------------ equipment library (006)
+    ' ------------------------------------------------------------------ equipment library (EquipmentLibrary)
 
     <Fact>
     Public Sub EquipmentGroupAndItemAreAddedEditedFoundAndDeletedThroughThePage()
@@ -159,7 +159,7 @@ Public Class LabourEquipmentTests
         Assert.False(IO.File.Exists(IO.Path.Combine(WebFolder, "Documents", "Equipment", strFile)))
     End Sub
 
-    ' ------------------------------------------------------------------ labour library (059)
+    ' ------------------------------------------------------------------ labour library (LabourLibrary)
 
     <Fact>
     Public Sub LabourGroupAndLabourAreAddedEditedAndDeletedThroughThePage()
@@ -259,7 +259,7 @@ Public Class LabourEquipmentTests
         Assert.Equal(Not blnWas, CBool(Query("SELECT IsMandatory FROM Page_Control_Setting WHERE CId = 6 AND GUID = 1").Rows(0)(0)))
     End Sub
 
-    ' ------------------------------------------------------------------ 048 UpdateLibraryRate, 011 MergeDuplicates, library copy
+    ' ------------------------------------------------------------------ UpdateLibraryRate, MergeDuplicates, library copy
 
     <Fact>
     Public Sub LabourRatesOfARateListAreListedAppliedPrintedAndReset()

@@ -5,7 +5,7 @@ Imports BusinessLogicLayer
 Imports Xunit
 
 ''' <summary>
-''' Issue 8 through the running site: 057 UnitLibrary, 027 LibraryManager, 034 HsnSacCode and TaxSchemeService.asmx.
+''' Through the running site: UnitLibrary, LibraryManager, HsnSacCode and TaxSchemeService.asmx.
 ''' Names start with "0" and a stamp so that they are the test's own and sort onto the first page.
 ''' </summary>
 Public Class LibraryAdminTests

@@ -9,8 +9,10 @@ Imports BusinessLogicLayer
 Imports Xunit
 
 ''' <summary>
-''' The material library (010), its brands (047, 082), quality checks (044), the search pop-up (081) and page (067) and the
-''' auto-complete service (001), driven through the running site; the tree rules and library copy of the material procedures.
+''' The material library (MaterialLibraryCopy), its brands (MaterialBrands, MaterialBrands_old), quality checks
+''' (Master_Library_MaterialQualityCheck), the search pop-up (searchpopup.ascx) and page (search.aspx) and the auto-complete
+''' service (AutoCompleteService), driven through the running site; the tree rules and library copy of the material
+''' procedures.
 ''' </summary>
 Public Class MaterialLibraryTests
 

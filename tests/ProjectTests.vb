@@ -6,8 +6,9 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Issue 12: the project master (012), the project search pop-up (046), the pager (051), CommonService (001) and
-''' the task tree pop-up (085), and the data pager (056) on the unit library, driven through the running site as a browser does.
+''' The project master (project.aspx), the project search pop-up (ProjectSearch), the pager (Pager.ascx), CommonService
+''' (AdminToolSpace) and the task tree pop-up (TasksTreeviewPopup), and the data pager (datapager.ascx) on the unit library,
+''' driven through the running site as a browser does.
 ''' Each test's names are unique and removed after it.
 ''' </summary>
 Public Class ProjectTests

@@ -5,8 +5,8 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 16: spot lists (026 QC/QC_SpotList.aspx), QC triggers (033 QC/addQCTrigger.aspx, 053 QC/QCTriggerBrowse.aspx),
-''' quality checks (031 QC/QualityCheckBrowse.aspx) and the WBS tree pop-up (023), driven as a browser does. Each test
+''' Spot lists (QC/QC_SpotList.aspx), QC triggers (QC/addQCTrigger.aspx, QC/QCTriggerBrowse.aspx), quality checks
+''' (QC/QualityCheckBrowse.aspx) and the WBS tree pop-up (WbsTreePopUpQC.ascx), driven as a browser does. Each test
 ''' makes its own project, library task, QC list and spot list (names begin with the test's tag) and removes them after.
 ''' </summary>
 Public Class QcTests
@@ -109,7 +109,7 @@ Public Class QcTests
         objBrowser.Post(P & strPopup & "$btnSelect", "Select")
     End Sub
 
-    ' ------------------------------------------------------------------ 026 QC_SpotList
+    ' ------------------------------------------------------------------ QC_SpotList
 
     <Fact>
     Public Sub SpotListIsAddedAndRenamedOnceByName()
@@ -159,7 +159,7 @@ Public Class QcTests
         Assert.Equal(intOther, CInt(Scalar("SELECT GROUP_CONCAT(Spot_Id) FROM Spot_List_Item WHERE SpotList_Id = @l", "@l", intList)))
     End Sub
 
-    ' ------------------------------------------------------------------ 033 addQCTrigger
+    ' ------------------------------------------------------------------ addQCTrigger
 
     <Fact>
     Public Sub TaskTriggersAreSavedForTheTasksUnderThePickedWbsNode()
@@ -275,7 +275,7 @@ Public Class QcTests
         Assert.Equal(3, CInt(dtCheck.Rows(0)("AssignTo_AppUCatId")))
     End Sub
 
-    ' ------------------------------------------------------------------ 053 QCTriggerBrowse
+    ' ------------------------------------------------------------------ QCTriggerBrowse
 
     ''' <summary>A project with a group holding two tasks and a task outside it, each with a trigger of the library task.</summary>
     Private Function TriggerSite(ByVal strProject As String, ByVal intLib As Integer, ByVal intQcList As Integer, ByVal intSpotList As Integer) As Integer
@@ -399,7 +399,7 @@ Public Class QcTests
         Assert.Contains(Name("Painting"), PageMethod(objBrowser, Checks, "GetQcBrowse_TaskLibByCategory", "{""Category"":" & intCategory & ",""Type"":1,""ProjectId"":" & intProj & "}"))
     End Sub
 
-    ' ------------------------------------------------------------------ 031 QualityCheckBrowse
+    ' ------------------------------------------------------------------ QualityCheckBrowse
 
     <Fact>
     Public Sub QualityChecksAreBrowsedByStageWithReworkExportedAndPrinted()

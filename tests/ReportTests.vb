@@ -5,9 +5,9 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' Issue 18 through the running site: 005 EngineeringReports, 003 BuiltUpReports, 018 TaskVarianceReport, 084 MIS, 052 MIS home,
-''' 070 BalanceCostReport, the viewers 015 ReportViewer, 028 EngineeringReportViewer and 019 ViewReport, and the cost breakup
-''' procedures of 001 HighchartService; each test on a project of its own in library 1.
+''' Through the running site: EngineeringReports, BuiltUpReports, TaskVarianceReport, MIS, MisHome,
+''' BalanceCostReport, the viewers ReportViewer, EngineeringReportViewer and ViewReport, and the cost breakup
+''' procedures of HighchartService; each test on a project of its own in library 1.
 ''' </summary>
 Public Class ReportTests
     Private Const F As String = "ctl00$contentMain$"
@@ -66,7 +66,7 @@ Public Class ReportTests
         Assert.StartsWith("PK", objDownload.Body)
     End Sub
 
-    ' ------------------------------------------------------------------ 005 EngineeringReports
+    ' ------------------------------------------------------------------ EngineeringReports
 
     <Fact>
     Public Sub EngineeringReportsOpensTheItemRateReportOfTheProjectInTheViewer()
@@ -191,7 +191,7 @@ Public Class ReportTests
         Assert.Equal(2, Query("SELECT Id FROM Rpt_taskvariance WHERE login_name = 'engineer' AND Projno = @p AND Type_Id = 1", "@p", intProj).Rows.Count)
     End Sub
 
-    ' ------------------------------------------------------------------ 003 BuiltUpReports, 018 TaskVarianceReport
+    ' ------------------------------------------------------------------ BuiltUpReports, TaskVarianceReport
 
     <Fact>
     Public Sub BuiltUpReportsListsItsReportsAndTheProjectsTasks()
@@ -233,7 +233,7 @@ Public Class ReportTests
         Assert.Equal(intProj, CInt(dtProjects.Rows(0)(0)))
     End Sub
 
-    ' ------------------------------------------------------------------ 084 MIS, 052 MIS home, 070 BalanceCostReport
+    ' ------------------------------------------------------------------ MIS, MisHome, BalanceCostReport
 
     <Fact>
     Public Sub MisOpensTheMaterialOrLabourRequirementOfTheProjectForTheDates()
@@ -316,7 +316,7 @@ Public Class ReportTests
         Assert.Contains("Record selection: {TaskMB.TaskMB_Id} in [7,9]", objBrowser.Body)
     End Sub
 
-    ' ------------------------------------------------------------------ 001 HighchartService's procedures
+    ' ------------------------------------------------------------------ HighchartService's procedures
 
     <Fact>
     Public Sub BudgetCostChartShowsTheCostOfTheTaskChosenInTheTree()

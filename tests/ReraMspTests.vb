@@ -8,7 +8,7 @@ Imports System.Xml
 Imports Xunit
 
 ''' <summary>
-''' Issue 15 through the running site: 074 RERASubmission and 049 RERASubmissionDetails (page methods), 077 MSPInterface
+''' Through the running site: RERASubmission and RERASubmissionDetails (page methods), MSPInterface
 ''' (MS Project XML export, .xlsx import, update of the XML from progress), each test on a project of its own.
 ''' </summary>
 Public Class ReraMspTests
@@ -37,7 +37,7 @@ Public Class ReraMspTests
         Return intProj
     End Function
 
-    ' ------------------------------------------------------------------ 074 RERASubmission
+    ' ------------------------------------------------------------------ RERASubmission
 
     <Fact>
     Public Sub NewRERASubmissionTakesTheProjectByBuildingAndStageAndWaitsForApproval()
@@ -126,7 +126,7 @@ Public Class ReraMspTests
         File.Delete(strFile)
     End Sub
 
-    ' ------------------------------------------------------------------ 049 RERASubmissionDetails
+    ' ------------------------------------------------------------------ RERASubmissionDetails
 
     <Fact>
     Public Sub SubmissionDetailsTotalEachBuildingAndAreSavedAsASubmission()
@@ -174,7 +174,7 @@ Public Class ReraMspTests
                      PageMethod(objBrowser, "Transactions/RERASubmissionDetails.aspx/GetSubmitionDetailsData", "{""intProjID"":" & intProj & "}"))
     End Sub
 
-    ' ------------------------------------------------------------------ 077 MSPInterface
+    ' ------------------------------------------------------------------ MSPInterface
 
     ''' <summary>A project with a group and three tasks; Plaster follows Brickwork (FS, 2 days lag).</summary>
     Private Shared Function MspProject(ByVal strName As String, ByRef arrTasks As Integer()) As Integer

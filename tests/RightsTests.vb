@@ -3,8 +3,8 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Menu rights (040 MenuRights with its GridviewUsercontrol) and the change of the signed-in user's own password
-''' (061 Transactions_Password at ChangePassword.aspx), each on a role or user of the test's own.
+''' Menu rights (MenuRights with its GridviewUsercontrol) and the change of the signed-in user's own password
+''' (Transactions_Password at ChangePassword.aspx), each on a role or user of the test's own.
 ''' </summary>
 Public Class RightsTests
 

@@ -4,7 +4,7 @@ Imports System.Web
 Imports Xunit
 
 ''' <summary>
-''' The search pop-ups (issue 20): search.aspx (067) PageType 3, 4, 6, 7, 8, and searchpopup.ascx (081) on the labour
+''' The search pop-ups: search.aspx PageType 3, 4, 6, 7, 8, and searchpopup.ascx on the labour
 ''' library page, each test on names of its own. Library 999999 stands for another library (no Library_Master row).
 ''' </summary>
 Public Class SearchTests

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' The task library (017 Master Library/TaskLibrary.aspx) and the quality-check library (042 QualityCheckLibrary.aspx),
+''' The task library (Master Library/TaskLibrary.aspx) and the quality-check library (QualityCheckLibrary.aspx),
 ''' driven as a browser does, entering behind the licence check; library 1 of the seed's organisation.
 ''' </summary>
 Public Class TaskQcLibraryTests
