@@ -1,4 +1,4 @@
-' Stand-in for the error-log web service that 024's ErrorLogService client calls (SOAP, http://tempuri.org/):
+' Stand-in for the error-log web service that AlertService's ErrorLogService client calls (SOAP, http://tempuri.org/):
 ' WriteErrorLog records the ErrorMessage it receives in the database and answers True.
 Imports System.Configuration
 Imports System.Data
