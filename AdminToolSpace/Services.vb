@@ -332,7 +332,7 @@ Public Class Services
                                        MODULE_ID As Integer) As String
 
         Dim adminService As New AdminConfigServiceProxy.AdminConfigService
-        Return adminService.UpdateLoginStatus(UserId, LoginStatus, GUID, IpAddress, MachineName, Browser, OperatingSystem, Remarks, LogID, Constants.MODULE_ID)
+        Return adminService.UpdateLoginStatus(UserId, LoginStatus, GUID, IpAddress, MachineName, Browser, OperatingSystem, Remarks, LogID, 103)
     End Function
 #End Region
 
