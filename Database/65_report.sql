@@ -2,8 +2,8 @@
 -- variance reports read (Rpt_taskvariance), the date types of its filter, the balance-cost project selection
 -- (BalanceCostReport), the MIS planning rows (MisHome) and the cost breakup charts (HighchartService). Estimated
 -- cost = Qty_Required * Rate of a task's material, labour and equipment; "original" = the same in the project's first
--- estimate version (60); actual cost = approved budget releases (61) for material purchase (material), work orders
--- (labour) and site expense (equipment).
+-- estimate version (60_estimate.sql); actual cost = approved budget releases (61_budget.sql) for material purchase
+-- (material), work orders (labour) and site expense (equipment).
 
 -- Date types of the report filter: Apply_Type 1 variance reports (13-16), 2 engineering reports (1-8).
 CREATE TABLE IF NOT EXISTS Report_Date_Type (
