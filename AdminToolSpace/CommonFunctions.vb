@@ -436,7 +436,7 @@ Public Class CommonFunctions
                     For Each dr As DataRow In objDT.Rows
                         intDocId = Convert.ToInt32(dr.Item(0))
                         strLocation = dr.Item("Location")
-                        strFilePath = strFilePath.Trim & "\" & strLocation.Trim()
+                        strFilePath = CStr(dsPath.Tables(0).Rows(0).Item(2)).Trim & "\" & strLocation.Trim()
                         ' The record is removed first. The file is deleted, and the image cleared,
                         ' only when the service reports success and the file exists, so a failed
                         ' removal leaves both in place.
@@ -478,7 +478,7 @@ Public Class CommonFunctions
                     For Each dr As DataRow In objDT.Rows
                         intDocId = Convert.ToInt32(dr.Item(0))
                         strLocation = dr.Item("Location")
-                        strFilePath = strFilePath.Trim & "\" & strLocation.Trim()
+                        strFilePath = CStr(dsPath.Tables(0).Rows(0).Item(2)).Trim & "\" & strLocation.Trim()
                         intResult = objService.RemoveDocument(intDocId, SessionManager.GUID)
                         If intResult > 0 Then
                             If System.IO.File.Exists(strFilePath) Then
