@@ -111,7 +111,7 @@ Public Class CommonService
 
         Dim Cs As New ColorStatus(1, imgUnitStatus, System.Drawing.Color.Red)
 
-        Return SelectYN = Cs.StatusColor.ToString
+        Return imgUnitStatus
     End Function
 
     <WebMethod(EnableSession:=True)> _
