@@ -204,7 +204,7 @@ Public Class Constants
         Dashboard = 115
         DigitalMarketing = 116
         Logistic = 117
-        Tally = 116
+        Tally = 118
         MIS = 119
         PlantMachinery = 120
     End Enum
