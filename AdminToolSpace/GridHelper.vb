@@ -168,7 +168,8 @@ Public Class GridHelper
 
                         if(curTable.attr('freeze_id') == null)
                         {
-                            curTable.attr('freeze_id', Date.now());
+                            window.freezeIdCounter = (window.freezeIdCounter || 0) + 1;
+                            curTable.attr('freeze_id', Date.now() + '_' + window.freezeIdCounter);
                         }
 
                         var divFrozenTable;
@@ -297,7 +298,7 @@ Public Class GridHelper
                         }
                     });
 
-                    $(window).scroll(function a() 
+                    $(window).unbind('scroll.freeze_' + tableCssClass).bind('scroll.freeze_' + tableCssClass, function a() 
                     {
                         $('table.' + tableCssClass).each(function(){
                             var objTable = $(this);
@@ -305,7 +306,7 @@ Public Class GridHelper
                         }); //End of Table traversing loop
                     });
 
-                    $(window).bind('resize', function () { 
+                    $(window).unbind('resize.freeze_' + tableCssClass).bind('resize.freeze_' + tableCssClass, function () { 
                         $('table.' + tableCssClass).each(function(){
                             var objTable = $(this);
                             HandleScroll(objTable, headerRowOnSight_CssClass, headerRowOutOfSight_CssClass, freezingPosition, ShowTableFreezingIcon);
