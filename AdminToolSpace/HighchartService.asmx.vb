@@ -26,6 +26,9 @@ Public Class HighchartService
     <WebMethod(EnableSession:=True)> _
     Public Function GetEstCostBreakup() As List(Of TASK)
         Dim Result As New List(Of TASK)
+        If Session("TaskNo") Is Nothing Then
+            Return Result
+        End If
         Dim ds As New DataSet
         Dim connectionString As String = ConfigurationManager.ConnectionStrings("LorvaNorWebConnectionString").ToString()
         Using con As New SqlConnection(connectionString)
@@ -63,6 +66,9 @@ Public Class HighchartService
     <WebMethod(EnableSession:=True)> _
     Public Function GetActualCostBreakup() As List(Of TASK)
         Dim Result As New List(Of TASK)
+        If Session("TaskNo") Is Nothing Then
+            Return Result
+        End If
         Dim ds As New DataSet
         Dim connectionString As String = ConfigurationManager.ConnectionStrings("LorvaNorWebConnectionString").ToString()
         Using con As New SqlConnection(connectionString)
