@@ -356,7 +356,8 @@ Partial Public Class ReportPages_BuiltUpReports
         Catch ex As Exception
             Dim sbdAdditionalInfo As New StringBuilder
             sbdAdditionalInfo.Append("User=" & Session("username"))
-
+            sbdAdditionalInfo.Append("; CurrentProject=" & Session("CurrentProject"))
+            ExceptionHandler(ex, sbdAdditionalInfo.ToString())
         End Try
     End Sub
 
