@@ -239,10 +239,14 @@ Partial Class Transactions_EstimateChangeBrowse
 
     Protected Sub ddlProject_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles ddlProject.SelectedIndexChanged
         Try
-            PopulateTreeview(ddlProject.SelectedItem.Value)
+            Dim intCurrentProjectNo As Integer = 0
+            If Not ddlProject.SelectedItem Is Nothing Then
+                intCurrentProjectNo = Convert.ToInt32(ddlProject.SelectedItem.Value)
+            End If
+            PopulateTreeview(intCurrentProjectNo)
 
             ' Details show only for a real project, meaning a value above the 0 placeholder.
-            If ddlProject.SelectedValue > 0 Then
+            If intCurrentProjectNo > 0 Then
                 divDetails.Visible = True
             Else
                 divDetails.Visible = False
@@ -291,6 +295,7 @@ Partial Class Transactions_EstimateChangeBrowse
     End Sub
 
     Private Sub BindGrid()
+        Try
         Dim intSelectedNodeId As Integer
         ' With no node selected, the id stays 0.
         If hdNodeSelected.Value <> "" Then
@@ -340,6 +345,11 @@ Partial Class Transactions_EstimateChangeBrowse
             gvEstimateChangeBrowse.DataSource = Nothing
             gvEstimateChangeBrowse.DataBind()
         End If
+        Catch ex As Exception
+            Dim strInfoMessage As New StringBuilder
+            strInfoMessage.Append("User=" & Session("username"))
+            ExceptionHandler(ex, strInfoMessage.ToString)
+        End Try
     End Sub
 
     Protected Sub imgbtnRefresh_Click(sender As Object, e As EventArgs) Handles imgbtnRefresh.Click
