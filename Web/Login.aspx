@@ -1,7 +1,9 @@
 <%@ Page Language="VB" AutoEventWireup="false" Inherits="Login" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><title>Login</title></head>
+<head runat="server"><title>Login</title>
+  <script type="text/javascript">function MsgBox(type, msg) { alert(msg); }</script>
+</head>
 <body>
 <form id="form1" runat="server">
   <asp:ScriptManager ID="ScriptManager1" runat="server" />

@@ -85,7 +85,7 @@ Partial Class Login
             If ds.Rows.Count > 0 Then
 
                 Dim s_roleid As String = ds.Rows(0)("RoleId").ToString
-                If s_roleid.ToString Is Nothing Then
+                If String.IsNullOrEmpty(s_roleid) Then
                     Response.Redirect("Login.aspx?Session=UnAuthenticateRole")
                     Exit Sub
                 End If
@@ -157,6 +157,7 @@ Partial Class Login
                     Login1.FailureText = String.Empty
                     Dim ss As String = ""
                     ss = ss + "MsgBox('error', 'You do not have rights for " + ddlModule.SelectedItem.Text.ToString + "!');"
+                    ClientScript.RegisterStartupScript(Me.GetType(), "ModuleRights", ss, True)
                     Exit Sub
                 End If
 
@@ -273,7 +274,7 @@ Partial Class Login
                 Lblerror.Text = "License validation failed for the user!"
             ElseIf Request.QueryString("Session") = "LoggedIn" Then
                 Login1.FailureText = String.Empty
-                Lblerror.Text = "User already logged in from " + Request.QueryString("Machine")
+                Lblerror.Text = "User already logged in from " + HttpUtility.HtmlEncode(Request.QueryString("Machine"))
             ElseIf Request.QueryString("Session") = "ModuleSubscription" Then
                 Login1.FailureText = String.Empty
                 Lblerror.Text = "Module not subcribed!"
