@@ -109,7 +109,7 @@ Public Class ProjectTests
         Query("DELETE FROM Project_Task WHERE Projno = @p", "@p", intProjNo)
         objBrowser.PostBack(P & "txtSearchName", "", P & "txtSearchName", strName)
         objBrowser.PostBack(LinkTarget(objBrowser, "lnkDelete"), "")
-        Assert.Contains("Project Deleted Successfully!", objBrowser.Body)
+        Assert.Contains("Project Deleted Successfully!', type:'success'", objBrowser.Body)
         Assert.DoesNotContain(">" & strName & "<", objBrowser.Body)
         Assert.Equal(0, Projects(strName).Rows.Count)
     End Sub

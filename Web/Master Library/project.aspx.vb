@@ -476,7 +476,7 @@ Partial Class Master_Library_Project
 
             Dim CompanyName As String = System.Web.HttpContext.Current.Session("CompName")
             ' Insert or update runs only when the session holds a role name. Without it,
-            ' hdProjectNo keeps its previous value.
+            ' nothing is saved and no rights are written.
             If Not Session("RoleName") Is Nothing Then
                 If (chkExiProject.Checked = True) Then
                     ' The fourth argument is 1 when the copy-existing-project box is ticked and 0
@@ -488,6 +488,9 @@ Partial Class Master_Library_Project
                     hdProjectNo.Value = objBLProject.InsertUpdateProject(objProject, Session("username"), SessionManager.GUID, 0, ProjectNameNo, CompanyName)
 
                 End If
+            Else
+                ShowMessage("Record not saved", "error")
+                Exit Sub
             End If
 
             If Not hdProjectNo.Value Is Nothing Then
@@ -611,7 +614,7 @@ Partial Class Master_Library_Project
                     GetProjectList()
                     ClearControls()
                     txtName.Focus()
-                    ShowMessage(strProjectName & "  Project Deleted Successfully!", "error")
+                    ShowMessage(strProjectName & "  Project Deleted Successfully!", "success")
                 Catch ex As Exception
                     Dim strMessage As New StringBuilder
                     strMessage.Append("User=" & Session("username"))
