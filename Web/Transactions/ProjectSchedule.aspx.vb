@@ -75,7 +75,8 @@ Partial Class Transactions_ProjectSchedule
     End Sub
     Private Sub ExceptionHandler(ByVal ex As Exception, Optional ByVal strAdditionalInfo As String = "")
         Try
-
+            Services.ErrorHandlingService(ex, strAdditionalInfo)
+            Me.Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1> <br />")
         Catch exNew As Exception
             Me.Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1> <br />" & exNew.ToString)
         End Try
