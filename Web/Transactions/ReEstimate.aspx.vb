@@ -88,11 +88,12 @@ Partial Public Class Transactions_ReEstimate
             ' Back to All, matching ddlItems being emptied and disabled below.
             rdolstReEstimateType.SelectedValue = 1 'select all 
 
-            ' The item lists are cached under fixed keys, not per project. They are dropped here
-            ' so they are reloaded for the newly chosen project on the next type change.
-            System.Web.HttpContext.Current.Cache.Remove("CacheItemListEqui")
-            System.Web.HttpContext.Current.Cache.Remove("CacheItemListLab")
-            System.Web.HttpContext.Current.Cache.Remove("CacheItemListMat")
+            ' The item lists are kept in the session under fixed keys, not per project. They are
+            ' dropped here so they are reloaded for the newly chosen project on the next type
+            ' change.
+            Session.Remove("CacheItemListEqui")
+            Session.Remove("CacheItemListLab")
+            Session.Remove("CacheItemListMat")
 
             ddlItems.DataSource = Nothing
             ddlItems.Enabled = False
@@ -165,27 +166,27 @@ Partial Public Class Transactions_ReEstimate
                     divSelectItem.Visible = True
                     ' Loaded only when the cache is empty. The binding to ddlItems happens below,
                     ' from the cache.
-                    If System.Web.HttpContext.Current.Cache("CacheItemListEqui") Is Nothing Then
+                    If Session("CacheItemListEqui") Is Nothing Then
                         dtEquipments = objReEstimateBL.GetEquipmentLibListForReEstimate(intProjectNo)
-                        System.Web.HttpContext.Current.Cache("CacheItemListEqui") = dtEquipments
+                        Session("CacheItemListEqui") = dtEquipments
                     End If
                     ddlItems.Enabled = True
                     chkAddMissingMaterial.Text = "Add Missing Equipments"
                 Case enmReEstimateTypes.Labours
                     lblSelected.Text = "Select Labours"
                     divSelectItem.Visible = True
-                    If System.Web.HttpContext.Current.Cache("CacheItemListLab") Is Nothing Then
+                    If Session("CacheItemListLab") Is Nothing Then
                         dtLabours = objReEstimateBL.GetLabourLibListForReEstimate(intProjectNo)
-                        System.Web.HttpContext.Current.Cache("CacheItemListLab") = dtLabours
+                        Session("CacheItemListLab") = dtLabours
                     End If
                     ddlItems.Enabled = True
                     chkAddMissingMaterial.Text = "Add Missing Labours"
                 Case enmReEstimateTypes.Materials
                     lblSelected.Text = "Select Materials"
                     divSelectItem.Visible = True
-                    If System.Web.HttpContext.Current.Cache("CacheItemListMat") Is Nothing Then
+                    If Session("CacheItemListMat") Is Nothing Then
                         dtMaterials = objReEstimateBL.GetMaterialLibListForReEstimate(intProjectNo)
-                        System.Web.HttpContext.Current.Cache("CacheItemListMat") = dtMaterials
+                        Session("CacheItemListMat") = dtMaterials
                     End If
                     ddlItems.Enabled = True
                     chkAddMissingMaterial.Text = "Add Missing Materials"
@@ -195,24 +196,24 @@ Partial Public Class Transactions_ReEstimate
             If rdolstReEstimateType.SelectedValue <> 1 Then
 
                 If rdolstReEstimateType.SelectedValue = 4 Then
-                    If Not System.Web.HttpContext.Current.Cache("CacheItemListEqui") Is Nothing Then
-                        dtEquipments = CType(System.Web.HttpContext.Current.Cache("CacheItemListEqui"), DataTable)
+                    If Not Session("CacheItemListEqui") Is Nothing Then
+                        dtEquipments = CType(Session("CacheItemListEqui"), DataTable)
                         ddlItems.DataSource = dtEquipments
                         ddlItems.DataValueField = dtEquipments.Columns("ItemNo").ToString()
                         ddlItems.DataTextField = dtEquipments.Columns("ItemName").ToString()
                         ddlItems.DataBind()
                     End If
                 ElseIf rdolstReEstimateType.SelectedValue = 3 Then
-                    If Not System.Web.HttpContext.Current.Cache("CacheItemListLab") Is Nothing Then
-                        dtLabours = CType(System.Web.HttpContext.Current.Cache("CacheItemListLab"), DataTable)
+                    If Not Session("CacheItemListLab") Is Nothing Then
+                        dtLabours = CType(Session("CacheItemListLab"), DataTable)
                         ddlItems.DataSource = dtLabours
                         ddlItems.DataValueField = dtLabours.Columns("ItemNo").ToString()
                         ddlItems.DataTextField = dtLabours.Columns("ItemName").ToString()
                         ddlItems.DataBind()
                     End If
                 ElseIf rdolstReEstimateType.SelectedValue = 2 Then
-                    If Not System.Web.HttpContext.Current.Cache("CacheItemListMat") Is Nothing Then
-                        dtMaterials = CType(System.Web.HttpContext.Current.Cache("CacheItemListMat"), DataTable)
+                    If Not Session("CacheItemListMat") Is Nothing Then
+                        dtMaterials = CType(Session("CacheItemListMat"), DataTable)
                         ddlItems.DataSource = dtMaterials
                         ddlItems.DataValueField = dtMaterials.Columns("ItemNo").ToString()
                         ddlItems.DataTextField = dtMaterials.Columns("ItemName").ToString()
@@ -328,8 +329,14 @@ Partial Public Class Transactions_ReEstimate
             ' These get 1 and 0 below, which VB converts to True and False.
             Dim blnAddMissingMaterial As Boolean ''1-Add Missing,0-don't add missing
             Dim blnRemoveExtraMaterial As Boolean ''1-Remove extra,0-don't remove extra
-            ' An empty or "0" tree ID means no node is chosen, so the whole project is used,
-            ' written as the project number and a dot. Project 12 gives "12.".
+            ' Empty means no project has been picked since the last project change. "0" means no
+            ' node is chosen, so the whole project is used, written as the project number and a
+            ' dot. Project 12 gives "12.".
+            If (hdnSelectedNodeTreeID.Value = "") Then
+                lblErrMessage.Visible = True
+                lblErrMessage.InnerText = "Please select at least one task or group."
+                Return
+            End If
             If (hdnSelectedNodeTreeID.Value = "" Or hdnSelectedNodeTreeID.Value = "0") Then
                 strNodeTreeID = ddlProject.SelectedItem.Value.ToString().Trim() & "."
             Else
