@@ -82,9 +82,9 @@ Partial Public Class Search1
 
         Select Case NodeType
             Case HighriseTreeView.enumNodeTypes.TaskType
-                ' The task path ignores the optional arguments and always starts from the top
-                ' level.
-                PopulateTreeview(intLibraryNo, Nothing, 0, "-1")
+                ' The task path passes the optional arguments through; on first load they are the
+                ' top-level defaults.
+                PopulateTreeview(intLibraryNo, objParentNode, intParentNodeNo, strSearchNodeTreeID)
 
 
             Case HighriseTreeView.enumNodeTypes.Material
@@ -123,10 +123,10 @@ Partial Public Class Search1
     ''' <param name="intParentNodeNo">The int parent node no.</param>
     Protected Sub tvwTaskLibrary_UCHighriseEngineeringTreeview_TreeNode_Expand(ByVal objParentNode As System.Web.UI.WebControls.TreeNode, ByVal intParentNodeNo As Integer) Handles tvwTaskLibrary.UCHighriseEngineeringTreeview_TreeNode_Expand
         Try
-            ' Expansion always goes through the task-library path, whatever NodeType the page was
-            ' opened with. LibNo must be present and numeric here, or the exception is caught and
-            ' shown in lblMessage.
-            PopulateTreeview(Convert.ToInt32(Request.QueryString("LibNo").ToString()), objParentNode, intParentNodeNo)
+            ' Expansion goes through the same library-wise path as the initial load, according to
+            ' the NodeType the page was opened with. LibNo must be present and numeric here, or the
+            ' exception is caught and shown in lblMessage.
+            PopulateTreeview_LibraryWise(Convert.ToInt32(Request.QueryString("LibNo").ToString()), objParentNode, intParentNodeNo)
         Catch ex As Exception
             'This will again call ExceptionHandler that has a StackTrace object in it
             Dim strAdditionalInfo As StringBuilder = New StringBuilder
