@@ -1030,11 +1030,11 @@ Public Partial Class Master_Library_TaskLibrary
             hdnNodeValuePath.Value = objParentNode.ValuePath
             txtQtyRed.Text = String.Empty
             ' A material search pick takes precedence as the node to reveal. Otherwise the
-            ' task-search id in hdnSearchNodeTreeID is passed.
+            ' library-search id in hdnSearchNodeTreeIDMaterial is passed.
             If SearchMaterialPopUp.SelectedItemValue1 IsNot Nothing Then
                 PopulateTreeview_LibraryWise(ddlLibrary.SelectedValue, objParentNode, intParentNodeNo, Convert.ToString(SearchMaterialPopUp.SelectedItemValue1).ToString.Trim)
             Else
-                PopulateTreeview_LibraryWise(ddlLibrary.SelectedValue, objParentNode, intParentNodeNo, hdnSearchNodeTreeID.Value.ToString.Trim)
+                PopulateTreeview_LibraryWise(ddlLibrary.SelectedValue, objParentNode, intParentNodeNo, hdnSearchNodeTreeIDMaterial.Value.ToString.Trim)
             End If
         Catch ex As Exception
             Dim sbException As New StringBuilder
@@ -1227,6 +1227,11 @@ Public Partial Class Master_Library_TaskLibrary
                 intDummyNo = hdSelectedDummyNo.Value
             End If
             Dim strNodePath As String = ""
+            If intDummyNo = 0 Then
+                lblSelectTaskError.Visible = True
+                lblSelectTaskError.InnerText = "Please Select Node "
+                Return
+            End If
             ' Refuses to delete a group that had child nodes when it was selected. The count comes
             ' from the tree at selection time.
             If hdChildCount.Value = 0 Then
