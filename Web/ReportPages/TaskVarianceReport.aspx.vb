@@ -209,8 +209,7 @@ Partial Class ReportPages_TaskVarianceReport
                                        "&Taskno=" & HttpUtility.UrlEncode(hdTaskNo.Value) & _
                                        "&ProjectName=" & HttpUtility.UrlEncode(ddlProjectList.SelectedItem.Text.Trim) & _
                                        "&SelectedCategory=" & categoryID & _
-                                       "&strSelectedItem= " & HttpUtility.UrlEncode(hdSelectedItem.Value) & _
-                                           "  "
+                                       "&strSelectedItem=" & HttpUtility.UrlEncode(hdSelectedItem.Value)
             ' JavaScriptStringEncode escapes quotes and backslashes so the URL cannot end the
             ' JavaScript string literal early.
             script = "<script language ='javascript' type ='text/javascript'>" + "window.open('" & HttpUtility.JavaScriptStringEncode(strReportUrl) & _
@@ -258,6 +257,7 @@ Partial Class ReportPages_TaskVarianceReport
             divDetails.Visible = False
         End If
         lblTaskDetails.Text = "All"
+        hdTaskNo.Value = "0"
     End Sub
     ''' <summary>
     ''' Gets the library number for the given project
@@ -416,7 +416,8 @@ Partial Class ReportPages_TaskVarianceReport
             'annotate the exception with additional information
             Dim sbErrorInfo As System.Text.StringBuilder = New System.Text.StringBuilder()
             sbErrorInfo.Append("User=" & Session("username"))
-            sbErrorInfo.Append("; Connstr=" & System.Configuration.ConfigurationManager.ConnectionStrings("HighriseEnggWebConnectionString").ToString)
+            sbErrorInfo.Append("; CurrentProject=" & Session("CurrentProject"))
+            ExceptionHandler(ex, sbErrorInfo.ToString)
         End Try
     End Sub
     ''' <summary>
