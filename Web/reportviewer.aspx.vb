@@ -261,7 +261,7 @@ Partial Class ReportViewer
                             ReportPath = Services.ReportCall(ReportName)
                             rptDoc.Load(ReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = strBuiltUp.ToString().Trim()
-                            rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & strTaskName.ToString().Trim() & "'"
+                            rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & Replace(strTaskName.ToString().Trim(), "'", "''") & "'"
                             builder.Append("{TASK.Tree_Id} like " & strQuote & Replace(strTreeID, strQuote, strQuote & strQuote) & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = builder.ToString()
                     End Select
@@ -304,9 +304,9 @@ Partial Class ReportViewer
                     rptDoc.Load(ReportPath)
                     rptDoc.DataDefinition.FormulaFields("Heading").Text = "'" & SelectedTaskNo & "'"
                     If SelectedTaskNo = 0 Then
-                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Strsql_Tasknm & " - ALL TASK'"
+                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Replace(Strsql_Tasknm, "'", "''") & " - ALL TASK'"
                     Else
-                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Strsql_Tasknm & " - " & Project_Name & "'"
+                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Replace(Strsql_Tasknm, "'", "''") & " - " & Replace(Project_Name, "'", "''") & "'"
                     End If
 
                     If Selected_ReportId = 1 Or Selected_ReportId = 13 Then
@@ -359,11 +359,11 @@ Partial Class ReportViewer
                     ReportPath = Services.ReportCall(ReportName)
                     rptDoc.Load(ReportPath)
                     builder.Append(" {TempTask_Version.username} = '" & Session("username") & "' ")
-                    rptDoc.DataDefinition.FormulaFields("aName").Text = "'" & taskname & "'"
+                    rptDoc.DataDefinition.FormulaFields("aName").Text = "'" & Replace(taskname, "'", "''") & "'"
                     For j = 0 To Versionlst.Count - 1
                         rptDoc.DataDefinition.FormulaFields("AVNAME" & (j + 1)).Text = "'" & Versionlst(j) & "'"
                     Next
-                    rptDoc.DataDefinition.FormulaFields("bName").Text = "'" & Projectname & "'"
+                    rptDoc.DataDefinition.FormulaFields("bName").Text = "'" & Replace(Projectname, "'", "''") & "'"
                 Case "material_Rate"
 
                     Dim intStartDate As Date

@@ -57,6 +57,14 @@ Public Class ViewReport
         End Try
     End Sub
 
+    Protected Sub ViewReport_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        Dim rptLoaded As ReportDocument = TryCast(CrystalReportViewer1.ReportSource, ReportDocument)
+        If rptLoaded IsNot Nothing Then
+            rptLoaded.Close()
+            rptLoaded.Dispose()
+        End If
+    End Sub
+
     Private Sub DisplayReport()
         Dim dtReportFromDate As Date
         Dim dtReportToDate As Date
@@ -197,7 +205,7 @@ Public Class ViewReport
                             strReportPath = Server.MapPath("~/Reports/LabCostBreakUp.rpt")
                             rptDoc.Load(strReportPath)
                             rptDoc.DataDefinition.FormulaFields("Builtup").Text = dblBuiltUpArea.ToString.Trim
-                            rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & strTaskname.ToString.Trim & "'"
+                            rptDoc.DataDefinition.FormulaFields("Task_Name").Text = "'" & Replace(strTaskname.ToString.Trim, "'", "''") & "'"
                             strSelectionFormula.Append("{TASK.Tree_Id} like " & strQuote & strTreeIDForSQL & "*" & strQuote & "")
                             rptDoc.RecordSelectionFormula = strSelectionFormula.ToString
                     End Select
@@ -235,9 +243,9 @@ Public Class ViewReport
                     rptDoc.Load(strReportPath)
                     rptDoc.DataDefinition.FormulaFields("Heading").Text = "'" & intTaskno & "'"
                     If (intTaskno = 0) Then
-                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & strProjectName & " - ALL TASK'"
+                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Replace(strProjectName, "'", "''") & " - ALL TASK'"
                     Else
-                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & strProjectName & " - " & strSelectedItem & "'"
+                        rptDoc.DataDefinition.FormulaFields("Tasknm").Text = "'" & Replace(strProjectName, "'", "''") & " - " & Replace(strSelectedItem, "'", "''") & "'"
                     End If
 
                     If (intId = 1) Then
