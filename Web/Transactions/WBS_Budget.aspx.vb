@@ -366,7 +366,7 @@ Partial Class Transactions_WBS_Budget_
             estimateVersionbrowseNew.AcceptChanges()
             If intTaskLevel < intLevelCount Then
                 If dtrTaskCodes.Item("Task_type") = TaskType.Task Then
-                    dtBudet = obj.GetEstimateVersionBrowseDetails(ddlProject.SelectedItem.Value, "64.", dtrTaskCodes.Item("Taskno"))
+                    dtBudet = obj.GetEstimateVersionBrowseDetails(ddlProject.SelectedItem.Value, Tree_Id, dtrTaskCodes.Item("Taskno"))
                     GetChildRows(dtBudet, intLevelCount, estimateVersionbrowseNew)
                 Else
                     Call GetResourcesDetails(ddlProject.SelectedItem.Value, intTaskno, estimateVersionbrowseNew, strUnderLineNew)
@@ -409,16 +409,16 @@ Partial Class Transactions_WBS_Budget_
                 dblExpcost = 0
                 dblQty = 0
 
-                If Not IsDBNull(drResources.Item("Material_name").ToString().Trim()) Then
+                If Not IsDBNull(drResources.Item("Material_name")) Then
                     strName = drResources.Item("Material_name").ToString().Trim()
                 End If
-                If Not IsDBNull(drResources.Item("unit_name").ToString().Trim()) Then
+                If Not IsDBNull(drResources.Item("unit_name")) Then
                     strUnitName = drResources.Item("unit_name").ToString().Trim()
                 End If
-                If Not IsDBNull(drResources.Item("v_qty_required").ToString().Trim()) Then
+                If Not IsDBNull(drResources.Item("v_qty_required")) Then
                     dblQty = Val(drResources.Item("v_qty_required").ToString().Trim())
                 End If
-                If Not IsDBNull(drResources.Item("v_price_expected").ToString().Trim()) Then
+                If Not IsDBNull(drResources.Item("v_price_expected")) Then
                     dblExpcost = Val(drResources.Item("v_price_expected").ToString().Trim())
                 End If
 
@@ -426,7 +426,7 @@ Partial Class Transactions_WBS_Budget_
                 drNew.Item("Tree_id") = ""
 
                 Dim strmaterialname As String
-                strmaterialname = strUnderLineNew + "__" + "(M)" + Trim(drResources.Item("Material_name")) + " - " + Trim(drResources.Item("unit_name"))
+                strmaterialname = strUnderLineNew + "__" + "(M)" + strName + " - " + strUnitName
                 drNew.Item("name") = strmaterialname
 
                 'column Count
@@ -470,7 +470,7 @@ Partial Class Transactions_WBS_Budget_
                 drNew.Item("Tree_id") = ""
 
                 Dim strLabourName As String
-                strLabourName = strUnderLineNew + "__" + "(M)" + Trim(drResources.Item("labour_name")) + " - " + Trim(drResources.Item("unit_name"))
+                strLabourName = strUnderLineNew + "__" + "(L)" + strName + " - " + strUnitName
                 drNew.Item("name") = strLabourName
 
                 'column Count
@@ -570,7 +570,8 @@ Partial Class Transactions_WBS_Budget_
 
     Private Sub ExceptionHandler(ByVal ex As Exception, Optional ByVal strAdditionalInfo As String = "")
         Try
-
+            Services.ErrorHandlingService(ex, strAdditionalInfo)
+            Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1>")
         Catch ex1 As Exception
             Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1> <br />" + ex1.ToString)
         End Try
@@ -684,7 +685,7 @@ Partial Class Transactions_WBS_Budget_
                     End If
                     objValues.Add(0)
                     iCount = iCount + 4
-                    i = i + 1
+                    i = i + 3
                     If iCount >= 16 Then
                         Exit For
                     End If
@@ -694,7 +695,7 @@ Partial Class Transactions_WBS_Budget_
                 Next
                 objValues.Add(Session("username"))
                 objValues.Add(Session("CompName").ToString())
-                If grdRow.Cells(i).Text = "&nbsp;" Then
+                If grdRow.Cells(2).Text = "&nbsp;" Then
                     objValues.Add(0)
                 Else
                     objValues.Add(grdRow.Cells(2).Text)
