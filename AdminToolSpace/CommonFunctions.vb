@@ -514,4 +514,22 @@ Public Class CommonFunctions
 
         intValue = objService.SaveDocument(documentParameter.ToArray(), SessionManager.GUID)
     End Sub
+    ''' <summary>
+    ''' True when the file name's extension is one that an installed image decoder reads.
+    ''' </summary>
+    Public Shared Function IsImageFileName(ByVal strFileName As String) As Boolean
+        Dim strExtension As String = Path.GetExtension(System.IO.Path.GetFileName(strFileName))
+        If String.IsNullOrEmpty(strExtension) Then
+            Return False
+        End If
+        strExtension = "*" & strExtension.ToLowerInvariant()
+        For Each objCodec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageDecoders()
+            For Each strPattern As String In objCodec.FilenameExtension.ToLowerInvariant().Split(";"c)
+                If strPattern.Trim() = strExtension Then
+                    Return True
+                End If
+            Next
+        Next
+        Return False
+    End Function
 End Class

@@ -45,7 +45,7 @@ Partial Class UploadImage
                 Dim hfc As HttpFileCollection = Request.Files
                 Dim iUploadedCnt As Integer = 0
                 Dim filPhoto As HttpPostedFile = hfc(0)
-                If filPhoto.ContentLength > 0 Then
+                If filPhoto.ContentLength > 0 AndAlso CommonFunctions.IsImageFileName(filPhoto.FileName) Then
                     filPhoto.SaveAs(strFilePath.Trim + "\" + System.IO.Path.GetFileName(filPhoto.FileName))
 
                     createTable(HdDocType.Value, FileUpload1.FileName, "Image Uploaded", CInt(HdDocReferenceID.Value))

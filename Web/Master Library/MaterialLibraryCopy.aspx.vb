@@ -1377,7 +1377,7 @@ Partial Class Master_Library_MaterialLibraryCopy
 
             If FileUpload1.HasFile Then
 
-                If Not IsImageFileName(FileUpload1.FileName) Then
+                If Not CommonFunctions.IsImageFileName(FileUpload1.FileName) Then
                     lblErrorMessage.Visible = True
                     lblErrorMessage.InnerText = "Please select an image file"
                     Exit Sub
@@ -1395,7 +1395,7 @@ Partial Class Master_Library_MaterialLibraryCopy
                 i = 0
 
                 Dim userPostedFile As HttpPostedFile = uploadedFiles(0)
-                If userPostedFile.ContentLength > 0 AndAlso IsImageFileName(userPostedFile.FileName) Then
+                If userPostedFile.ContentLength > 0 AndAlso CommonFunctions.IsImageFileName(userPostedFile.FileName) Then
 
 
                     userPostedFile.SaveAs(FilePathtoSaveTemp.Trim + "\" + System.IO.Path.GetFileName(userPostedFile.FileName))
@@ -1448,21 +1448,6 @@ Partial Class Master_Library_MaterialLibraryCopy
 
         End Try
     End Sub
-    Private Shared Function IsImageFileName(ByVal strFileName As String) As Boolean
-        Dim strExtension As String = Path.GetExtension(System.IO.Path.GetFileName(strFileName))
-        If String.IsNullOrEmpty(strExtension) Then
-            Return False
-        End If
-        strExtension = "*" & strExtension.ToLowerInvariant()
-        For Each objCodec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageDecoders()
-            For Each strPattern As String In objCodec.FilenameExtension.ToLowerInvariant().Split(";"c)
-                If strPattern.Trim() = strExtension Then
-                    Return True
-                End If
-            Next
-        Next
-        Return False
-    End Function
     Private Sub CreateTable(ByVal strDocType As String, ByVal strFileName As String, ByVal strRemark As String, ByVal intDocRef As Integer)
 
         Dim objOHSUploadTable As DataTable = New DataTable
