@@ -180,7 +180,7 @@ Partial Class Master_Library_LibraryManager_
                 ' Check Duplicate record validation 
                 For Each row As GridViewRow In gvLibraryManager.Rows
                     Dim gridCommName As Label = TryCast(row.FindControl("lblName"), Label)
-                    If ((gridCommName.Text.ToString().Trim() = cmplName)) Then
+                    If Not gridCommName Is Nothing AndAlso ((gridCommName.Text.ToString().Trim() = cmplName)) Then
                         ShowMessage("Record already exists", "error")
                         Return
                     End If
@@ -327,7 +327,12 @@ Partial Class Master_Library_LibraryManager_
             gvLibraryManager.UseAccessibleHeader = True
             gvLibraryManager.HeaderRow.TableSection = TableRowSection.TableHeader
             gvLibraryManager.FooterRow.TableSection = TableRowSection.TableFooter
-            ShowMessage("Record updated successfully", "success")
+            If txtName.Text <> "" Then
+                ShowMessage("Record updated successfully", "success")
+            Else
+                lblMessage.Visible = True
+                lblMessage.InnerText = "Please enter some data"
+            End If
         Catch ex As Exception
             Dim exstr As New StringBuilder
             exstr.Append("User=" & Session("username"))
@@ -437,7 +442,7 @@ jHeaderRow.css('top', gridview_header_top_position + 'px');
             Dim LibNumber As Integer
             Dim NewLibraryName As String
 
-            cmplName = txtNewLibrary.Text
+            cmplName = txtNewLibrary.Text.Trim()
 
             'check Select Library DropDown
             If ddlLibrary.SelectedValue = 0 Then
@@ -453,13 +458,13 @@ jHeaderRow.css('top', gridview_header_top_position + 'px');
             ' Check Duplicate record validation 
             For Each row As GridViewRow In gvLibraryManager.Rows
                 Dim gridCommName As Label = TryCast(row.FindControl("lblName"), Label)
-                If ((gridCommName.Text.ToString().Trim() = cmplName)) Then
+                If Not gridCommName Is Nothing AndAlso ((gridCommName.Text.ToString().Trim() = cmplName)) Then
                     ShowMessage("Record already exists", "error")
                     Return
                 End If
             Next
 
-            If txtNewLibrary.Text <> "" Then
+            If NewLibraryName <> "" Then
                 objLibraryManagerBL.LibraryManagerCopy(LibNumber, NewLibraryName, SessionManager.GUID)
                 GridViewPager1.PagerCurrentPage = GridViewPager1.FirstPage
                 BindGrid()
@@ -504,7 +509,7 @@ jHeaderRow.css('top', gridview_header_top_position + 'px');
             ' Check Duplicate record validation 
             For Each row As GridViewRow In gvLibraryManager.Rows
                 Dim gridCommName As Label = TryCast(row.FindControl("lblName"), Label)
-                If ((gridCommName.Text.ToString().Trim() = NewLibraryName)) Then
+                If Not gridCommName Is Nothing AndAlso ((gridCommName.Text.ToString().Trim() = NewLibraryName)) Then
                     lblMessagepnlCopy.Visible = True
                     lblMessagepnlCopy.InnerText = "Library Name Already Exists !!!! !!"
                     Return
