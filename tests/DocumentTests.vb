@@ -221,11 +221,12 @@ Public Class DocumentTests
             PostFile(objBrowser, F & "FileUpload1", "soil-report.txt", "again", F & "btn_upload", "Upload")
             Assert.Equal("File Already Exist", Text(objBrowser, "ctl00_contentMain_lblMessage"))
             Assert.Equal(1, CInt(Query("SELECT COUNT(*) FROM Document WHERE Doc_Ref_Id = @t", "@t", intTask).Rows(0)(0)))
+            Assert.False(File.Exists(DocumentFile("InstrumentBook", "soil-report.txt")))
 
             objBrowser.Post(F & "imgbtnRefresh", "Show attachments")
             Assert.Equal(strFile, Text(objBrowser, "ctl00_contentMain_gvAllTask_ctl02_lblFileName_0"))
             objBrowser.PostBack(F & "gvAllTask$ctl02$imgbtnDownload", "")
-            Assert.Equal("soil", objBrowser.Body.TrimEnd(ChrW(0)))
+            Assert.Equal("soil", objBrowser.Body)
 
             objBrowser.Open("Transactions/TaskAttachmentBrowse.aspx")
             objBrowser.PostBack(F & "ddlProject", "", F & "ddlProject", intProject.ToString())

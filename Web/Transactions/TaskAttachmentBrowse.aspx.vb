@@ -424,9 +424,9 @@ Public Class Transactions_TaskAttachmentBrowse
 
                 If userPostedFile.ContentLength > 0 Then
 
-                    userPostedFile.SaveAs(filePath.Trim & "\" & Path.GetFileName(userPostedFile.FileName))
                     SaveDocument(Me.FileUpload1.FileName, txtRemark.Text.Trim())
                     If (hdfFileexist.Value) = 0 Then
+                        userPostedFile.SaveAs(filePath.Trim & "\" & (DocRefID & "_" & DocType.ToString.Trim() & "_" & Me.FileUpload1.FileName.Trim()).Replace(",", " "))
                         BindGrid()
                         lblMessage.Visible = True
                         lblMessage.InnerText = "Document Uploaded Successfully"
@@ -481,7 +481,6 @@ Public Class Transactions_TaskAttachmentBrowse
                 lblMessage.Visible = False
                 lblMessage.InnerText = ("")
                 hdfFileexist.Value = 0
-                My.Computer.FileSystem.RenameFile(hdFilePaths.Value.Trim() & strFileName.Trim(), strDocRefID)
             End If
             'Check file Exist in treeview already------------------------End
             lstString.Add(0)
@@ -560,7 +559,7 @@ Public Class Transactions_TaskAttachmentBrowse
             Return hdDocFilePath.Value
         End Get
         Set(ByVal value As String)
-            Me.ViewState("DocFilePath") = value
+            hdDocFilePath.Value = value
         End Set
     End Property
 #End Region
@@ -643,7 +642,7 @@ Public Class Transactions_TaskAttachmentBrowse
 
             If File.Exists(strFreeTextDocStorePath) Then
                 Dim isFile As FileStream = objFileInfo.Open(FileMode.Open, FileAccess.Read, FileShare.Read)
-                Dim bytes(objFileInfo.Length) As Byte
+                Dim bytes(objFileInfo.Length - 1) As Byte
                 isFile.Read(bytes, 0, objFileInfo.Length)
                 isFile.Close()
 
