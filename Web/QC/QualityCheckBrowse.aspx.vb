@@ -262,7 +262,7 @@ Partial Class QC_QualityCheckBrowse
             For Each dr As DataRow In dt.Rows
                 str = ""
                 For i = 0 To dt.Columns.Count - 1
-                    Response.Write(str + dr(i).ToString())
+                    Response.Write(str + dr(i).ToString().Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " "))
                     str = vbTab
                 Next
                 Response.Write(vbLf)
@@ -321,7 +321,9 @@ Partial Class QC_QualityCheckBrowse
         oTableHeaderCell.RowSpan = 2
         oTableHeaderCell.Text = "Doc"
         oGridViewRow.Controls.Add(oTableHeaderCell)
-        gvQcBrowse.HeaderRow.Parent.Controls.AddAt(0, oGridViewRow)
+        If gvQcBrowse.HeaderRow IsNot Nothing Then
+            gvQcBrowse.HeaderRow.Parent.Controls.AddAt(0, oGridViewRow)
+        End If
 
 
     End Sub
