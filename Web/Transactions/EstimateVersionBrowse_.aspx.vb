@@ -383,7 +383,7 @@ Partial Class Transactions_EstimateVersionBrowse_
                 If dr("Task_type") = 31 Then
 
 
-                    dtInsert = objEstimateChangeBrowseBL.GetEstimateVersionBrowseDetails(ddlProject.SelectedItem.Value, "64.", dr("Taskno"))
+                    dtInsert = objEstimateChangeBrowseBL.GetEstimateVersionBrowseDetails(ddlProject.SelectedItem.Value, hdLibNo.Value & ".", dr("Taskno"))
 
                     GetChildRows(dtInsert, intLevelCount, estimateVersionbrowseNew)
                 Else
@@ -427,7 +427,7 @@ Partial Class Transactions_EstimateVersionBrowse_
                 drMat("taskno") = dr("Material_No")
                 drMat("Tree_id") = ""
 
-                strName = strUnderLineNew & "__(M)" & Trim(CType(dr("Material_name"), String)) & " - " & Trim(CType(dr("unit_name"), String))
+                strName = strUnderLineNew & "__(M)" & strMatName & " - " & strUnit
 
                 drMat("name") = strName
 
@@ -460,7 +460,7 @@ Partial Class Transactions_EstimateVersionBrowse_
 
                 drLabour("taskno") = dr("Labour_No")
                 drLabour("Tree_id") = ""
-                strName = strUnderLineNew & "__(L)" & Trim(CType(dr("labour_name"), String)) & " - " & Trim(CType(dr("unit_name"), String))
+                strName = strUnderLineNew & "__(L)" & strLabourName & " - " & strUnit
                 drLabour("name") = strName
 
                 intCount = Me.ViewState("columnCount").ToString
@@ -517,6 +517,7 @@ Partial Class Transactions_EstimateVersionBrowse_
         Dim objMSPBL As New MSPBL
         Dim strMpdPath As String
         Try
+            Me.ViewState("TreeId") = Nothing
             If ddlProject.SelectedValue > 0 Then
                 hdLibNo.Value = GetLibraryNoForProject(CInt(ddlProject.SelectedValue), SessionManager.GUID)
                 strMpdPath = objMSPBL.GetMPDPath(ddlProject.SelectedValue)
@@ -538,6 +539,8 @@ Partial Class Transactions_EstimateVersionBrowse_
                 WBSMaterialTree.LibNo = hdLibNo.Value
                 WBSTaskTree.LibNo = hdLibNo.Value
 
+            Else
+                divDetails.Visible = False
             End If
 
         Catch ex As Exception
@@ -549,6 +552,9 @@ Partial Class Transactions_EstimateVersionBrowse_
     Private Sub ExceptionHandler(ByVal ex As Exception, Optional ByVal strAdditionalInfo As String = "")
 
         Try
+            Services.ErrorHandlingService(ex, strAdditionalInfo)
+            Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">" & _
+              "Error in Application</h1> <br />")
         Catch ex1 As Exception
             Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">" & _
               "Error in Application</h1> <br />" & ex1.ToString())
@@ -598,7 +604,7 @@ Partial Class Transactions_EstimateVersionBrowse_
         Me.ViewState("MaterialId") = 0
         Me.ViewState("LabourId") = 0
         Me.ViewState("EquipId") = 0
-        Me.ViewState("TreeId") = ""
+        Me.ViewState("TreeId") = Nothing
 
         liLevel.Visible = True
         ddlLevel.SelectedValue = 1
@@ -804,6 +810,10 @@ Partial Class Transactions_EstimateVersionBrowse_
         Dim s As String
         Dim cnt As Integer = 0
 
+        If Not UserCanAccessProject(ProjNo) Then
+            Return serializer.Serialize(rows)
+        End If
+
         If (Parent = 0) Then
             dt = ProjectBL.GetEstimateVersionDetails(ProjNo, Parent, SelectType, LibItemNo)
 
@@ -904,6 +914,18 @@ Partial Class Transactions_EstimateVersionBrowse_
 
         s = serializer.Serialize(rows)
         Return serializer.Serialize(rows)
+    End Function
+
+    Private Shared Function UserCanAccessProject(ByVal ProjNo As Integer) As Boolean
+        Dim ctx As HttpContext = HttpContext.Current
+        If ctx Is Nothing OrElse ctx.Session Is Nothing OrElse ctx.Session("UserId") Is Nothing Then Return False
+        Dim objProjectBL As New ProjectBL()
+        Dim dtProjectList As DataTable = objProjectBL.GetProjectList("", SessionManager.GUID, ctx.Session("UserId").ToString())
+        If dtProjectList Is Nothing Then Return False
+        For Each dr As DataRow In dtProjectList.Rows
+            If dr("ProjNo").ToString() = ProjNo.ToString() Then Return True
+        Next
+        Return False
     End Function
 
     <WebMethod()> _
