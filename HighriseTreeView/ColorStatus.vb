@@ -30,9 +30,9 @@ Public Class ColorStatus
 #Region "Public methods"
     Public Shared Function GetStatusColorList(ByVal xmldocStatusColor As XmlDocument) As List(Of ColorStatus)
         docStatusColorList = New List(Of ColorStatus)
-        ' Every direct child of the document must carry all three attributes. A missing one throws
+        ' Every direct child of the root element must carry all three attributes. A missing one throws
         ' NullReferenceException, and a non-numeric ColorStatusID makes CInt throw.
-        For Each xmlnodeChild As XmlNode In xmldocStatusColor.ChildNodes
+        For Each xmlnodeChild As XmlNode In xmldocStatusColor.DocumentElement.ChildNodes
             Dim strStatusID As String = xmlnodeChild.Attributes("ColorStatusID").Value
             Dim strStatusName As String = xmlnodeChild.Attributes("ColorStatusName").Value
             Dim strStatusColor As String = xmlnodeChild.Attributes("ColorStatus").Value
