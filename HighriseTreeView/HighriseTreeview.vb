@@ -59,7 +59,7 @@ Public Class HighriseTreeview
 
             Return CType(FoundNode, Node)
         Catch objExcepiton As Exception
-            Return Nothing
+            Throw
         End Try
 
 
