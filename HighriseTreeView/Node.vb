@@ -145,6 +145,8 @@ Public Class Node
         ' NodeName returns the HTML-encoded text, so a node named "A&B" alerts "A&amp;B".
         strBuilderClick.Append("if (rightclick) alert('" + System.Web.HttpUtility.JavaScriptStringEncode(Me.NodeName) + "');")
 
+        writer.WriteBeginTag("div")
+        writer.Write(HtmlTextWriter.TagRightChar)
         writer.AddAttribute("onmousedown", strBuilderClick.ToString())
         MyBase.RenderPreText(writer)
     End Sub
