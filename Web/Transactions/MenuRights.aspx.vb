@@ -67,8 +67,13 @@ Implements IRequiresSessionState
 
         ' The grid is saved first; the table sent to the service is then read from application
         ' state rather than from the grid.
-        GV.SaveGridControl()
-        dt = CType(Application.Get("passingdt"), DataTable)
+        Application.Lock()
+        Try
+            GV.SaveGridControl()
+            dt = CType(Application.Get("passingdt"), DataTable)
+        Finally
+            Application.UnLock()
+        End Try
         objUserRightService.InsertUpdateMenuPermissions(dt, "Engineering")
     End Sub
 
