@@ -1,5 +1,6 @@
 <%@ Control Language="VB" AutoEventWireup="false" Inherits="DocumentUpload" %>
 <%@ Register Src="~/UserControls/Pager.ascx" TagPrefix="uc" TagName="Pager" %>
+<script type="text/javascript">function ReturnDocuments(intMode, strLocation) { return true; }</script>
 <span id="lblSuccessMessage" runat="server"></span>
 <span id="lblErrorMessage" runat="server"></span>
 <asp:Button ID="btnAttachDoc" runat="server" Text="Attach document" />

@@ -50,6 +50,7 @@ Partial Class DocumentUpload
         End Get
         Set(ByVal value As String)
             ViewState("DocFilePath") = value
+            hdDocFilePath.Value = value
         End Set
     End Property
 
@@ -233,9 +234,10 @@ Partial Class DocumentUpload
             Dim strserverPath As String
             strserverPath = DocRefID & "_" & DocType.ToString().Trim() & "_" & strFileName.Trim()
             strserverPath = strserverPath.Replace(",", " ")
-            If CheckFileExist(strserverPath) Then
+            If CheckFileExist(strserverPath) OrElse System.IO.File.Exists(hdFilePaths.Value.Trim() + strserverPath) Then
                 lblErrorMessage.Visible = True
                 lblErrorMessage.InnerText = "File Already Exist"
+                System.IO.File.Delete(hdFilePaths.Value.Trim() + strFileName.Trim())
                 Exit Sub
             Else
                 lblErrorMessage.Visible = False
@@ -297,7 +299,7 @@ Partial Class DocumentUpload
                         Exit Sub
                     End If
                     '//holding file path for future use
-                    If CheckFileExist(Path.GetFileName(uploadedFile.FileName)) Then
+                    If CheckFileExist((DocRefID & "_" & DocType.ToString().Trim() & "_" & Path.GetFileName(uploadedFile.FileName).Trim()).Replace(",", " ")) Then
                         lblErrorMessage.Visible = True
                         lblErrorMessage.InnerText = "File Already Exist"
                         Exit Sub
@@ -406,8 +408,6 @@ Partial Class DocumentUpload
     End Sub
     Protected Sub gvDocument_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles gvDocument.RowDataBound
         IsPopUp = 1
-        lblErrorMessage.Visible = False
-        lblErrorMessage.InnerText = ""
         If e.Row.RowType = DataControlRowType.DataRow Then
             Dim lblStatus As Label = DirectCast(e.Row.FindControl("lblDocType"), Label)
             lblStatus.Text = DocTypeID
@@ -428,7 +428,7 @@ Partial Class DocumentUpload
             Dim strScript As New StringBuilder()
             strScript.Append("javascript:")
             strScript.Append(" return ReturnDocuments(")
-            strScript.Append("1:'" & savelocation & "'")
+            strScript.Append("1,'" & savelocation.Replace("\", "\\").Replace("'", "\x27").Replace("""", "\x22").Replace("&", "\x26") & "'")
             strScript.Append(");")
             linkbtnDwd.Attributes.Add("onclick", strScript.ToString())
 
