@@ -280,6 +280,7 @@ Public Class UserControls_UCHighriseEngineeringTreeview_ContextMenu
                             objQC.ToolTip = objQualityCheck.QCName.Trim().ToString()
                     End Select
                     objParent.ChildNodes.Add(objQC)
+                    ExpandAndPopulateCurrentNodeIfRequired(objQC, objQualityCheck.TreeId.ToString().Trim(), strSearchNodeTreeID)
                 Next
             Case TreeviewType.TaskRequirements
                 lstProjectTasks = TryCast(lstNodes, List(Of ProjectTask))
@@ -374,6 +375,12 @@ Public Class UserControls_UCHighriseEngineeringTreeview_ContextMenu
                             objWorkOrder.PopulateOnDemand = True
                             objLabourDet.ChildNodes.Add(objWorkOrder)
 
+                        Case objLabour.LabourChildNo > 0
+                            objLabourDet = New Node(HttpUtility.HtmlEncode(objLabour.LabourName.ToString().Trim()), objLabour.LabourNo.ToString().Trim(), enumNodeTypes.enmParentLabour, strParentNodeImageURL.Trim(), objLabour.TreeID.ToString().Trim())
+                            objLabourDet.SelectAction = TreeNodeSelectAction.Select
+                            objLabourDet.PopulateOnDemand = True
+                            objLabourDet.ToolTip = objLabour.LabourName.Trim().ToString()
+
                     End Select
 
                     objParent.ChildNodes.Add(objLabourDet)
@@ -396,6 +403,12 @@ Public Class UserControls_UCHighriseEngineeringTreeview_ContextMenu
                             objRequisition.SelectAction = TreeNodeSelectAction.Select
                             objRequisition.PopulateOnDemand = True
                             objMaterial.ChildNodes.Add(objRequisition)
+
+                        Case objMaterialLibrary.Librarychildpresent > 0
+                            objMaterial = New Node(HttpUtility.HtmlEncode(objMaterialLibrary.MaterialName.ToString().Trim()), objMaterialLibrary.MaterialNo.ToString().Trim(), enumNodeTypes.enmParentMaterial, strParentNodeImageURL.Trim(), objMaterialLibrary.TreeId.ToString().Trim())
+                            objMaterial.SelectAction = TreeNodeSelectAction.Select
+                            objMaterial.PopulateOnDemand = True
+                            objMaterial.ToolTip = objMaterialLibrary.MaterialName.Trim().ToString()
                     End Select
 
                     objParent.ChildNodes.Add(objMaterial)
