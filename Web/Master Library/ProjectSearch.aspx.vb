@@ -116,7 +116,7 @@ Public Class Master_Library_ProjectSearch
     Protected Sub GridViewPager_BindDataContainer() Handles GridViewPager1.BindDataContainer
         ' Clears any row edit state before the pager rebinds the grid.
         Me.gvSearch.EditIndex = -1
-        Bind(Convert.ToInt32(Request.QueryString("SearchTypeId").ToString()))
+        Bind(Convert.ToInt32(Request.QueryString("SearchTypeId")))
     End Sub
 
     Protected Sub btnGridName_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -139,7 +139,7 @@ Public Class Master_Library_ProjectSearch
         If strProjNo <> "" Then
             intProjNo = Convert.ToString(strProjNo)
         Else
-            intProjNo = String.Empty
+            intProjNo = 0
         End If
 
         ' The library number is looked up from the project number and the session GUID.
