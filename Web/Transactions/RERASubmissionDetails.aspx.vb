@@ -219,6 +219,12 @@ Partial Class Transactions_RERASubmissionDetails
         End Try
     End Sub
 
+    Private Shared Function ColumnSum(ByVal dt As DataTable, ByVal strColumn As String) As Object
+        Dim objSum As Object = dt.Compute("SUM(" & strColumn & ")", String.Empty)
+        If IsDBNull(objSum) Then Return 0
+        Return objSum
+    End Function
+
     <WebMethod()>
     <ScriptMethod(ResponseFormat:=ResponseFormat.Json)>
     Public Shared Function GetSubmitionDetailsData(ByVal intProjID As Int32) As String
@@ -248,7 +254,7 @@ Partial Class Transactions_RERASubmissionDetails
                     ' row always matches, so CopyToDataTable never gets an empty set.
                     drDataTable = dsProjectLandDetails.AsEnumerable().Where(Function(rowBuilding) rowBuilding.Field(Of Integer)("Building_Id") = CInt(dsProjectLandDetails.Rows(intCount - 1).Item(1))).CopyToDataTable
                     Dim intTotalTask As Int32
-                    intTotalTask = drDataTable.Compute("SUM(Task_Count)", String.Empty)
+                    intTotalTask = ColumnSum(drDataTable, "Task_Count")
 
                     rowNewTable = dtProjectLand.NewRow()
                     ' The total row is set by column position, so the query's column order must
@@ -258,23 +264,23 @@ Partial Class Transactions_RERASubmissionDetails
                     rowNewTable(1) = Val(dsProjectLandDetails.Rows(intCount - 1).Item("Building_Id"))
                     rowNewTable(2) = DBNull.Value
 
-                    ' If a column is null in every row of the building, its SUM is null and the
-                    ' cast throws. The whole call then returns an empty string.
-                    rowNewTable(3) = CInt(drDataTable.Compute("SUM(Task_Count)", String.Empty))
-                    rowNewTable(4) = CInt(drDataTable.Compute("SUM(Task_Completed)", String.Empty))
-                    rowNewTable(5) = CDbl(drDataTable.Compute("SUM(Estimation_Total)", String.Empty))
+                    ' If a column is null in every row of the building, its SUM is null and is
+                    ' counted as zero.
+                    rowNewTable(3) = CInt(ColumnSum(drDataTable, "Task_Count"))
+                    rowNewTable(4) = CInt(ColumnSum(drDataTable, "Task_Completed"))
+                    rowNewTable(5) = CDbl(ColumnSum(drDataTable, "Estimation_Total"))
 
 
-                    rowNewTable(6) = CDbl(drDataTable.Compute("SUM(Estimation_Completed)", String.Empty))
+                    rowNewTable(6) = CDbl(ColumnSum(drDataTable, "Estimation_Completed"))
 
 
                     rowNewTable(7) = dsProjectLandDetails.Rows(intCount - 1).Item("Building_Name").ToString
                     ' Guards the percent against dividing by a zero estimate, which throws for
                     ' Decimal. Example: 250 spent of 1000 estimated gives "25.00".
-                    If CDbl(drDataTable.Compute("SUM(Estimation_Total)", String.Empty)) = 0.0 Then
+                    If CDbl(ColumnSum(drDataTable, "Estimation_Total")) = 0.0 Then
                         rowNewTable(8) = "0.00"
                     Else
-                        rowNewTable(8) = ((CDec(drDataTable.Compute("SUM(Estimation_Completed)", String.Empty)) / CDec(drDataTable.Compute("SUM(Estimation_Total)", String.Empty))) * 100D).ToString("F")
+                        rowNewTable(8) = ((CDec(ColumnSum(drDataTable, "Estimation_Completed")) / CDec(ColumnSum(drDataTable, "Estimation_Total"))) * 100D).ToString("F")
                     End If
                     ' The total row is added ahead of its building's detail rows, so each
                     ' building's total sits above its stages.
@@ -358,6 +364,7 @@ Partial Class Transactions_RERASubmissionDetails
             ' Success returns an empty string. Only a failure returns a message.
             Return sMsg
         Catch ex As Exception
+            Services.ErrorHandlingService(ex, "")
             Return "Error in RERA Creation"
         End Try
     End Function
