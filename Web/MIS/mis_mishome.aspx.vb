@@ -26,11 +26,11 @@ Partial Class MIS_MisHome
             ' Counts the comma-separated ids, so "5" gives 1 and "5,7" gives 2.
             count = hdProjectId.Value.Split(","c).Length
 
-            If (count > 2) Then
+            If (count > 1) Then
                 lblErrorMsg.Attributes.Add("style", "display:block")
                 lblErrorMsg.InnerText = "WBS is available only for single project selection"
             Else
-                lblErrorMsg.Visible = False
+                lblErrorMsg.Attributes.Add("style", "display:none")
                 lblErrorMsg.InnerText = String.Empty
 
                 WbsTreePopUpQC1.InitiateWBSTree(hdProjectId.Value, SessionManager.GUID)
