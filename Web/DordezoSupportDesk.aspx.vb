@@ -74,12 +74,11 @@ Partial Public Class DordezoSupportDesk
 
 
         If CType(System.Configuration.ConfigurationManager.AppSettings("ErrorLogInfo").ToString(), Boolean) Then
+            ' A missing session entry leaves the label empty.
             If System.Web.HttpContext.Current.Session("ErrorMessage") IsNot Nothing Then
-
+                lbllblErrorMessge.Text = System.Web.HttpContext.Current.Session("ErrorMessage")
             End If
         End If
-        ' A missing session entry leaves the label empty.
-        lbllblErrorMessge.Text = System.Web.HttpContext.Current.Session("ErrorMessage")
     End Sub
     ''' <summary>
     ''' Dynamic Reference Binding Function
