@@ -57,13 +57,14 @@ Public Class GridViewPager
     End Property
 
     ''' <summary>
-    ''' Any exception thrown by the host's handler is discarded here. Next and Last let it
+    ''' Any exception thrown by the host's handler is rethrown here, as Next and Last let it
     ''' propagate.
     ''' </summary>
     Protected Sub btnFirst_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             RaiseEvent GridViewPagerbtnFirst_Click()
         Catch ex As Exception
+            Throw
 
         End Try
     End Sub
@@ -72,6 +73,7 @@ Public Class GridViewPager
         Try
             RaiseEvent GridViewPagerbtnPrev_Click()
         Catch ex As Exception
+            Throw
 
         End Try
     End Sub
@@ -150,13 +152,13 @@ Public Class GridViewPager
             i = 0
             For Each ri As RepeaterItem In rptPager.Items
                 lnkbtnPaging = CType(ri.FindControl("lnkPage"), LinkButton)
-                ' Only the first link in the window gets the active style.
-                If (i < 1) Then
+                ' Only the link for the selected page gets the active style.
+                If (pages(i).Value = p.ToString()) Then
                     lnkbtnPaging.CssClass = "pageactive"
-                    i += 1
                 Else
                     lnkbtnPaging.CssClass = "pageinactive"
                 End If
+                i += 1
             Next
             btnFirst.Visible = True
             btnPrev.Visible = True
@@ -196,7 +198,7 @@ Public Class GridViewPager
                 btnFirst.Visible = True
                 btnPrev.Visible = True
             End If
-            If (pages.Count >= CDbl(pageSize) + 1) Then
+            If (intStart <= pageCount) Then
                 btnNext.Visible = True
                 btnLast.Visible = True
             End If
