@@ -47,8 +47,8 @@ Partial Public Class Transactions_Password
 
                 'check the password
                 lblSuccessMessage.Text = ""
-                If txtOldPassword.Text.Trim.ToUpper = strDBPassword.Trim.ToUpper Then
-                    If txtNewPassword.Text.Trim.ToUpper = txtConfirmNewPassword.Text.Trim.ToUpper Then
+                If String.Equals(txtOldPassword.Text.Trim, strDBPassword.Trim, StringComparison.Ordinal) Then
+                    If String.Equals(txtNewPassword.Text.Trim, txtConfirmNewPassword.Text.Trim, StringComparison.Ordinal) Then
                         objLoginBL.UserPasswordUpdate(txtNewPassword.Text.Trim, CInt(Session("LogID")))
                         lblSuccessMessage.Text = "Password changed successfully!"
                         lblErrorMessage.Text = ""
