@@ -140,7 +140,7 @@ Public Class EstimateChangeBrowseBL
 
             Case 2
                 '----------for Material
-                dt = GetMaterial(dt, dtTaskOriginal, intTaskNo, dtFromDate, dtToDate, intReasonId)
+                dt = GetMaterial(dt, dtTaskOriginal, intTaskNo, dtFromDate, dtToDate, intReasonId, intMaterialNo)
 
             Case 3
                 '-------for Labour
@@ -214,7 +214,12 @@ Public Class EstimateChangeBrowseBL
                         End If
                         dr_Equip1("Date") = dr_Equip("ER_date")
                         dr_Equip1("Quantity") = dr_Equip("qty_required")
-                        dr_Equip1("Cost") = dr_Equip("qty_required") * dr_Equip("price_expected")
+                        If IsDBNull(dr_Equip("price_expected")) = False Then
+                            dr_Equip1("Cost") = dr_Equip("qty_required") * dr_Equip("price_expected")
+
+                        Else
+                            dr_Equip1("Cost") = 0
+                        End If
                         dr_Equip1("EditReason") = dr_Equip("ER_Name").ToString.Trim()
                         dr_Equip1("EditRemark") = dr_Equip("ER_Remark").ToString.Trim()
                         dr_Equip1("UserName") = dr_Equip("Usr_Name").ToString.Trim()
@@ -293,17 +298,6 @@ Public Class EstimateChangeBrowseBL
                         dt.AcceptChanges()
                     Next
                     dt.AcceptChanges()
-                    If dtTaskOriginal.Rows.Count > 0 Then
-                        Dim r1 As Data.DataRow
-                        r1 = dt.NewRow()
-                        r1("Date") = Format(DateTime.Now, "dd/MM/yyyy")
-                        r1("Quantity") = dtTaskOriginal.Rows(0)("VOLOFWORK")
-                        r1("Cost") = dtTaskOriginal.Rows(0)("estimated_cost")
-                        dt.Rows.Add(r1)
-                        dt.AcceptChanges()
-
-                    End If
-
                     str = "New"
                 End If
 
