@@ -366,12 +366,11 @@ Partial Class Tools_TaskLock
 
             If hdCheckTreeId.Value = 1 Then
                 strTreeID = "0."
+                intValue = 0
                 For intCount As Integer = 0 To chkTaskLock.Items.Count - 1
                     intLibraryNo = chkTaskLock.Items(intCount).Value
-
+                    objTaskLockBL.TaskLock(strTreeID, intLibraryNo, intValue)
                 Next
-                intValue = 0
-                objTaskLockBL.TaskLock(strTreeID, intLibraryNo, intValue)
             ElseIf hdCheckTreeId.Value = 2 Then
                 Exit Sub
             End If
@@ -390,6 +389,8 @@ Partial Class Tools_TaskLock
         For Each items As ListItem In chkTaskLock.Items
             items.Selected = False
         Next
+        hdTreeId.Value = String.Empty
+        hdTaskNo.Value = String.Empty
         divDetails.Visible = True
 
     End Sub
