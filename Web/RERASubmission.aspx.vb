@@ -60,7 +60,7 @@ Public Partial Class RERASubmission
             dt = objRERABL.GetProjectList("", SessionManager.GUID, HttpContext.Current.Session("UserId").ToString())
             Return JsonConvert.SerializeObject(dt)
         Catch ex As Exception
-            Return ""
+            Throw
         End Try
     End Function
 
@@ -243,8 +243,12 @@ Public Partial Class RERASubmission
             If dtRERA.Rows.Count > 0 Then
                 Dim missing As Object = System.Reflection.Missing.Value
                 Dim xlApp As New Excel.ApplicationClass
-                Dim myBook As Excel.Workbook = xlApp.Workbooks.Add(missing)
-                Dim mySheet As Excel.Worksheet = CType(myBook.Sheets("sheet1"), Excel.Worksheet)
+                Dim myBook As Excel.Workbook = Nothing
+                Dim mySheet As Excel.Worksheet = Nothing
+                Dim fname As String = ""
+                Try
+                myBook = xlApp.Workbooks.Add(missing)
+                mySheet = CType(myBook.Sheets("sheet1"), Excel.Worksheet)
 
                 myBook.RefreshAll()
 
@@ -290,7 +294,6 @@ Public Partial Class RERASubmission
 
 
                 ' Code to save file 
-                Dim fname As String = ""
                 fname = Path.GetTempPath() + Format(System.DateTime.Now, "yyyy_MM_dd_HH_mm_ss") + ".xls"
                 If System.IO.File.Exists(fname) = True Then
                     System.IO.File.Delete(fname)
@@ -298,17 +301,23 @@ Public Partial Class RERASubmission
 
                 myBook.SaveAs(fname, , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
 
-                myBook.Close()
-                myBook = Nothing
+                Finally
+                    If mySheet IsNot Nothing Then
+                        System.Runtime.InteropServices.Marshal.ReleaseComObject(mySheet)
+                    End If
+                    mySheet = Nothing
 
-                xlApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
-                xlApp = Nothing
-                GC.Collect()
+                    If myBook IsNot Nothing Then
+                        myBook.Close(False)
+                        System.Runtime.InteropServices.Marshal.ReleaseComObject(myBook)
+                    End If
+                    myBook = Nothing
 
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(mySheet)
-                mySheet = Nothing
-                GC.Collect()
+                    xlApp.Quit()
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                    xlApp = Nothing
+                    GC.Collect()
+                End Try
 
                 'Open file
                 Process.Start(fname)
