@@ -191,7 +191,8 @@ Partial Public Class MasterForBudget
 
     Private Sub ExceptionHandler(ByVal ex As Exception, Optional ByVal strAdditionalInfo As String = "")
         Try
-
+            Services.ErrorHandlingService(ex, strAdditionalInfo)
+            Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1> <br />")
         Catch ex1 As Exception
             Response.Write("<h1 style=""font-family: Arial, Helvetica, sans-serif; font-size: 14px; font-weight: bold; color: #FF0000"">Error in Application</h1> <br />" & ex1.ToString())
         End Try
