@@ -33,7 +33,7 @@ Partial Class UserControls_ImageUpload
                 i = 0
                 Dim file As HttpPostedFile = files(0)
 
-                If file.ContentLength > 0 Then
+                If file.ContentLength > 0 AndAlso CommonFunctions.IsImageFileName(file.FileName) Then
                     file.SaveAs(filepath.Trim + "\" + System.IO.Path.GetFileName(file.FileName))
                     createTable(DocType, FileUpload1.FileName, "Image Uploaded", DocReferenceID)
 
