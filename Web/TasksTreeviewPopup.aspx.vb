@@ -160,8 +160,8 @@ Public Class TasksTreeviewPopup
             End Select
             objcurrentNode.ChildNodes.Add(node)
         Next
-        ' This runs after every fill, both the first load and each on-demand load.
-        If Not tvTasks.Nodes Is Nothing Then
+        ' This runs only after a full rebuild, not after an on-demand load.
+        If objParentNode Is Nothing AndAlso Not tvTasks.Nodes Is Nothing Then
             If tvTasks.Nodes.Count > 0 Then
                 'Collapse All Nodes
                 tvTasks.CollapseAll()
