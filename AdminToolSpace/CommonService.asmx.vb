@@ -78,7 +78,6 @@ Public Class CommonService
 
 
         Dim imgUnitStatus As String = ""
-        Dim SelectYN As String = ""
         Select Case UnitSaleStatus
             Case 2
                 imgUnitStatus = "TempBooked"
@@ -108,8 +107,6 @@ Public Class CommonService
             Case Else
                 imgUnitStatus = "TempBooked"
         End Select
-
-        Dim Cs As New ColorStatus(1, imgUnitStatus, System.Drawing.Color.Red)
 
         Return imgUnitStatus
     End Function
