@@ -99,4 +99,17 @@ Public Class PageBase
         End If
     End Sub
 
+
+    ''' <summary>
+    ''' True when the project is in the session user's project list. Page methods skip Page_Load,
+    ''' so they call this before returning a project's data.
+    ''' </summary>
+    Protected Shared Function UserCanAccessProject(ByVal ProjNo As Integer) As Boolean
+        Dim objSession As SessionState.HttpSessionState = HttpContext.Current.Session
+        If objSession Is Nothing OrElse objSession("UserId") Is Nothing Then
+            Return False
+        End If
+        Dim dtProjects As Data.DataTable = New BusinessLogicLayer.ProjectBL().GetProjectList("", SessionManager.GUID, objSession("UserId").ToString())
+        Return dtProjects IsNot Nothing AndAlso dtProjects.Select("ProjNo = " & ProjNo).Length > 0
+    End Function
 End Class

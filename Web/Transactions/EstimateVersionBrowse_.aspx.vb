@@ -916,18 +916,6 @@ Partial Class Transactions_EstimateVersionBrowse_
         Return serializer.Serialize(rows)
     End Function
 
-    Private Shared Function UserCanAccessProject(ByVal ProjNo As Integer) As Boolean
-        Dim ctx As HttpContext = HttpContext.Current
-        If ctx Is Nothing OrElse ctx.Session Is Nothing OrElse ctx.Session("UserId") Is Nothing Then Return False
-        Dim objProjectBL As New ProjectBL()
-        Dim dtProjectList As DataTable = objProjectBL.GetProjectList("", SessionManager.GUID, ctx.Session("UserId").ToString())
-        If dtProjectList Is Nothing Then Return False
-        For Each dr As DataRow In dtProjectList.Rows
-            If dr("ProjNo").ToString() = ProjNo.ToString() Then Return True
-        Next
-        Return False
-    End Function
-
     <WebMethod()> _
     <ScriptMethod(ResponseFormat:=ResponseFormat.Json)>
     Public Shared Function GetProjectWBS(ByVal ProjNo As Integer, ByVal Parent As Integer) As String

@@ -62,11 +62,7 @@ Partial Public Class Transactions_TaskEstimateApproval
     Public Shared Function GetTaskEstimateApproval(ProjNo As Integer, Treeid As String, PageIndex As Integer, PageSize As Integer) As String
         Dim dtTaskApprover As DataTable
         Dim objTaskApproverBL As New TaskEstimateApprovalBL
-        If HttpContext.Current.Session Is Nothing OrElse HttpContext.Current.Session("UserId") Is Nothing Then
-            Return JsonConvert.SerializeObject(New DataTable)
-        End If
-        Dim dtUserProjects As DataTable = New ProjectBL().GetProjectList("", SessionManager.GUID, HttpContext.Current.Session("UserId").ToString())
-        If dtUserProjects Is Nothing OrElse dtUserProjects.Select("ProjNo = " & ProjNo.ToString()).Length = 0 Then
+        If Not UserCanAccessProject(ProjNo) Then
             Return JsonConvert.SerializeObject(New DataTable)
         End If
         dtTaskApprover = objTaskApproverBL.GetTaskEstimateApproval(ProjNo, Treeid, PageIndex, PageSize)

@@ -428,7 +428,7 @@ Partial Class DocumentUpload
             Dim strScript As New StringBuilder()
             strScript.Append("javascript:")
             strScript.Append(" return ReturnDocuments(")
-            strScript.Append("1,'" & savelocation.Replace("\", "\\").Replace("'", "\x27").Replace("""", "\x22").Replace("&", "\x26") & "'")
+            strScript.Append("1,'" & HttpUtility.JavaScriptStringEncode(savelocation) & "'")
             strScript.Append(");")
             linkbtnDwd.Attributes.Add("onclick", strScript.ToString())
 
