@@ -250,6 +250,7 @@ Public Class ReraMspTests
         Dim objBrowser As Browser = OpenMsp(intProj)
         objBrowser.PostFile(F & "MSPFileUpload", "dates.txt", Encoding.UTF8.GetBytes("dates"), F & "imgBtnImport", "Import tasks (.xlsx)")
         Assert.Equal("Please Select XLSX File Only!", SwalText(objBrowser))
+        Assert.False(File.Exists(Path.Combine(SiteRoot, "MSPFiles", "engineer_dates.txt")))
 
         Dim arrBook As Byte() = Xlsx({New String() {"task_no", "start_date", "Duration", "finish_date"},
                                       New String() {arrTasks(1).ToString(), "10/03/2025", "4 days", "13/03/2025"},

@@ -53,16 +53,16 @@ Public Class SiteStartTests
     End Sub
 
     <Fact>
-    Public Sub PlainQueryEntryKeepsTheLicenceKeyRule()
+    Public Sub PlainQueryEntrySignsNobodyInAndKeepsAnEnteredSession()
         Dim strPlain As String = "Master%20Library/Home.aspx?UserId=" & UserId & "&GUID=1&UserName=engineer&RoleId=" & RoleId & "&RoleName=Engineer&LogID=1"
         Dim objStranger As New Browser()
         objStranger.Open(strPlain)
-        Assert.Contains("/SessionTimeout.aspx", objStranger.Url)
-        Assert.Contains("href=""Login.aspx""", objStranger.Body)
+        Assert.Contains("/Login.aspx", objStranger.Url)
+        Assert.Null(objStranger.Cookies.GetCookies(New Uri(Browser.Site))(".MONOAUTH"))
 
         Dim objBrowser As Browser = EnterModule()
         objBrowser.Open(strPlain)
-        Assert.EndsWith("/highrise/Master Library/Home.aspx", objBrowser.Url)
+        Assert.Contains("/highrise/Master Library/Home.aspx", objBrowser.Url)
         Assert.Contains(">engineer</span>", objBrowser.Body)
     End Sub
 

@@ -85,14 +85,15 @@ Partial Class Master_Library_Home
     End Sub
 
     Protected Sub Page_PreInit(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreInit
-        If Not Request.QueryString("UserId") Is Nothing And Not Request.QueryString("GUID") Is Nothing And Not Request.QueryString("UserName") Is Nothing And Not Request.QueryString("RoleId") Is Nothing And Not Request.QueryString("RoleName") Is Nothing And Not Request.QueryString("LogID") Is Nothing Then
-            Web.Security.FormsAuthentication.SetAuthCookie(Request.QueryString("UserName").ToString(), True)
-            SessionManager.GUID = Request.QueryString("GUID").ToString()
-            Session("UserId") = Request.QueryString("UserId").ToString()
-            Session("LogID") = Request.QueryString("LogID").ToString()
-            Session("username") = Request.QueryString("UserName").ToString()
-            Session("RoleId") = Request.QueryString("RoleId").ToString()
-            Session("RoleName") = Request.QueryString("RoleName").ToString()
+        Dim Param As New URLMessage
+        If Not Param.GetParam("UserId", Nothing) Is Nothing And Not Param.GetParam("GUID", Nothing) Is Nothing And Not Param.GetParam("UserName", Nothing) Is Nothing And Not Param.GetParam("RoleId", Nothing) Is Nothing And Not Param.GetParam("RoleName", Nothing) Is Nothing And Not Param.GetParam("LogID", Nothing) Is Nothing Then
+            Web.Security.FormsAuthentication.SetAuthCookie(Param.GetParam("UserName", Nothing).ToString(), True)
+            SessionManager.GUID = Param.GetParam("GUID", Nothing).ToString()
+            Session("UserId") = Param.GetParam("UserId", Nothing).ToString()
+            Session("LogID") = Param.GetParam("LogID", Nothing).ToString()
+            Session("username") = Param.GetParam("UserName", Nothing).ToString()
+            Session("RoleId") = Param.GetParam("RoleId", Nothing).ToString()
+            Session("RoleName") = Param.GetParam("RoleName", Nothing).ToString()
             Dim objService As New AlertService.Service1
             Dim objDt As New DataTable
             objDt = objService.Get_EventList(Session("GUID"))

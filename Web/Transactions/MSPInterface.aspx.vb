@@ -938,12 +938,10 @@ Partial Class Transactions_MSPInterface
             lblErrorMessage.InnerText = ""
             If MSPFileUpload.HasFile Then
 
-                ''Save the upload file to the specified path
                 Dim log = Logger.GetInstance
                 Dim strServerPath As String = HttpContext.Current.Server.MapPath("~/MSPFiles/")
                 Dim fileName As String = "" & Session("username") & "_" & MSPFileUpload.FileName
                 fPath = strServerPath + fileName
-                MSPFileUpload.SaveAs(fPath)
                 log.WriteToFile("MSP InterFace File Path start")
                 log.WriteToFile(fPath)
                 log.WriteToFile("MSP InterFace File Path end")
@@ -955,6 +953,8 @@ Partial Class Transactions_MSPInterface
                     ShowMessage("Please Select XLSX File Only!", "error")
                     Exit Sub
                 End If
+                ''Save the upload file to the specified path
+                MSPFileUpload.SaveAs(fPath)
                 Dim dt As DataTable = ImportFromExcel(fPath)
 
                 Dim row As Integer = 0
