@@ -76,7 +76,7 @@ Public Class EngineeringReportViewer
         Dim dictionary As Dictionary(Of String, Object)
         Dim strReportName As String
         Dim hostname As String
-        Dim objRptDocument As ReportDocument = New ReportDocument
+        Dim objRptDocument As ReportDocument = objReportDocument
         Dim login_name As String
         Dim RdstartEnd As String
         Dim SelectedCategory As String

@@ -48,7 +48,7 @@ Partial Class ReportViewer
     End Sub
 
     Private Sub DisplayReport()
-        Dim rptDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+        Dim rptDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = objReportDocument
         Dim intProjectNo As Integer
         Dim intTaskNo As Integer
 
@@ -71,7 +71,7 @@ Partial Class ReportViewer
         strFromDate = ""
 
         '---Code for Rate list
-        Dim dictParNameValue As Dictionary(Of String, Object)
+        Dim dictParNameValue As Dictionary(Of String, Object) = Request.QueryString.AllKeys.ToDictionary(Function(strKey) strKey, Function(strKey) CObj(Request.QueryString(strKey)), StringComparer.OrdinalIgnoreCase)
         Dim Lib_No As Integer
         strTodate = ""
 

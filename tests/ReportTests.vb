@@ -314,6 +314,10 @@ Public Class ReportTests
         objBrowser.Open("ReportPages/ViewReport.aspx?FileName=MB_Steel&MbId=7,9&Mode=1")
         Assert.Contains("Report: TaskMB.Rpt", objBrowser.Body)
         Assert.Contains("Record selection: {TaskMB.TaskMB_Id} in [7,9]", objBrowser.Body)
+        objBrowser.Open("ReportPages/ViewReport.aspx?FileName=MIS&ReportId=2&Projectno=5&Report_FromDate=01/03/2024&Report_ToDate=31/03/2024")
+        Assert.Contains("Report: LabAmtReqProjectwise.rpt", objBrowser.Body)
+        objBrowser.Open("ReportViewer.aspx?FileName=MaterialLibrary&Lib_No=1&Tree_Id=1.4.")
+        Assert.Contains("{material_lib1.Lib_No}= 1 and {material_lib1.Tree_Id} like '1.4.'+'*'", HttpUtility.HtmlDecode(objBrowser.Body))
     End Sub
 
     ' ------------------------------------------------------------------ HighchartService's procedures

@@ -74,7 +74,7 @@ Public Class ViewReport
         Dim strSelectedCategory As String
         Dim intTaskno As Integer
         Dim rptDoc As New ReportDocument
-        Dim dictData As Dictionary(Of String, Object)
+        Dim dictData As Dictionary(Of String, Object) = Request.QueryString.AllKeys.ToDictionary(Function(strKey) strKey, Function(strKey) CObj(Request.QueryString(strKey)), StringComparer.OrdinalIgnoreCase)
         Dim strSelectionFormula As New StringBuilder
         Dim Iduser As String
         Dim strHostName As String
