@@ -333,6 +333,9 @@ Public Class MaterialLibraryTests
         objBrowser.Post(F & "imgbtnSave", "Save")
         Assert.Contains("text:'Record saved successfully!'", objBrowser.Body)
         Assert.Equal(0, Query("SELECT 1 FROM Material_Brand WHERE Mat_Tree_Id = @Tree", "@Tree", strTree).Rows.Count)
+        objBrowser.PostBack(F & "ddlLibrary", "", F & "ddlLibrary", "0")
+        Assert.Equal(200, objBrowser.Status)
+        Assert.DoesNotContain("Object reference not set", objBrowser.Body)
     End Sub
 
     <Fact>
@@ -396,6 +399,16 @@ Public Class MaterialLibraryTests
         ClickNode(objBrowser, strNode)
         objBrowser.AsyncPostBack(F & "UpPnlMatQuaChk", F & "chkDeleted", "", F & "chkDeleted", "on")
         Assert.Matches("(?s)" & strCube & "28<.*?>Deleted<", objBrowser.Body)
+        Assert.DoesNotContain(">" & strSlump & "<", objBrowser.Body)
+
+        For i As Integer = 1 To 40
+            Query("INSERT INTO Material_Quality_Check (Test_Name, Lib_No, Material_No) VALUES (@Name, 1, @No)", "@Name", strSlump & " " & i.ToString("00"), "@No", intNo)
+        Next
+        objBrowser = OpenLibrary("Master_Library_MaterialQualityCheck.aspx")
+        ClickNode(objBrowser, strNode)
+        Assert.DoesNotContain(">" & strSlump & " 40<", objBrowser.Body)
+        Panel(objBrowser, "GridViewPager1$BtnSerchPage", F & "GridViewPager1$txtPageNumber", "2", F & "GridViewPager1$BtnSerchPage", "Go")
+        Assert.Contains(">" & strSlump & " 40<", objBrowser.Body)
         Assert.DoesNotContain(">" & strSlump & "<", objBrowser.Body)
     End Sub
 End Class

@@ -116,7 +116,7 @@ Partial Class Master_Library_MaterialQualityCheck
     Private Sub BindGrid(ByVal intPageNo As Integer, ByVal intLibNo As Integer, ByVal MaterialNo As Integer)
 
         Dim objMaterialQualityCheckBL As New BusinessLogicLayer.MaterialQualityCheckBL
-        Dim intPageIndex As Integer = GridViewPager1.PagerCurrentPage - GridViewPager1.DataContainerPageIndexPageNumberDifference
+        Dim intPageIndex As Integer = intPageNo - GridViewPager1.DataContainerPageIndexPageNumberDifference
         Dim dt As New DataTable
 
         ' Unchecked lists current tests and checked lists deleted ones. chkDeleted_CheckedChanged
@@ -139,7 +139,7 @@ Partial Class Master_Library_MaterialQualityCheck
 
         If dt.Rows.Count > 0 Then
             GridViewPager1.PagerRecordCount = intRecordCount
-            gvMaterialQuality.DataSource = dt
+            gvMaterialQuality.DataSource = Services.FilterDataPageWise(dt, intPageIndex, GridViewPager1.PagerDataContainerSize)
             gvMaterialQuality.DataBind()
 
             ' Page count is the total divided by the container size, rounded up. For example, 45
@@ -149,6 +149,7 @@ Partial Class Master_Library_MaterialQualityCheck
             Dim intPageCount As Integer = CType(Math.Ceiling(dblPageCount), Integer)
             GridViewPager1.PagerMaxPageIndex = Math.Ceiling(dblPageCount)
             GridViewPager1.Visible = True
+            GridViewPager1.PopulatePager(intPageNo)
         Else
             gvMaterialQuality.DataSource = Nothing
             gvMaterialQuality.DataBind()
@@ -990,6 +991,10 @@ Partial Class Master_Library_MaterialQualityCheck
         Bindgrid(1, intLibno, hdMaterialNo.Value)
 
 
+    End Sub
+
+    Protected Sub GridViewPager1_BindDataContainer() Handles GridViewPager1.BindDataContainer
+        BindGrid(GridViewPager1.PagerCurrentPage, hdLibId.Value, hdMaterialNo.Value)
     End Sub
 
 

@@ -21,7 +21,7 @@
       </asp:DropDownList>
       <asp:Button ID="imgbtnAdd" runat="server" Text="Add" />
       <asp:Button ID="imgbtnAddNew" runat="server" Text="New brand" />
-      <asp:GridView ID="gvMaterialBrand" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="20">
+      <asp:GridView ID="gvMaterialBrand" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="20" ShowHeaderWhenEmpty="true">
         <Columns>
           <asp:TemplateField>
             <HeaderTemplate><asp:CheckBox ID="chkBrandSelectAll" runat="server" /></HeaderTemplate>
