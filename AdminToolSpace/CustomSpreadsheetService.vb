@@ -175,15 +175,15 @@ Public Class CustomSpreadsheetService
         ' server's culture.
         Dim objEnUsCulture As New System.Globalization.CultureInfo("en-US")
         Dim dtmCellDate As DateTime
-        worksheet.Cells(ExcelCellRange).Value = _DataRow.ItemArray(ColName)
-        CellValue = _DataRow.ItemArray(ColName)
-        If _DataRow.Item(ColName).FullName.StartsWith("System.Int") = True Or _DataRow.Item(ColName).DataType.FullName = "System.Decimal" Or _DataRow.Item(ColName).DataType.FullName = "System.Double" Or _DataRow.Item(ColName).DataType.FullName = "System.Single" Then
+        worksheet.Cells(ExcelCellRange).Value = _DataRow.Item(ColName)
+        CellValue = _DataRow.Item(ColName).ToString()
+        If _DataRow.Table.Columns(ColName).DataType.FullName.StartsWith("System.Int") = True Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Decimal" Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Double" Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Single" Then
             If Double.TryParse(CellValue, Number) Then
                 worksheet.Cells(ExcelCellRange).Value = Number.ToString(objEnUsCulture)
-                Call ApplyDataCellFormat(worksheet, False, "", True, , _NumberFormatId)
+                Call ApplyDataCellFormat(worksheet, ExcelCellRange, False, "", True, _NumberFormatId)
             End If
             worksheet.Cells(ExcelCellRange).Style.HorizontalAlignment = ExcelHorizontalAlignment.Right
-        ElseIf _DataRow.Item(ColName).FullName.DataType.FullName = "System.DateTime" Then
+        ElseIf _DataRow.Table.Columns(ColName).DataType.FullName = "System.DateTime" Then
             If DateTime.TryParse(CellValue, dtmCellDate) Then
                 worksheet.Cells(ExcelCellRange).Value = dtmCellDate
                 Call ApplyDataCellFormat(worksheet, ExcelCellRange, True, _DateFormatCode)

@@ -245,12 +245,12 @@ Public Class ManualQualityCheck
         End Set
     End Property
 
-    Private _Approve_Status_Date As Integer
-    Public Property Approve_Status_Date() As Integer
+    Private _Approve_Status_Date As Date
+    Public Property Approve_Status_Date() As Date
         Get
             Return _Approve_Status_Date
         End Get
-        Set(ByVal value As Integer)
+        Set(ByVal value As Date)
             _Approve_Status_Date = value
         End Set
     End Property

@@ -99,7 +99,7 @@ Friend Class CalculateExcel : Implements IDisposable
             ' When the task is not found, only the labels and the task number are written.
             If dt.Rows.Count > 0 Then
                 xlApp.Cells(2, 2).Value = Trim(dt.Rows(0).Item("tasknm"))
-                xlApp.Cells(2, 3).Value = Trim(dt.Rows(0).Item("unit_name"))
+                xlApp.Cells(2, 3).Value = Trim(dt.Rows(0).Item("unit_name").ToString())
                 xlApp.Cells(2, 4).Value = Val(dt.Rows(0).Item("VOLOFWORK"))
                 xlApp.Cells(3, 2).Value = Trim(dt.Rows(0).Item("ProjNm"))
                 ' The query selects no subproject column, so B4 stays empty.

@@ -356,7 +356,7 @@ Public Class MainMaster
                             End If
                             mnu.Items.Add(mnuItem)
                             If (url = "") Then
-                                url = dr("Navigation_URL")
+                                url = dr("Navigation_URL").ToString()
                             End If
                         End If
                     End If

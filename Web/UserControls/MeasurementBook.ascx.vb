@@ -309,7 +309,7 @@ Partial Class UserControls_MeasurementBook
             li.Text = "Select"
             li.Value = 0
             gvddlMaterial.Items.Insert(0, li)
-            If grdMaterialId.Value <> "0" Or grdMaterialId.Value <> "" Then
+            If grdMaterialId.Value <> "0" And grdMaterialId.Value <> "" Then
                 gvddlMaterial.SelectedValue = grdMaterialId.Value
             End If
         End If
