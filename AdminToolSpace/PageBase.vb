@@ -99,7 +99,6 @@ Public Class PageBase
         End If
     End Sub
 
-
     ''' <summary>
     ''' True when the project is in the session user's project list. Page methods skip Page_Load,
     ''' so they call this before returning a project's data.
