@@ -171,15 +171,12 @@ Public Class CustomSpreadsheetService
         Dim ExcelCellRange As String = ExcelColRange & _StartRowIndex & ":" & ExcelColRange2 & _EndRowIndex
         Dim CellValue As String
         Dim Number As Double = 0.0
-        ' Numbers are written with the en-US culture, so the decimal separator is "." whatever the
-        ' server's culture.
-        Dim objEnUsCulture As New System.Globalization.CultureInfo("en-US")
         Dim dtmCellDate As DateTime
         worksheet.Cells(ExcelCellRange).Value = _DataRow.Item(ColName)
         CellValue = _DataRow.Item(ColName).ToString()
         If _DataRow.Table.Columns(ColName).DataType.FullName.StartsWith("System.Int") = True Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Decimal" Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Double" Or _DataRow.Table.Columns(ColName).DataType.FullName = "System.Single" Then
             If Double.TryParse(CellValue, Number) Then
-                worksheet.Cells(ExcelCellRange).Value = Number.ToString(objEnUsCulture)
+                worksheet.Cells(ExcelCellRange).Value = Number
                 Call ApplyDataCellFormat(worksheet, ExcelCellRange, False, "", True, _NumberFormatId)
             End If
             worksheet.Cells(ExcelCellRange).Style.HorizontalAlignment = ExcelHorizontalAlignment.Right

@@ -123,6 +123,8 @@ Public Class EngineeringReportViewer
             End If
             Select Case FName.Trim
                 Case "CategoryBudget"
+                    BudgetProjectno = CInt(objUrlMessage.GetParam("Report_ProjectID", 0))
+                    BudgetTaskno = CInt(objUrlMessage.GetParam("Report_Taskno", 0))
                     strReportName = "CatBudget.rpt"
                     strpath = ReportCall(strReportName)
                     objRptDocument.Load(strpath)

@@ -228,6 +228,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = False
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(0, mnuProject)
             Case "Engineering"
                 pnlProject.Visible = False
@@ -237,6 +238,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = False
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(1, mnuEngineering)
 
             Case "Planning"
@@ -247,6 +249,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = False
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(2, mnuPlanning)
 
             Case "Tools"
@@ -257,6 +260,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = False
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(3, mnuTools)
 
             Case "Library"
@@ -267,6 +271,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = True
                 pnlMaster.Visible = False
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(4, mnuLibrary)
 
             Case "Master"
@@ -277,6 +282,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = True
                 pnlReports.Visible = False
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(5, mnuMaster)
 
             Case "Reports"
@@ -287,6 +293,7 @@ Public Class MainMaster
                 pnlLibrary.Visible = False
                 pnlMaster.Visible = False
                 pnlReports.Visible = True
+                pnlQualityCheck.Visible = False
                 SetMenuByRole(6, mnuReports)
 
             Case "Quality Check"

@@ -176,6 +176,11 @@ Public Class EstimateTests
         Assert.Equal(40D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
         objBrowser.Post(F & "imgbtnReEstimateCost", "Re-estimate cost", F & "ddlItems", intMat.ToString(), F & "chkProjwiseMatRate", "on")
         Assert.Equal(45D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
+        ' All re-costs every item of the task (the project-wise rate stays ticked).
+        Query("UPDATE Purchase_Control SET Price_Including_Tax = 48 WHERE Projno = @p", "@p", intProj)
+        objBrowser.PostBack(F & "rdolstReEstimateType$0", "", F & "rdolstReEstimateType", "1")
+        objBrowser.Post(F & "imgbtnReEstimateCost", "Re-estimate cost")
+        Assert.Equal(48D, CDec(Scalar("SELECT Rate FROM Project_Task_Material WHERE Task_No = @t", "@t", intTask)))
     End Sub
 
     ' ------------------------------------------------------------------ EstimateChangeBrowse

@@ -163,6 +163,16 @@ Public Class ProjectTests
         objBrowser.Post(P & "GridViewPager1$txtPageNumber", "1", P & "GridViewPager1$BtnSerchPage", "Go")
         Assert.Contains(strPrefix & " 01<", objBrowser.Body)
         Assert.DoesNotContain(strPrefix & " 41<", objBrowser.Body)
+
+        ' Ten a page: five pages in windows of three. Next from page 2 opens the next window (page 5), and Previous
+        ' from there steps back one window (page 2).
+        objBrowser.PostBack(P & "GridViewPager1$ddlPagerGridSize", "", P & "GridViewPager1$ddlPagerGridSize", "10")
+        objBrowser.Post(P & "GridViewPager1$txtPageNumber", "2", P & "GridViewPager1$BtnSerchPage", "Go")
+        objBrowser.Post(P & "GridViewPager1$btnNext", "Next")
+        Assert.Contains(strPrefix & " 41<", objBrowser.Body)
+        objBrowser.Post(P & "GridViewPager1$btnPrev", "Prev")
+        Assert.Contains(strPrefix & " 11<", objBrowser.Body)
+        Assert.DoesNotContain(strPrefix & " 01<", objBrowser.Body)
     End Sub
 
     <Fact>

@@ -302,6 +302,9 @@ Public Class ReportTests
         strReport = HttpUtility.HtmlDecode(objBrowser.Body)
         Assert.Contains("Report: task_matreq.rpt", strReport)
         Assert.Contains("{TASK.Tree_Id} like ""5.1.*""And {TASK.ActualStart_Date} in Date(2024,3,1) To Date(2024,3,31)", strReport)
+
+        objBrowser.Open("EngineeringReportViewer.aspx" & New AdminToolSpace.URLMessage("").Encrypt("FileName=CategoryBudget&Report_ProjectID=5&Report_Taskno=7"))
+        Assert.Contains("{Project.Projno}=5 and {CatBudget.Proj_no}=5 and {CatBudget.TaskNo}=7", HttpUtility.HtmlDecode(objBrowser.Body))
     End Sub
 
     <Fact>

@@ -235,6 +235,8 @@ Public Class ReraMspTests
                     objSheet.Cells(r + 1, c + 1).Value = arrRows(r)(c)
                 Next
             Next
+            ' As a workbook made in Excel, with an empty second sheet.
+            objPackage.Workbook.Worksheets.Add("Sheet2")
             Return objPackage.GetAsByteArray()
         End Using
     End Function

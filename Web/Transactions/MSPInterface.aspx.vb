@@ -262,6 +262,9 @@ Partial Class Transactions_MSPInterface
             Dim dtResult As DataTable
 
             If xn.Name = "Task" Then
+                intTaskid = 0
+                intDependency = 0
+                intLag = 0
                 For Each xn1 As XmlNode In xn.ChildNodes
                     If xn1.Name = "Start" Then
                         startDate = Mid(xn1.InnerText, 1, 10)
@@ -340,7 +343,7 @@ Partial Class Transactions_MSPInterface
                         strChar = Mid(strAddPredecessor, i, 1)
                         Do While Not (IsDBNull(strChar) Or strChar = "")
                             Select Case strChar
-                                Case 0 To 9
+                                Case "0" To "9"
                                     If strID = "" Or IsNumeric(strID) Then
                                         strID = strID + strChar
                                     End If
@@ -1054,6 +1057,9 @@ Partial Class Transactions_MSPInterface
 
                 dt.Rows.Add(row)
             Next
+            ' Only the first sheet is read, as exceldata does: another sheet would add its header
+            ' columns again, and an empty one has no Dimension.
+            Exit For
         Next
 
         Return dt

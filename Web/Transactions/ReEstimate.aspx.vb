@@ -479,9 +479,16 @@ Partial Public Class Transactions_ReEstimate
                 End If
             End If
 
-            ' Only Materials, Labours and Equipments have a cost call here, so with All selected
-            ' no cost call is made.
+            ' All has no cost call of its own: it re-costs every material, labour and equipment
+            ' (item 0).
             Select Case rdolstReEstimateType.SelectedValue
+                Case enmReEstimateTypes.All '1
+                    objReEstimateBL.ReEstimateMaterialCost(strNodeTreeID, 0, txtRemark.Text, CBool(intAddMissingMat), _
+                                            CStr(Session("username")), Session("CompName").ToString(), CType(ddlTask.SelectedValue, Integer), intAllTasks)
+                    objReEstimateBL.ReEstimateLabourCost(strNodeTreeID, 0, txtRemark.Text, CBool(intAddMissingMat), _
+                                           CStr(Session("username")), Session("CompName").ToString(), CType(ddlTask.SelectedValue, Integer), intAllTasks)
+                    objReEstimateBL.ReEstimateEquipmentCost(strNodeTreeID, 0, txtRemark.Text, CBool(intAddMissingMat), _
+                                           CStr(Session("username")), Session("CompName").ToString(), CType(ddlTask.SelectedValue, Integer), intAllTasks)
                 Case enmReEstimateTypes.Materials '2
                     objReEstimateBL.ReEstimateMaterialCost(strNodeTreeID, _
                                             CType(ddlItems.SelectedValue, Integer), txtRemark.Text, CBool(intAddMissingMat), _

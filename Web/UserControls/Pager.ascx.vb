@@ -173,7 +173,7 @@ Partial Class Pager
         RaiseEvent BindDataContainer()
         PopulatePager(txtPageNumber.Text)
         PreviousPage = txtPageNumber.Text
-        NextPage = Convert.ToInt32(txtPageNumber.Text) + ddlPagerGridSize.SelectedValue
+        NextPage = Convert.ToInt32(txtPageNumber.Text) + PagerViewRange
 
 
     End Sub
@@ -194,13 +194,13 @@ Partial Class Pager
         Try
 
 
-            ' This steps back by the selected page size and never goes below page 1.
-            If PreviousPage - ddlPagerGridSize.SelectedValue < 1 Then
+            ' This steps back by PagerViewRange pages, a window, and never goes below page 1.
+            If PreviousPage - PagerViewRange < 1 Then
                 txtPageNumber.Text = FirstPage
 
             Else
 
-                txtPageNumber.Text = PreviousPage - ddlPagerGridSize.SelectedValue
+                txtPageNumber.Text = PreviousPage - PagerViewRange
             End If
             SetPagerPropertiesforDataContainerBinding()
             RaiseEvent BindDataContainer()
